@@ -1,0 +1,11 @@
+Option Strict Off
+Imports Infragistics.Win.UltraWinTabControl
+Imports Infragistics.Win
+''' <summary>
+''' Declares no members, so it behaves exactly like UltraTabControl.
+''' </summary>
+Public Class JalnorexTabControl
+    Inherits UltraTabControl
+
+
+End Class

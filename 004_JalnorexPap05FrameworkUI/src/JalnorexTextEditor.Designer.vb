@@ -1,0 +1,3 @@
+Partial Class JalnorexTextEditor
+
+End Class
