@@ -4,6 +4,7 @@ set -e
 source "$(dirname "$0")/env.sh"
 cd "$ROOT"
 dotnet build Jalnorex.sln -nologo -v:q -clp:NoSummary
+standins_up
 set +e
 with_display mono "$XUNIT" bin/Jalnorex.Tests.dll -noshadow -parallel none -xml bin/test-results.xml "$@"
 rc=$?
