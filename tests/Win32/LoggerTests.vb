@@ -1,0 +1,25 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports Jalnorex.Pap05.Framework.Library
+Imports Xunit
+
+Public Class LoggerTests
+
+    <Fact>
+    Public Sub EachLineCarriesThePerformanceCounterInSeconds()
+        Dim before = Logger.Instance.LogFileName
+        Dim logFile = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "test.log")
+        Try
+            Logger.Instance.LogFileName = logFile
+            Logger.Instance.WriteLine(LogLevel.Error, "first")
+            Logger.Instance.WriteLine(LogLevel.Error, "second")
+        Finally
+            Logger.Instance.LogFileName = before
+        End Try
+
+        Dim stamps = IO.File.ReadAllLines(logFile).Select(Function(line) Regex.Match(line, "\[(\d+\.\d{10})\] ").Groups(1).Value).ToArray()
+        Assert.Equal(2, stamps.Length)
+        Assert.True(CDbl(stamps(1)) >= CDbl(stamps(0)) AndAlso CDbl(stamps(0)) > 0)
+    End Sub
+
+End Class
