@@ -219,11 +219,15 @@ Namespace GrapeCity.Win.ElTabelle
         Off = 5
     End Enum
 
-    Public Enum AlignHorizontal
-        Left
-        Center
-        Right
-    End Enum
+    ''' <summary>Kept in a module: a file importing this namespace and GrapeCity.Win.Input (which has
+    ''' its own AlignHorizontal) then takes the InputMan type without an ambiguity error.</summary>
+    <HideModuleName()> Public Module CellAlignment
+        Public Enum AlignHorizontal
+            Left
+            Center
+            Right
+        End Enum
+    End Module
 
     Public Enum ViewMode
         Normal

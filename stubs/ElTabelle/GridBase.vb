@@ -546,7 +546,7 @@ Namespace GrapeCity.Win.ElTabelle
                         Step1(Not back, True, If(back, MoveStatus.Prev, MoveStatus.Next), False)
                     Else
                         EndEdit(True)
-                        If Parent IsNot Nothing Then Parent.SelectNextControl(Me, Not back, True, True, True)
+                        LeaveSheet(Not back)
                     End If
                 Case Keys.Escape
                     If Not editing Then Return
@@ -614,7 +614,12 @@ Namespace GrapeCity.Win.ElTabelle
                 End If
             Loop
             EndEdit(True)
-            If leaveAtEdge AndAlso Parent IsNot Nothing Then Parent.SelectNextControl(Me, forward, True, True, True)
+            If leaveAtEdge Then LeaveSheet(forward)
+        End Sub
+
+        Private Sub LeaveSheet(ByVal forward As Boolean)
+            Dim f As Form = FindForm()
+            If f IsNot Nothing Then f.SelectNextControl(Me, forward, True, True, True)
         End Sub
 
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
