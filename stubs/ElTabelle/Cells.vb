@@ -28,7 +28,7 @@ Namespace GrapeCity.Win.ElTabelle
                 Return m_Value
             End Get
             Set(ByVal value As Object)
-                m_Value = value
+                m_Value = Editor.Normalize(value)
                 If Grid IsNot Nothing Then Grid.ValueSetByCode(Me)
             End Set
         End Property

@@ -40,6 +40,11 @@ Namespace GrapeCity.Win.ElTabelle.Editors
             Return Display(value)
         End Function
 
+        ''' <summary>The value a cell stores when code assigns value.</summary>
+        Friend Overridable Function Normalize(ByVal value As Object) As Object
+            Return value
+        End Function
+
         ''' <summary>Value for an edited text; False when the text is not acceptable.</summary>
         Friend Overridable Function Parse(ByVal text As String, ByRef value As Object) As Boolean
             value = If(text = "", Nothing, text)
@@ -257,6 +262,13 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Public Property SpinIncrement As Integer = 1
         Public Property DefaultValue As Date
         Public Property UseDefaultValue As Boolean
+
+        ''' <summary>A date given in another type (the UI part stores InputMan's DateTimeEx) is kept as a Date.</summary>
+        Friend Overrides Function Normalize(ByVal value As Object) As Object
+            Dim d As Date
+            If value IsNot Nothing AndAlso Not TypeOf value Is Date AndAlso Date.TryParse(Convert.ToString(value), d) Then Return d
+            Return value
+        End Function
 
         Friend Overrides Function Display(ByVal value As Object) As String
             If TypeOf value Is Date Then Return CDate(value).ToString("yyyy/MM/dd")

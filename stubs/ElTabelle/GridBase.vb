@@ -283,6 +283,7 @@ Namespace GrapeCity.Win.ElTabelle
         ''' <summary>Moves the active cell: LeaveCell (may cancel or redirect), end of edit,
         ''' EnteringCell, the move, EnteredCell. (-1,-1) leaves no active cell.</summary>
         Friend Function MoveActive(ByVal c As Integer, ByVal r As Integer, ByVal status As MoveStatus) As Boolean
+            If Not InRange(c, r) AndAlso Not (c = -1 AndAlso r = -1) Then Return False
             If c >= 0 AndAlso r >= 0 Then SnapToMerge(c, r)
             If c = ActC AndAlso r = ActR Then Return True
             If ActR >= 0 Then
@@ -643,14 +644,13 @@ Namespace GrapeCity.Win.ElTabelle
                     DoRowHeaderClick(r)
                 Case 3
                     Dim add As Boolean = (ModifierKeys And Keys.Control) <> 0 AndAlso (SelectionType = SelectionType.MultiRange OrElse SelectionType = SelectionType.MultiRow)
+                    Dim before As New List(Of Range)(Sel)
                     If c = ActC AndAlso r = ActR Then
-                        If Not add Then SelectTo(c, r, False)
-                    ElseIf MoveActive(c, r, MoveStatus.Other) AndAlso add Then
-                        Dim keep As New List(Of Range)(Sel)
-                        keep.RemoveAt(keep.Count - 1)
-                        SelectTo(ActC, ActR, True)
-                        Sel.InsertRange(0, keep)
+                        SelectTo(c, r, False)
+                    ElseIf Not MoveActive(c, r, MoveStatus.Other) Then
+                        before.Clear()
                     End If
+                    If add Then Sel.InsertRange(0, before)
                     Changed()
                     If e.Button = MouseButtons.Right AndAlso c = ActC AndAlso r = ActR Then
                         Dim menu As ContextMenu = CellAt(c, r).Editor.ContextMenu
