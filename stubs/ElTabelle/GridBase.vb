@@ -390,7 +390,11 @@ Namespace GrapeCity.Win.ElTabelle
             DoEnterEdit()
             If firstKey IsNot Nothing AndAlso m_EditCell Is cell AndAlso Not ed.ReadOnly Then
                 Notify(CellNotifyEvents.KeyPress)
-                If TypeOf host Is TextBox Then DirectCast(host, TextBox).SelectedText = firstKey Else DirectCast(host, ComboBox).SelectedText = firstKey
+                If TypeOf host Is TextBox Then
+                    DirectCast(host, TextBox).SelectedText = firstKey
+                ElseIf DirectCast(host, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList Then
+                    DirectCast(host, ComboBox).SelectedText = firstKey
+                End If
             End If
         End Sub
 
