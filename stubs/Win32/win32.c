@@ -32,6 +32,7 @@
 #include <limits.h>
 #include <time.h>
 #include <ftw.h>
+#include <dlfcn.h>
 #include <sys/stat.h>
 #include <X11/Xlib.h>
 #include <X11/keysym.h>
@@ -176,7 +177,7 @@ int WritePrivateProfileString(const char *app, const char *key, const char *val,
 
 /* ---- user32 FindWindow / SendMessage: ScanSnap Home's stand-in ----
  * Its window is a handle above the 29 bits of X window ids, so it is never one of Mono's windows.
- * The code sends messages to this window only; any other window gets 0.
+ * A message to any other window goes where Mono sends user32's SendMessage: libMonoSupportW.
  * Result codes as the tool reads them: 0 done, 2 bad AppName, 3 control held already,
  * 4 control not held, 5 parameter error, 21 the profile's save folder cannot be used. */
 #define SCANSNAP_HWND ((void *)(intptr_t)0x5CA40000)
@@ -261,8 +262,13 @@ static int scan(const SS_SCAN *m)
 
 intptr_t SendMessage(void *hwnd, int msg, intptr_t wp, const COPYDATA *cd)
 {
-    (void)wp;
-    if (hwnd != SCANSNAP_HWND || msg != WM_COPYDATA || !cd || !cd->lpData) return 0;
+    static intptr_t (*mono_send)(void *, int, intptr_t, const void *);
+    if (hwnd != SCANSNAP_HWND) {
+        void *lib = mono_send ? NULL : dlopen("libMonoSupportW.so", RTLD_LAZY);
+        if (lib) mono_send = (intptr_t (*)(void *, int, intptr_t, const void *))dlsym(lib, "SendMessageA");
+        return mono_send ? mono_send(hwnd, msg, wp, cd) : 0;
+    }
+    if (msg != WM_COPYDATA || !cd || !cd->lpData) return 0;
     switch (cd->dwData) {
     case 2: return cd->cbData >= (int)sizeof(SS_NOTIFY) ? notify(cd->lpData) : 5;
     case 5: return cd->cbData >= (int)sizeof(SS_GETINFO) ? get_info(cd->lpData) : 5;
