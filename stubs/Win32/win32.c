@@ -14,12 +14,14 @@
  *   user32 FlashWindowEx                        004 Pap05Main: cloud notice window
  *   shlwapi IsOS (#437)                         004 Pap05Main.IsWindowsServer: cloud start-up
  *   winmm PlaySound                             004 UIUtil.JalnorexBeep: every message dialog
- *   netapi32 NetUserGetLocalGroups              002 FwkAccessControllerLogic, 004 AccessController: Administrators check
- *   mpr WNetGetConnection                       004 ProcessUtil.IsWebDAVSmartStorage
+ *   netapi32 NetUserGetLocalGroups              002 FwkAccessControllerLogic.IsAdminGroup (login),
+ *                                               004 AccessController.IsAdminGroupNoServiceGW (start-up)
+ *   mpr WNetGetConnection                       004 ProcessUtil.IsWebDAVSmartStorage (opening files)
  *   shell32 SHFileOperation                     004 JalnorexFileDialog, JalnorexFolderDialog: copy, move, rename, delete
  *   wintrust WinVerifyTrust, ole32 CLSIDFromString  001 JohmonUtil.VerifyFileSignature (refused: nothing is signed)
- * Not here, because nothing calls them: user32 SetForegroundWindow, GetWindow (its WndProc branch
- * needs a WebBrowser child window), SendInput, MapVirtualKeyA, GetMessageExtraInfo (004 SendKey).
+ * Not here: user32 SetForegroundWindow (004 YurikagoUtil) and SendInput, MapVirtualKeyA,
+ * GetMessageExtraInfo (004 SendKey), which nothing calls; GetWindow (004 JalnorexBrowser.WndProc),
+ * asked only when a child window of the browser closes, a window Mono's WebBrowser does not give.
  */
 #define _GNU_SOURCE
 #include <stdio.h>
@@ -170,8 +172,7 @@ int WritePrivateProfileString(const char *app, const char *key, const char *val,
     if (!app || !key || !val || !file) return 0;
     int ok = ini_set(file, app, key, val);
     if (ok) snprintf(profile, sizeof profile, "%s", file);
-    file[0] = (char)0xFF;
-    file[1] = 0;
+    if (*file) { file[0] = (char)0xFF; file[1] = 0; }
     return ok;
 }
 
@@ -282,12 +283,12 @@ intptr_t SendMessage(void *hwnd, int msg, intptr_t wp, const COPYDATA *cd)
 int GetKeyState(int vk)
 {
     static Display *dpy;
-    static int tried;
+    static int opened;
     KeySym sym[2] = { 0, 0 };
     if (vk == 0x10) { sym[0] = XK_Shift_L; sym[1] = XK_Shift_R; }  /* Keys.ShiftKey */
     else if (vk == 0xA3) sym[0] = XK_Control_R;                    /* Keys.RControlKey */
     else return 0;
-    if (!tried++) dpy = XOpenDisplay(NULL);
+    if (!opened) { opened = 1; dpy = XOpenDisplay(NULL); }
     if (!dpy) return 0;
     char keys[32];
     XQueryKeymap(dpy, keys);
