@@ -14,12 +14,14 @@
  *   user32 FlashWindowEx                        004 Pap05Main: cloud notice window
  *   shlwapi IsOS (#437)                         004 Pap05Main.IsWindowsServer: cloud start-up
  *   winmm PlaySound                             004 UIUtil.JalnorexBeep: every message dialog
- *   netapi32 NetUserGetLocalGroups              002 FwkAccessControllerLogic, 004 AccessController: Administrators check
- *   mpr WNetGetConnection                       004 ProcessUtil.IsWebDAVSmartStorage
+ *   netapi32 NetUserGetLocalGroups              002 FwkAccessControllerLogic.IsAdminGroup (login),
+ *                                               004 AccessController.IsAdminGroupNoServiceGW (start-up)
+ *   mpr WNetGetConnection                       004 ProcessUtil.IsWebDAVSmartStorage (opening files)
  *   shell32 SHFileOperation                     004 JalnorexFileDialog, JalnorexFolderDialog: copy, move, rename, delete
  *   wintrust WinVerifyTrust, ole32 CLSIDFromString  001 JohmonUtil.VerifyFileSignature (refused: nothing is signed)
- * Not here, because nothing calls them: user32 SetForegroundWindow, GetWindow (its WndProc branch
- * needs a WebBrowser child window), SendInput, MapVirtualKeyA, GetMessageExtraInfo (004 SendKey).
+ * Not here: user32 SetForegroundWindow (004 YurikagoUtil) and SendInput, MapVirtualKeyA,
+ * GetMessageExtraInfo (004 SendKey), which nothing calls; GetWindow (004 JalnorexBrowser.WndProc),
+ * asked only when a child window of the browser closes, a window Mono's WebBrowser does not give.
  */
 #define _GNU_SOURCE
 #include <stdio.h>
@@ -32,6 +34,7 @@
 #include <limits.h>
 #include <time.h>
 #include <ftw.h>
+#include <dlfcn.h>
 #include <sys/stat.h>
 #include <X11/Xlib.h>
 #include <X11/keysym.h>
@@ -169,14 +172,13 @@ int WritePrivateProfileString(const char *app, const char *key, const char *val,
     if (!app || !key || !val || !file) return 0;
     int ok = ini_set(file, app, key, val);
     if (ok) snprintf(profile, sizeof profile, "%s", file);
-    file[0] = (char)0xFF;
-    file[1] = 0;
+    if (*file) { file[0] = (char)0xFF; file[1] = 0; }
     return ok;
 }
 
 /* ---- user32 FindWindow / SendMessage: ScanSnap Home's stand-in ----
  * Its window is a handle above the 29 bits of X window ids, so it is never one of Mono's windows.
- * The code sends messages to this window only; any other window gets 0.
+ * A message to any other window goes where Mono sends user32's SendMessage: libMonoSupportW.
  * Result codes as the tool reads them: 0 done, 2 bad AppName, 3 control held already,
  * 4 control not held, 5 parameter error, 21 the profile's save folder cannot be used. */
 #define SCANSNAP_HWND ((void *)(intptr_t)0x5CA40000)
@@ -261,8 +263,13 @@ static int scan(const SS_SCAN *m)
 
 intptr_t SendMessage(void *hwnd, int msg, intptr_t wp, const COPYDATA *cd)
 {
-    (void)wp;
-    if (hwnd != SCANSNAP_HWND || msg != WM_COPYDATA || !cd || !cd->lpData) return 0;
+    static intptr_t (*mono_send)(void *, int, intptr_t, const void *);
+    if (hwnd != SCANSNAP_HWND) {
+        void *lib = mono_send ? NULL : dlopen("libMonoSupportW.so", RTLD_LAZY);
+        if (lib) mono_send = (intptr_t (*)(void *, int, intptr_t, const void *))dlsym(lib, "SendMessageA");
+        return mono_send ? mono_send(hwnd, msg, wp, cd) : 0;
+    }
+    if (msg != WM_COPYDATA || !cd || !cd->lpData) return 0;
     switch (cd->dwData) {
     case 2: return cd->cbData >= (int)sizeof(SS_NOTIFY) ? notify(cd->lpData) : 5;
     case 5: return cd->cbData >= (int)sizeof(SS_GETINFO) ? get_info(cd->lpData) : 5;
@@ -276,12 +283,12 @@ intptr_t SendMessage(void *hwnd, int msg, intptr_t wp, const COPYDATA *cd)
 int GetKeyState(int vk)
 {
     static Display *dpy;
-    static int tried;
+    static int opened;
     KeySym sym[2] = { 0, 0 };
     if (vk == 0x10) { sym[0] = XK_Shift_L; sym[1] = XK_Shift_R; }  /* Keys.ShiftKey */
     else if (vk == 0xA3) sym[0] = XK_Control_R;                    /* Keys.RControlKey */
     else return 0;
-    if (!tried++) dpy = XOpenDisplay(NULL);
+    if (!opened) { opened = 1; dpy = XOpenDisplay(NULL); }
     if (!dpy) return 0;
     char keys[32];
     XQueryKeymap(dpy, keys);
