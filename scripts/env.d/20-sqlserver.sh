@@ -26,11 +26,12 @@ _sqlsrv() {
       -o "-p $port -c listen_addresses=$(_sqlsrv_get PgHost) -k $data" start >/dev/null \
       || { echo "sqlserver: PostgreSQL did not start, see $data/server.log" >&2; return 1; }
   fi
-  if ! { [ -f "$data/tds.pid" ] && kill -0 "$(cat "$data/tds.pid")" 2>/dev/null; }; then
+  if ! (exec 3<>"/dev/tcp/$(_sqlsrv_get ListenAddress)/$lport") 2>/dev/null; then
     log="$root/bin/SqlServer/server.log"
     nohup dotnet "$root/bin/SqlServer/SqlServerStandIn.dll" "$conf" >"$log" 2>&1 </dev/null &
     echo $! >"$data/tds.pid"
-    for i in $(seq 1 100); do
+    # it listens once the databases are built from their schema files
+    for i in $(seq 1 600); do
       (exec 3<>"/dev/tcp/$(_sqlsrv_get ListenAddress)/$lport") 2>/dev/null && break
       kill -0 "$(cat "$data/tds.pid")" 2>/dev/null || { echo "sqlserver: the stand-in stopped, see $log" >&2; return 1; }
       sleep 0.2

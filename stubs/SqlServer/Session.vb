@@ -293,7 +293,7 @@ Friend Class Session
                 ElseIf b IsNot Nothing Then
                     ' non-Unicode text is in the code page of its collation (932 for Japanese, else 1252)
                     Dim enc As Encoding = If(t = &HE7 OrElse t = &HEF OrElse t = &H63 OrElse t = &HF1, Encoding.Unicode,
-                        Encoding.GetEncoding(If((coll(0) Or (coll(1) << 8)) = &H411, 932, 1252)))
+                        Encoding.GetEncoding(If((coll(0) Or (CInt(coll(1)) << 8)) = &H411, 932, 1252)))
                     a.Value = enc.GetString(b)
                 End If
             Case Else

@@ -472,7 +472,10 @@ Friend Class Translator
     End Function
 
     Private Shared Function Param(t As Tok, paramNames As IList(Of String), st As Stmt) As String
-        If t.Text.Equals("@@IDENTITY", StringComparison.OrdinalIgnoreCase) Then Return "scope_identity()"
+        If t.Text.Equals("@@IDENTITY", StringComparison.OrdinalIgnoreCase) Then
+            st.Functions.Add("scope_identity")
+            Return "scope_identity()"
+        End If
         Dim idx As Integer = -1
         For k As Integer = 0 To paramNames.Count - 1
             If String.Equals(paramNames(k), t.Text, StringComparison.OrdinalIgnoreCase) Then idx = k
