@@ -1,5 +1,6 @@
 # SQL Server stand-in: starts a private PostgreSQL cluster and the TDS server (bin/SqlServer) in front of it.
-# Sourced by scripts/env.sh after the build; safe to source twice. `bash scripts/env.d/20-sqlserver.sh stop` stops both.
+# Sourced by scripts/env.sh after the build; safe to source twice. `bash scripts/env.d/20-sqlserver.sh stop` stops both;
+# `... reset [DbName ...]` rebuilds those databases (all when none is named) from their schema files and starts again.
 # Exports SQLSERVER_STANDIN, a SqlClient connection string without a database (add ";Database=Pap05DB" etc.).
 _sqlsrv() {
   local root conf pgbin data port lport as log i
@@ -10,9 +11,11 @@ _sqlsrv() {
   data="$(_sqlsrv_get PgDataDir)"; port="$(_sqlsrv_get PgPort)"; lport="$(_sqlsrv_get ListenPort)"
   # PostgreSQL refuses to run as root: as root the cluster belongs to the postgres user
   as=""; [ "$(id -u)" = 0 ] && as="runuser -u postgres --"
-  if [ "$1" = stop ]; then
-    [ -f "$data/tds.pid" ] && kill "$(cat "$data/tds.pid")" 2>/dev/null
+  if [ "$1" = stop ] || [ "$1" = reset ]; then
+    [ -f "$data/tds.pid" ] && kill "$(cat "$data/tds.pid")" 2>/dev/null && sleep 0.5
     rm -f "$data/tds.pid"
+  fi
+  if [ "$1" = stop ]; then
     [ -f "$data/postmaster.pid" ] && $as "$pgbin/pg_ctl" -D "$data" -m fast -w stop >/dev/null
     return 0
   fi
@@ -26,6 +29,7 @@ _sqlsrv() {
       -o "-p $port -c listen_addresses=$(_sqlsrv_get PgHost) -k $data" start >/dev/null \
       || { echo "sqlserver: PostgreSQL did not start, see $data/server.log" >&2; return 1; }
   fi
+  if [ "$1" = reset ]; then shift; dotnet "$root/bin/SqlServer/SqlServerStandIn.dll" "$conf" reset "$@" || return 1; fi
   if ! (exec 3<>"/dev/tcp/$(_sqlsrv_get ListenAddress)/$lport") 2>/dev/null; then
     log="$root/bin/SqlServer/server.log"
     nohup dotnet "$root/bin/SqlServer/SqlServerStandIn.dll" "$conf" >"$log" 2>&1 </dev/null &
