@@ -29,6 +29,8 @@ _sqlsrv() {
       -o "-p $port -c listen_addresses=$(_sqlsrv_get PgHost) -k $data" start >/dev/null \
       || { echo "sqlserver: PostgreSQL did not start, see $data/server.log" >&2; return 1; }
   fi
+  # a start that built only its own program (scripts/run-tool.sh) has not built the stand-in yet
+  [ -f "$root/bin/SqlServer/SqlServerStandIn.dll" ] || dotnet build "$root/stubs/SqlServer/SqlServer.vbproj" -nologo -v:q -clp:NoSummary >/dev/null || return 1
   if [ "$1" = reset ]; then shift; dotnet "$root/bin/SqlServer/SqlServerStandIn.dll" "$conf" reset "$@" || return 1; fi
   if ! (exec 3<>"/dev/tcp/$(_sqlsrv_get ListenAddress)/$lport") 2>/dev/null; then
     log="$root/bin/SqlServer/server.log"
