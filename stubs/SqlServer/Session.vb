@@ -358,7 +358,13 @@ Friend Class Session
         Catch ex As Exception When TypeOf ex Is NpgsqlException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException OrElse TypeOf ex Is FormatException
             w.Err(50000, 16, ex.Message)
         End Try
-        If failed AndAlso savepoint AndAlso inTran Then Catalog.Exec(pg, "ROLLBACK TO SAVEPOINT tds_request; RELEASE SAVEPOINT tds_request")
+        If failed AndAlso savepoint AndAlso inTran Then
+            Try
+                Catalog.Exec(pg, "ROLLBACK TO SAVEPOINT tds_request; RELEASE SAVEPOINT tds_request")
+            Catch ex As PostgresException
+                w.Err(ErrorNumber(ex.SqlState), 16, ex.MessageText)
+            End Try
+        End If
         If failed Then w.Done(doneToken, If(rpc, 3, 2), 0, 0)
         If rpc Then
             w.ReturnStatus(0)

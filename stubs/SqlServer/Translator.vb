@@ -110,7 +110,12 @@ Friend Class Translator
     Public Shared Function Translate(sql As String, paramNames As IList(Of String)) As List(Of Stmt)
         Dim result As New List(Of Stmt)
         For Each part In Split(Tokenize(sql))
-            result.Add(Convert(part, paramNames))
+            Try
+                result.Add(Convert(part, paramNames))
+            Catch ex As ArgumentOutOfRangeException
+                ' a statement that ends where a T-SQL form needs more tokens
+                Throw New TsqlError(102, "Incorrect syntax near '" & part(part.Count - 1).Text & "'.")
+            End Try
         Next
         Return result
     End Function
