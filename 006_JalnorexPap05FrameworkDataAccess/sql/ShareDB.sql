@@ -1,0 +1,1 @@
+-- ShareDB: named in the registry and in the AUTO_CLOSE maintenance only; no table of it is read.
