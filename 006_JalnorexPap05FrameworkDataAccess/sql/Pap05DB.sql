@@ -73,9 +73,6 @@ CREATE TABLE M_FwkUser (
   YurikagoMemberSetting int NULL,
   YurikagoUserID nvarchar(100) NULL,
   YurikagoPassword nvarchar(200) NULL,
-  FreeeMemberSetting int NULL,
-  FreeeUserID nvarchar(100) NULL,
-  FreeePassword nvarchar(200) NULL,
   Informationfingerveins nvarchar(max) NULL, Informationfingerveins2 nvarchar(max) NULL,
   Informationfingerveins3 nvarchar(max) NULL, Informationfingerveins4 nvarchar(max) NULL,
   Informationfingerveins5 nvarchar(max) NULL, Informationfingerveins6 nvarchar(max) NULL,
@@ -374,7 +371,6 @@ CREATE TABLE M_FwkPrintItem (
   JimushoID nvarchar(10) NOT NULL,
   UserID nvarchar(20) NOT NULL DEFAULT '',
   JigyoNendo int NOT NULL,
-  GroupCode nvarchar(20) NOT NULL,
   ClassName nvarchar(100) NOT NULL,
   ItemID nvarchar(50) NOT NULL,
   ItemName nvarchar(100) NULL,
@@ -506,9 +502,8 @@ CREATE TABLE M_CmmKomonsakiKanyoZeirishiInfo (
 CREATE TABLE M_CmmKomonsakiValue (
   JimushoID nvarchar(10) NOT NULL,
   KomonsakiID nvarchar(10) NOT NULL,
-  ValueName nvarchar(50) NOT NULL,
-  Value nvarchar(200) NULL,
-  PRIMARY KEY (JimushoID, KomonsakiID, ValueName)
+  CorporateID nvarchar(50) NULL,
+  PRIMARY KEY (JimushoID, KomonsakiID)
 );
 
 CREATE TABLE M_CmmKomonsakiRenkei (
@@ -541,6 +536,19 @@ CREATE TABLE T_FwkSubSystemPassword (
   PRIMARY KEY (JimushoID, KomonsakiID, SubSystemID)
 );
 
+CREATE TABLE T_FwkQueryNotification (
+  JimushoID nvarchar(10) NOT NULL,
+  NaibuID int NOT NULL,
+  SubSystemID nvarchar(10) NOT NULL,
+  SubSystemVersion int NOT NULL DEFAULT 0,
+  Identifier nvarchar(100) NOT NULL,
+  UserID nvarchar(20) NULL,
+  Paramater1 nvarchar(200) NULL,
+  Paramater2 nvarchar(200) NULL,
+  Paramater3 nvarchar(200) NULL,
+  UpdateTime datetime NULL
+);
+
 CREATE TABLE M_FwkDataList (
   SubSystemID nvarchar(10) NOT NULL,
   TableName nvarchar(100) NOT NULL,
@@ -558,7 +566,7 @@ CREATE TABLE M_CmmTodofukenCode (
 CREATE TABLE M_CmmZipCode (
   ZipCode nvarchar(7) NOT NULL,
   Address nvarchar(200) NOT NULL,
-  AddressFurigana nvarchar(200) NULL,
+  AddressKana nvarchar(200) NULL,
   TodofukenName nvarchar(10) NOT NULL,
   ShikuchosonKbn nvarchar(1) NOT NULL,
   ShikuchosonCode nvarchar(6) NOT NULL,
@@ -583,8 +591,8 @@ CREATE TABLE M_CmmZeimusho (
   ZeimushoName nvarchar(20) NOT NULL
 );
 
-CREATE TABLE M_NenBasicInfo2024 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KaishaName nvarchar(100) NULL, PRIMARY KEY (JimushoID, NaibuID));
-CREATE TABLE M_NenBasicInfo2025 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KaishaName nvarchar(100) NULL, PRIMARY KEY (JimushoID, NaibuID));
+CREATE TABLE M_NenBasicInfo2024 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KaishaName nvarchar(100) NULL, UpdateVersion nvarchar(10) NULL, PRIMARY KEY (JimushoID, NaibuID));
+CREATE TABLE M_NenBasicInfo2025 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KaishaName nvarchar(100) NULL, UpdateVersion nvarchar(10) NULL, PRIMARY KEY (JimushoID, NaibuID));
 CREATE TABLE M_NenShainInfo2024 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KanriID int NOT NULL, ShainCode nvarchar(10) NULL, ShainName nvarchar(60) NULL, TeiseiTaihiKbn nvarchar(1) NOT NULL DEFAULT '0', PRIMARY KEY (JimushoID, NaibuID, KanriID));
 CREATE TABLE M_NenShainInfo2025 (JimushoID nvarchar(10) NOT NULL, NaibuID int NOT NULL, KanriID int NOT NULL, ShainCode nvarchar(10) NULL, ShainName nvarchar(60) NULL, TeiseiTaihiKbn nvarchar(1) NOT NULL DEFAULT '0', PRIMARY KEY (JimushoID, NaibuID, KanriID));
 
@@ -706,7 +714,7 @@ INSERT INTO M_FwkClassInfo (ClassName, SubSystemVersion, AssemblyFile, IsSystem,
 
 -- Messages shown by ID; %1% and the like are replaced by the caller's parameters.
 INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageLevel) VALUES
-  ('FWK_Con_DeleteMessageBoard', N'確認', N'選択した伝言を削除します。よろしいですか？', 3),
+  ('FWK_Con_DeleteMessageBoard', N'確認', N'選択した伝言を削除します。よろしいですか？', 2),
   ('Fwk_Err_DeadLockMessageBoardEdit', N'エラー', N'他のユーザが伝言板を更新中です。しばらくしてから再度登録してください。', 0),
   ('Fwk_Err_NoInputTitleMessageBoardEdit', N'エラー', N'タイトルを入力してください。', 0),
   ('Fwk_Err_HojinGuide_Name', N'エラー', N'法人名を入力してください。', 0),
@@ -720,7 +728,7 @@ INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageL
   ('Cmm_Err_ShareBoxNotUserID', N'エラー', N'顧問先BOXのユーザIDが設定されていません。', 0),
   ('Cmm_Err_ShareBoxNotPassword', N'エラー', N'顧問先BOXのパスワードが設定されていません。', 0),
   ('Cmm_Err_ShareBoxNotTool', N'エラー', N'アップロードツールがインストールされていません。', 0),
-  ('Cmm_Inf_ShareBoxCANCEL', N'インフォメーション', N'アップロードを中止しました。(%1%)', 2),
+  ('Cmm_Inf_ShareBoxCANCEL', N'インフォメーション', N'アップロードを中止しました。(%1%)', 3),
   ('Fwk_ShareBoxLocalToolIniErr', N'エラー', N'アップロードツールの設定ファイルが読み込めません。', 0),
   ('Fwk_ShareBoxLoginErr', N'エラー', N'顧問先BOXにログインできませんでした。', 0),
   ('Fwk_ShareBoxCapacityErr', N'エラー', N'顧問先BOXの容量が不足しています。', 0),
@@ -787,7 +795,7 @@ INSERT INTO M_CmmTodofukenCode (TodofukenCode, TodofukenName) VALUES
   ('47', N'沖縄県');
 
 -- ShikuchosonKbn '2' marks a ward of a designated city, whose city code is ShichosonCode.
-INSERT INTO M_CmmZipCode (ZipCode, Address, AddressFurigana, TodofukenName, ShikuchosonKbn, ShikuchosonCode, ShichosonCode) VALUES
+INSERT INTO M_CmmZipCode (ZipCode, Address, AddressKana, TodofukenName, ShikuchosonKbn, ShikuchosonCode, ShichosonCode) VALUES
   ('1000001', N'東京都千代田区千代田', N'トウキョウトチヨダクチヨダ', N'東京都', '1', '131016', '131016'),
   ('1000005', N'東京都千代田区丸の内', N'トウキョウトチヨダクマルノウチ', N'東京都', '1', '131016', '131016'),
   ('1050001', N'東京都港区虎ノ門', N'トウキョウトミナトクトラノモン', N'東京都', '1', '131032', '131032'),
