@@ -8,8 +8,12 @@ Public Class ExclusionDac
 
     Private Shared Function Condition(ByVal param As ExclusionResultData.ExclusionParameters, ByVal level As ExclusionResultData.ExclusionLevel,
                                       ByVal isNullAll As Boolean, ByVal args As List(Of Object)) As String
-        Dim sql As String = " WHERE JimushoID = @J AND (@U IS NULL OR UserID <> @U)"
-        args.AddRange({"@J", param.JimushoID, "@U", If(param.UserID = "", Nothing, param.UserID)})
+        Dim sql As String = " WHERE JimushoID = @J"
+        args.AddRange({"@J", param.JimushoID})
+        If Not String.IsNullOrEmpty(param.UserID) Then
+            sql &= " AND UserID <> @U"
+            args.AddRange({"@U", param.UserID})
+        End If
         If (level And &H2) <> 0 AndAlso Not (isNullAll AndAlso param.NaibuID = 0) Then
             sql &= " AND NaibuID = @N"
             args.AddRange({"@N", param.NaibuID})
@@ -80,7 +84,7 @@ Public Class ExclusionDac
             Function(c, t)
                 If IsLocked(newParam, CType(&H2 Or &H8 Or &H10, ExclusionResultData.ExclusionLevel), True, c, t) Then Return False
                 Command(c, t, "UPDATE T_FwkExclusion SET NaibuID = @NN, FromNendo = @F, ToNendo = @T, SystemFromNendo = @SF, SystemToNendo = @ST" &
-                        " WHERE JimushoID = @J AND UserID = @U AND (ExclusionGuid = @G OR (@G IS NULL AND NaibuID = @N))",
+                        " WHERE JimushoID = @J AND UserID = @U AND " & If(oldParam.ExclusionGuid Is Nothing, "NaibuID = @N", "ExclusionGuid = @G"),
                         {"@NN", uc.Komonsaki.NaibuID, "@F", uc.Komonsaki.FromBasicJigyoNendo, "@T", uc.Komonsaki.ToBasicJigyoNendo,
                          "@SF", uc.Komonsaki.FromJigyoNendo, "@ST", uc.Komonsaki.ToJigyoNendo, "@J", uc.JimushoID, "@U", uc.User.UserID,
                          "@G", oldParam.ExclusionGuid, "@N", oldParam.NaibuID}).ExecuteNonQuery()

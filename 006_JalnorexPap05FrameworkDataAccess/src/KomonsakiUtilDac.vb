@@ -42,7 +42,7 @@ Public Class KomonsakiUtilDac
     ''' <summary>内部IDの処理区分 (表 "Table"。subSystemID が Nothing なら全サブシステム)</summary>
     Public Function GetShoriKbn(ByVal jimushoID As String, ByVal naibuID As Integer, Optional ByVal subSystemID As String = Nothing,
                                 Optional ByVal con As SqlConnection = Nothing, Optional ByVal tran As SqlTransaction = Nothing) As DataSet
-        Return Fill(Db, "Table", "SELECT * FROM M_CmmKomonsakiShoriKbn WHERE JimushoID = @J AND NaibuID = @N AND (@S IS NULL OR SubSystemID = @S)", con, tran,
+        Return Fill(Db, "Table", "SELECT * FROM M_CmmKomonsakiShoriKbn WHERE JimushoID = @J AND NaibuID = @N" & If(subSystemID Is Nothing, "", " AND SubSystemID = @S"), con, tran,
                     "@J", jimushoID, "@N", naibuID, "@S", subSystemID)
     End Function
 

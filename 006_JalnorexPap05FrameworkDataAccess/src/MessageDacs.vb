@@ -140,9 +140,9 @@ End Class
 Public Class FwkCmmSideMenuInfoDac
 
     Public Function UpdateUserID(ByVal jimushoID As String, ByVal oldUserID As String, ByVal newUserID As String, ByVal con As SqlConnection, ByVal tran As SqlTransaction,
-                                 ByVal timeout As Integer, ByVal updateUserID As String) As Integer
+                                 ByVal timeout As Integer, ByVal updater As String) As Integer
         Return Exec("Pap05DB", "UPDATE M_CmmSideMenuInfo SET UserID = @N, UpdateUserID = @X WHERE JimushoID = @J AND UserID = @O", con, tran,
-                    "@N", newUserID, "@X", updateUserID, "@J", jimushoID, "@O", oldUserID)
+                    "@N", newUserID, "@X", updater, "@J", jimushoID, "@O", oldUserID)
     End Function
 
     Public Function DeleteInfo(ByVal jimushoID As String, ByVal userID As String, ByVal con As SqlConnection, ByVal tran As SqlTransaction, Optional ByVal timeout As Integer = 0) As Integer

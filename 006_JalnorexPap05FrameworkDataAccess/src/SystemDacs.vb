@@ -206,7 +206,7 @@ Public Class KomonsakiPermissionDac
     ''' <summary>顧問先の権限を消す (userID が Nothing なら全ユーザ分)</summary>
     Public Function SetKomonsakiPermissionListDelete(ByVal uc As UserContextData, ByVal komonsakiID As String, ByVal userID As String,
                                                      ByVal con As SqlConnection, ByVal tran As SqlTransaction) As Integer
-        Return Exec("Pap05DB", "DELETE FROM T_FwkKomonsakiPermission WHERE JimushoID = @J AND KomonsakiID = @K AND (@U IS NULL OR UserID = @U)", con, tran,
+        Return Exec("Pap05DB", "DELETE FROM T_FwkKomonsakiPermission WHERE JimushoID = @J AND KomonsakiID = @K" & If(userID Is Nothing, "", " AND UserID = @U"), con, tran,
                     "@J", uc.JimushoID, "@K", komonsakiID, "@U", userID)
     End Function
 
@@ -277,7 +277,7 @@ Public Class VersionControlDac
     ''' <summary>subSystemID が Nothing なら全サブシステム</summary>
     Public Function GetSubSystemVersionHistoryAll(ByVal jimushoID As String, Optional ByVal subSystemID As String = Nothing) As DataSet
         Return Fill("Pap05DB", "VersionControl", "SELECT SubSystemID, DataVersion, Revision, DisplayVersion, ConvertJudgeDate FROM T_FwkVersionControl" &
-                    " WHERE JimushoID = @J AND (@S IS NULL OR SubSystemID = @S) ORDER BY SubSystemID, DataVersion DESC", Nothing, Nothing, "@J", jimushoID, "@S", subSystemID)
+                    " WHERE JimushoID = @J" & If(subSystemID Is Nothing, "", " AND SubSystemID = @S") & " ORDER BY SubSystemID, DataVersion DESC", Nothing, Nothing, "@J", jimushoID, "@S", subSystemID)
     End Function
 
     Public Function GetSubSystemRevisionAll(ByVal jimushoID As String) As DataSet

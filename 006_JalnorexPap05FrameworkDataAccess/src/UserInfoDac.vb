@@ -217,10 +217,9 @@ Public Class UserInfoDac
         Dim ds As DataSet = Fill(Db, "Yurikago", "SELECT YurikagoMemberSetting, YurikagoUserID, YurikagoPassword" & WhereUser & " AND YurikagoMemberSetting IS NOT NULL",
                                  con, tran, "@J", jimushoID, "@U", userID)
         If ds.Tables(0).Rows.Count = 0 Then Return Nothing
-        With ds.Tables(0).Rows(0)
-            Return New YurikagoLoginData With {.YurikagoMemberSetting = CType(NInt(.Item("YurikagoMemberSetting")), FwkConst.YurikagoMember),
-                                               .YurikagoUserID = NStr(.Item("YurikagoUserID")), .YurikagoPassword = NStr(.Item("YurikagoPassword"))}
-        End With
+        Dim row As DataRow = ds.Tables(0).Rows(0)
+        Return New YurikagoLoginData With {.YurikagoMemberSetting = CType(NInt(row("YurikagoMemberSetting")), FwkConst.YurikagoMember),
+                                           .YurikagoUserID = NStr(row("YurikagoUserID")), .YurikagoPassword = NStr(row("YurikagoPassword"))}
     End Function
 
     Public Sub SetYurikagoLoginInfo(ByVal jimushoID As String, ByVal userID As String, ByVal data As YurikagoLoginData, ByVal con As SqlConnection, ByVal tran As SqlTransaction,
