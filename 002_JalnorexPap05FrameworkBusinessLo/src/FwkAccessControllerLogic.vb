@@ -937,6 +937,7 @@ Public Class FwkAccessControllerLogic
             ElseIf NkyuyoSetKbn = "1" Then
                 Return FwkConst.NkyuyoSetKbn.NoValid
             Else
+                Return FwkConst.NkyuyoSetKbn.None
             End If
         Catch ex As Exception
             Return FwkConst.NkyuyoSetKbn.None
@@ -1586,6 +1587,7 @@ Public Class FwkAccessControllerLogic
             Case "Option5"
                 Return ""
         End Select
+        Return ""
     End Function
 
     ''' <summary>
@@ -1697,7 +1699,7 @@ Public Class FwkAccessControllerLogic
             trans.Commit()
 
         Catch ex As Exception
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw ex
         Finally
             If Not trans Is Nothing Then trans.Dispose()
@@ -2000,7 +2002,7 @@ Public Class FwkAccessControllerLogic
             Return LogOffNaibuID
 
         Catch ex As Exception
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw ex
         Finally
             If Not trans Is Nothing Then trans.Dispose()
@@ -2036,7 +2038,7 @@ Public Class FwkAccessControllerLogic
             Return LogOffInfoDsResult
 
         Catch ex As Exception
-            trans.Rollback()
+            If Not trans Is Nothing Then trans.Rollback()
             Throw ex
         Finally
             If Not trans Is Nothing Then trans.Dispose()

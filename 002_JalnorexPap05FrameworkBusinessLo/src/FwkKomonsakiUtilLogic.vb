@@ -214,8 +214,8 @@ Public Class FwkKomonsakiUtilLogic
             Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException("有効な内部IDが取得出来ませんでした。", ex)
         Finally
             ' Always rolled back, because the transaction only scopes the reads.
-            Trans.Rollback()
-            Con.Close()
+            If Trans IsNot Nothing Then Trans.Rollback()
+            If Con IsNot Nothing Then Con.Close()
         End Try
 
         ' Reached after Exit Do. The Return statements inside Try also run the Finally before
@@ -298,8 +298,8 @@ Public Class FwkKomonsakiUtilLogic
         Catch ex As Exception
             Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException("有効な内部IDが取得出来ませんでした。", ex)
         Finally
-            Trans.Rollback()
-            Con.Close()
+            If Trans IsNot Nothing Then Trans.Rollback()
+            If Con IsNot Nothing Then Con.Close()
         End Try
 
         Return NowNaibuID
@@ -386,10 +386,10 @@ Public Class FwkKomonsakiUtilLogic
             ' Only what this method created is rolled back or closed; a borrowed transaction stays
             ' open for its owner.
             If (tran Is Nothing) = True Then
-                Trans.Rollback()
+                If Trans IsNot Nothing Then Trans.Rollback()
             End If
             If (con Is Nothing) = True Then
-                DbCon.Close()
+                If DbCon IsNot Nothing Then DbCon.Close()
             End If
         End Try
 
@@ -1895,10 +1895,10 @@ Public Class FwkKomonsakiUtilLogic
             Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException("有効な内部IDが取得出来ませんでした。", ex)
         Finally
             If (tran Is Nothing) = True Then
-                Trans.Rollback()
+                If Trans IsNot Nothing Then Trans.Rollback()
             End If
             If (con Is Nothing) = True Then
-                DbCon.Close()
+                If DbCon IsNot Nothing Then DbCon.Close()
             End If
         End Try
 
@@ -1967,10 +1967,10 @@ Public Class FwkKomonsakiUtilLogic
             Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException("有効な内部IDが取得出来ませんでした。", ex)
         Finally
             If (tran Is Nothing) = True Then
-                Trans.Rollback()
+                If Trans IsNot Nothing Then Trans.Rollback()
             End If
             If (con Is Nothing) = True Then
-                DbCon.Close()
+                If DbCon IsNot Nothing Then DbCon.Close()
             End If
         End Try
 
@@ -2065,10 +2065,10 @@ Public Class FwkKomonsakiUtilLogic
             Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException("有効な内部IDが取得出来ませんでした。", ex)
         Finally
             If (tran Is Nothing) = True Then
-                Trans.Rollback()
+                If Trans IsNot Nothing Then Trans.Rollback()
             End If
             If (con Is Nothing) = True Then
-                DbCon.Close()
+                If DbCon IsNot Nothing Then DbCon.Close()
             End If
         End Try
 
@@ -2753,7 +2753,7 @@ Public Class FwkKomonsakiUtilLogic
 
         Catch ex As Exception
             'エラー終了
-            Trans.Rollback()
+            If Trans IsNot Nothing Then Trans.Rollback()
             Throw ex
         Finally
             If Con IsNot Nothing Then
@@ -2794,7 +2794,7 @@ Public Class FwkKomonsakiUtilLogic
 
         Catch ex As Exception
             '例外が発生したらロールバック'
-            tran.Rollback()
+            If tran IsNot Nothing Then tran.Rollback()
             Throw ex
         Finally
             If con IsNot Nothing Then

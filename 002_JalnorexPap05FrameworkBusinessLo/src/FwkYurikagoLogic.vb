@@ -180,6 +180,7 @@ Public Class FwkYurikagoLogic
                 Return FwkConst.KomonsakiRenkeiStatus.Komplete
             Else
                 'その他　
+                Return FwkConst.KomonsakiRenkeiStatus.NoNyuryoku
             End If
         Else
             ' データがない
