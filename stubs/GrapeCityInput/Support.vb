@@ -105,7 +105,7 @@ Namespace GrapeCity.Win.Input
         Friend Function FormatValue(ByVal value As Decimal?) As String
             If Not value.HasValue Then Return Null
             If value.Value = 0D AndAlso Zero <> "" Then Return Zero
-            Dim body As String = System.Math.Abs(value.Value).ToString(Digit)
+            Dim body As String = System.Math.Abs(value.Value).ToString(Digit, Globalization.CultureInfo.InvariantCulture)
             If value.Value < 0D Then Return NegativePrefix & body & NegativeSuffix
             Return PositivePrefix & body & PositiveSuffix
         End Function
@@ -253,6 +253,7 @@ Namespace GrapeCity.Win.Input
         Public Property Content As Object
         Public Property Value As Object
         Public Property Description As Object
+        Public Property Enabled As Boolean = True
 
         Public Sub New()
         End Sub
@@ -267,6 +268,7 @@ Namespace GrapeCity.Win.Input
             Me.Content = content
             Me.Description = description
             Me.Value = value
+            Me.Enabled = enabled
         End Sub
 
         Public Overrides Function ToString() As String
