@@ -101,13 +101,6 @@ Namespace GrapeCity.Win.Input
             m_TipShown = False
             RaiseEvent TipClosed(Me, New TipClosedEventArgs)
         End Sub
-
-        ''' <summary>True while the balloon is up.</summary>
-        Public ReadOnly Property IsTipShown As Boolean
-            Get
-                Return m_TipShown
-            End Get
-        End Property
 #End Region
 
 #Region "Editing"

@@ -79,7 +79,6 @@ Namespace Infragistics.Win.UltraWinEditors
 
         Public Event AfterDropDown As EventHandler
         Public Event AfterCloseUp As EventHandler
-        Public Event ColorChanged As EventHandler
 
         Public Sub New()
             m_Appearance = New AppearanceSlot(Me)
@@ -101,10 +100,8 @@ Namespace Infragistics.Win.UltraWinEditors
                 Return m_Color
             End Get
             Set(ByVal value As Color)
-                If m_Color = value Then Return
                 m_Color = value
                 Invalidate()
-                RaiseEvent ColorChanged(Me, EventArgs.Empty)
             End Set
         End Property
 

@@ -292,7 +292,6 @@ Namespace Infragistics.Win.Misc
 
         Public Property HorizontalAlignment As Layout.DefaultableFlowLayoutAlignment
         Public Property HorizontalGap As Integer = 4
-        Public Property VerticalGap As Integer = 4
 
         Public Property ContainerControl As Control
             Get
@@ -332,7 +331,7 @@ Namespace Infragistics.Win.Misc
                     c.Location = New Point(x, y)
                     x += c.Width + HorizontalGap
                 Next
-                y += r.Max(Function(c) c.Height) + VerticalGap
+                y += r.Max(Function(c) c.Height) + HorizontalGap
             Next
         End Sub
 
