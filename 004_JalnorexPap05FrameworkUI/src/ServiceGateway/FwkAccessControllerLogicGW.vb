@@ -49,6 +49,9 @@ Namespace ServiceGateway
         Public Function CheckSubsystemLisenceLimit(ByVal usercontext As UserContextData) As SubSystemLisenceLimitData
             Return logic.CheckSubsystemLisenceLimit(usercontext)
         End Function
+        Public Function GetConnectionString(ByVal userContext As UserContextData, ByVal dataBaseType As FwkConst.DataBaseType) As String
+            Return logic.GetConnectionString(userContext, dataBaseType)
+        End Function
         Public Function GetDataSetForCheckDssLicenceByDS(ByVal userContext As UserContextData) As ArrayList
             Return logic.GetDataSetForCheckDssLicenceByDS(userContext)
         End Function
@@ -66,6 +69,9 @@ Namespace ServiceGateway
         End Function
         Public Function GetRemoteKbn(ByVal usercontext As UserContextData) As String
             Return logic.GetRemoteKbn(usercontext)
+        End Function
+        Public Function GetSubSystemPassword(ByVal UserContext As UserContextData, ByVal KomonsakiID As String, ByVal SubSystemID As String) As DataSet
+            Return logic.GetSubSystemPassword(UserContext, KomonsakiID, SubSystemID)
         End Function
         Public Function GetZaiOptionLicenseInfo(ByVal UserContext As UserContextData, ByVal OptionName As String) As ZaiOptionData
             Return logic.GetZaiOptionLicenseInfo(UserContext, OptionName)

@@ -16,6 +16,9 @@ Namespace ServiceGateway
         Public Function GetLoginSetting(ByVal UserContext As UserContextData, ByVal UserID As String) As YurikagoLoginData
             Return logic.GetLoginSetting(UserContext, UserID)
         End Function
+        Public Function GetNumberHokankoURL(ByVal usercontext As UserContextData) As String
+            Return logic.GetNumberHokankoURL(usercontext)
+        End Function
         Public Function GetSystemInfo(ByVal UserContext As UserContextData) As DataSet
             Return logic.GetSystemInfo(UserContext)
         End Function
