@@ -6,8 +6,11 @@ cd "$ROOT"
 dotnet build Jalnorex.sln -nologo -v:q -clp:NoSummary
 standins_up
 set +e
-with_display mono "$XUNIT" bin/Jalnorex.Tests.dll -noshadow -parallel none -xml bin/test-results.xml "$@"
+# the tests write HKCU (Mono keeps it under $HOME/.mono/registry): a private HOME, seeded by the tests themselves
+home="$(mktemp -d)"
+with_display env HOME="$home" mono "$XUNIT" bin/Jalnorex.Tests.dll -noshadow -parallel none -xml bin/test-results.xml "$@"
 rc=$?
+rm -rf "$home"
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
 a = ET.parse("bin/test-results.xml").getroot().find("assembly")
