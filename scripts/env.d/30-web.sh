@@ -14,14 +14,15 @@ _web() {
       -oxferlog_file="$WEB_STATE/vsftpd.log" -ovsftpd_log_file="$WEB_STATE/vsftpd.log" </dev/null >>"$WEB_STATE/vsftpd.log" 2>&1 &
     echo $! > "$WEB_STATE/vsftpd.pid"
   fi
-  # a server started before the last build of bin/WebServices.exe is replaced
-  if [ -f "$WEB_STATE/web.pid" ] && [ "$ROOT/bin/WebServices.exe" -nt "$WEB_STATE/web.pid" ] && kill "$(cat "$WEB_STATE/web.pid")" 2>/dev/null; then
+  # a server started from another checkout, or before the last build of bin/WebServices.exe, is replaced
+  if [ -f "$WEB_STATE/web.pid" ] && { [ "$(cat "$WEB_STATE/web.root" 2>/dev/null)" != "$ROOT" ] || [ "$ROOT/bin/WebServices.exe" -nt "$WEB_STATE/web.pid" ]; } \
+     && kill "$(cat "$WEB_STATE/web.pid")" 2>/dev/null; then
     for i in $(seq 50); do web_up 18080 || break; sleep 0.1; done
   fi
   if ! web_up 18080; then
     setsid mono "$ROOT/bin/WebServices.exe" http://127.0.0.1:18080/ "$ROOT/stubs/WebServices/data" "$WEB_STATE" \
       webftp 127.0.0.1:2121 </dev/null >>"$WEB_STATE/web.log" 2>&1 &
-    echo $! > "$WEB_STATE/web.pid"
+    echo $! > "$WEB_STATE/web.pid"; echo "$ROOT" > "$WEB_STATE/web.root"
   fi
   for i in $(seq 50); do web_up 2121 && web_up 18080 && return 0; sleep 0.2; done
   echo "30-web: the web stand-ins did not start, see $WEB_STATE/*.log" >&2
