@@ -48,7 +48,10 @@ Module Server
                 CloudApi.Answer(ctx, urlPath, body)
             End If
         Catch ex As Exception
-            Reply(ctx, 500, "text/plain", ex.Message)
+            Try
+                Reply(ctx, 500, "text/plain", ex.Message)
+            Catch gone As Exception  ' the client has gone: nothing to answer, and the server goes on
+            End Try
         End Try
     End Sub
 
