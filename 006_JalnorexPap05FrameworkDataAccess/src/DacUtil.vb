@@ -46,6 +46,15 @@ Friend Module DacUtil
         Return FillTo(Nothing, db, table, sql, con, tran, args)
     End Function
 
+    ''' <summary>結果の表 (どの DataSet にも属さない)</summary>
+    Friend Function FillTable(ByVal db As String, ByVal table As String, ByVal sql As String,
+                              ByVal con As SqlConnection, ByVal tran As SqlTransaction, ByVal ParamArray args() As Object) As DataTable
+        Dim ds As DataSet = Fill(db, table, sql, con, tran, args)
+        Dim result As DataTable = ds.Tables(0)
+        ds.Tables.Remove(result)
+        Return result
+    End Function
+
     Friend Function Exec(ByVal db As String, ByVal sql As String, ByVal con As SqlConnection, ByVal tran As SqlTransaction,
                          ByVal ParamArray args() As Object) As Integer
         Return Run(db, con, tran, Function(c, t) Command(c, t, sql, args).ExecuteNonQuery())

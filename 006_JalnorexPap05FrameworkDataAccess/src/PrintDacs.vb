@@ -39,7 +39,7 @@ Public Class PrintItemSettingDac
     Private Const Db As String = "Pap05DB"
 
     Public Function GetPrintItemGeneral(ByVal uc As UserContextData) As DataTable
-        Return Fill(Db, "PrintItemGeneral", "SELECT * FROM M_FwkPrintItemGeneral WHERE JimushoID = @J", Nothing, Nothing, "@J", uc.JimushoID).Tables(0)
+        Return FillTable(Db, "PrintItemGeneral", "SELECT * FROM M_FwkPrintItemGeneral WHERE JimushoID = @J", Nothing, Nothing, "@J", uc.JimushoID)
     End Function
 
     Public Sub SetPrintItemGeneral(ByVal uc As UserContextData, ByVal table As DataTable)
@@ -71,7 +71,7 @@ Public Class PrintItemSettingDac
     End Function
 
     Public Function GetPrintItemDefault(ByVal uc As UserContextData, ByVal className As String) As DataTable
-        Return Fill(Db, "PrintItemDefault", "SELECT * FROM M_FwkPrintItemDefault WHERE ClassName = @C ORDER BY ItemID", Nothing, Nothing, "@C", className).Tables(0)
+        Return FillTable(Db, "PrintItemDefault", "SELECT * FROM M_FwkPrintItemDefault WHERE ClassName = @C ORDER BY ItemID", Nothing, Nothing, "@C", className)
     End Function
 
     Private Shared Sub SetItems(ByVal uc As UserContextData, ByVal table As DataTable, ByVal jigyoNendo As Integer, ByVal userID As String)
