@@ -6,25 +6,26 @@ Imports Xunit
 
 ' Part 006 through the logic classes of 002, on the seed of 006_JalnorexPap05FrameworkDataAccess/sql in the SQL Server
 ' stand-in. The connection comes from the registry DataBase keys that scripts/env.d/25-database.sh writes.
-Public Module DataAccessTestUtil
+Public MustInherit Class DataAccessTestBase
 
-    Public Function Context(Optional ByVal userID As String = "u1", Optional ByVal subSystemID As String = "") As UserContextData
+    Protected Shared Function Context(Optional ByVal userID As String = "u1", Optional ByVal subSystemID As String = "") As UserContextData
         Dim uc As New UserContextData With {.JimushoID = "Jalnorex00", .SubSystemID = subSystemID}
         uc.User.UserID = userID
         uc.User.Password = "pw"
         Return uc
     End Function
 
-    Public Function Sql(ByVal db As String, ByVal text As String) As Object
+    Protected Shared Function Sql(ByVal db As String, ByVal text As String) As Object
         Using con As SqlConnection = Connection.Create(db)
             con.Open()
             Return New SqlCommand(text, con).ExecuteScalar()
         End Using
     End Function
 
-End Module
+End Class
 
-Public Class LoginAndPermissionTests
+Public Class LoginPermissionAndLockTests
+    Inherits DataAccessTestBase
 
     <Fact>
     Public Sub LoginAcceptsTheUserOnceAndRefusesASecondSessionAndAWrongPassword()
@@ -79,6 +80,7 @@ Public Class LoginAndPermissionTests
 End Class
 
 Public Class MessageAndMasterTests
+    Inherits DataAccessTestBase
 
     <Fact>
     Public Sub MessageParametersAreReplacedAndAnUnknownIDGivesNothing()
@@ -100,6 +102,7 @@ Public Class MessageAndMasterTests
 End Class
 
 Public Class KomonsakiTests
+    Inherits DataAccessTestBase
 
     <Fact>
     Public Sub ValidNaibuIDWalksBackToTheYearThatHasNenData()
@@ -135,6 +138,7 @@ Public Class KomonsakiTests
 End Class
 
 Public Class MyNumberAndConnectionTests
+    Inherits DataAccessTestBase
 
     <Fact>
     Public Sub LockStatusRoundTrips()
