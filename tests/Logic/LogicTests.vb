@@ -6,20 +6,27 @@ Imports Jalnorex.Pap05.Framework.UI.ServiceGateway
 Imports Xunit
 
 ' Jobs of part 002, through the gateways where the UI calls them, on the seed of 006_JalnorexPap05FrameworkDataAccess/sql.
-' Context comes from tests/DataAccess; the registry is the test run's own (scripts/test.sh gives it a private HOME).
-Public Module LogicTestUtil
+' The registry is the test run's own (scripts/test.sh gives it a private HOME), so each test seeds what it reads.
+Public MustInherit Class LogicTestBase
 
-    Public Sub SetLocalType(ByVal value As FwkConst.LocalType)
-        RegUtil.SaveSettingString("LocalType", CInt(value).ToString(), "SystemInfo")
-    End Sub
+    Protected Shared Function Context(Optional ByVal userID As String = "u1", Optional ByVal subSystemID As String = "") As UserContextData
+        Dim uc As New UserContextData With {.JimushoID = "Jalnorex00", .SubSystemID = subSystemID}
+        uc.User.UserID = userID
+        uc.User.Password = "pw"
+        Return uc
+    End Function
 
-    Public Function Clients(ByVal uc As UserContextData, ByVal naibuID As Integer) As UserContextData
+    Protected Shared Function Clients(ByVal uc As UserContextData, ByVal naibuID As Integer) As UserContextData
         uc.Komonsaki.NaibuID = naibuID
         Return uc
     End Function
 
+    Protected Shared Sub SetLocalType(ByVal value As FwkConst.LocalType)
+        RegUtil.SaveSettingString("LocalType", CInt(value).ToString(), "SystemInfo")
+    End Sub
+
     ''' <summary>Runs text on db with the values as @p0, @p1 ...; gives the first column of the first row.</summary>
-    Public Function SqlP(ByVal db As String, ByVal text As String, ByVal ParamArray values() As Object) As Object
+    Protected Shared Function SqlP(ByVal db As String, ByVal text As String, ByVal ParamArray values() As Object) As Object
         Using con As SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create(db)
             con.Open()
             Dim cmd As New SqlCommand(text, con)
@@ -31,13 +38,14 @@ Public Module LogicTestUtil
     End Function
 
     ''' <summary>The log file the program names at its start (Pap05Main); Assert and the logic's Catch blocks write to it.</summary>
-    Public Sub UseLogFile()
+    Protected Shared Sub UseLogFile()
         Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-logic-tests-{0:yyyyMMdd}.log")
     End Sub
 
-End Module
+End Class
 
 Public Class SessionAndPermissionTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub AStaleSessionIsPurgedAPolledOneHoldsAndLogoutFreesTheUser()
@@ -89,6 +97,7 @@ Public Class SessionAndPermissionTests
 End Class
 
 Public Class LicenceTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub AnExpiredTrialIsRefusedBeforeTheLicenceDates()
@@ -123,6 +132,7 @@ Public Class LicenceTests
 End Class
 
 Public Class MobileCheckOutTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub ACheckedOutClientCannotBeLockedNorItsUserLogInUntilCheckIn()
@@ -152,6 +162,7 @@ Public Class MobileCheckOutTests
 End Class
 
 Public Class KomonsakiUtilTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub ASubsystemContextTakesTheYearThatHoldsItsData()
@@ -168,6 +179,7 @@ Public Class KomonsakiUtilTests
 End Class
 
 Public Class MyNumberTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub NumbersAreDrawnInTurnAndRealignedToTheLedger()
@@ -192,6 +204,7 @@ Public Class MyNumberTests
 End Class
 
 Public Class LoggingTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub ANestedProcessLogCarriesItsCallersNumber()
@@ -226,6 +239,7 @@ Public Class LoggingTests
 End Class
 
 Public Class MasterLookupTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub BanksListUnderTheirCategoryAndTaxOfficesAreFoundByName()
@@ -242,6 +256,7 @@ Public Class MasterLookupTests
 End Class
 
 Public Class MessageBoardTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub ANoticeIsUnreadForOthersUntilReadAndAgainAfterAnEdit()
@@ -270,6 +285,7 @@ Public Class MessageBoardTests
 End Class
 
 Public Class HelpAndGuideTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub HelpNeedsAnIDAndScreensAreFoundInTheClassCatalogue()
@@ -283,6 +299,7 @@ Public Class HelpAndGuideTests
 End Class
 
 Public Class ReportTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub CopyCountsAreKeptPerClientYear()
@@ -303,6 +320,7 @@ Public Class ReportTests
 End Class
 
 Public Class UserAndLinkTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub UserDetailsAreReadAndTheHirobaLoginIsKeptPerUser()
@@ -324,6 +342,7 @@ Public Class UserAndLinkTests
 End Class
 
 Public Class FolderNoticeAndVersionTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub TheExportFolderIsKeptForTheOffice()
@@ -366,6 +385,7 @@ Public Class FolderNoticeAndVersionTests
 End Class
 
 Public Class TreeAndCatalogueTests
+    Inherits LogicTestBase
 
     <Fact>
     Public Sub TreeCheckMarksAreReplacedOnEachSave()
