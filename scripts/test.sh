@@ -4,10 +4,10 @@ set -e
 source "$(dirname "$0")/env.sh"
 cd "$ROOT"
 dotnet build Jalnorex.sln -nologo -v:q -clp:NoSummary
-standins_up
-set +e
-# the tests write HKCU (Mono keeps it under $HOME/.mono/registry): a private HOME, seeded by the tests themselves
+# the tests write HKCU (Mono keeps it under $HOME/.mono/registry): a private HOME, seeded by the stand-ins' start-up and the tests
 home="$(mktemp -d)"
+HOME="$home" standins_up
+set +e
 with_display env HOME="$home" mono "$XUNIT" bin/Jalnorex.Tests.dll -noshadow -parallel none -xml bin/test-results.xml "$@"
 rc=$?
 rm -rf "$home"
