@@ -12,6 +12,10 @@ Public Class Strings
     ''' <summary>MidB2 の結果</summary>
     Public Class MidBResult
         Public Property Value As String
+
+        Public Shared Widening Operator CType(ByVal result As MidBResult) As String
+            Return result.Value
+        End Operator
     End Class
 
     Public Shared Function Left(ByVal str As String, ByVal length As Integer) As String

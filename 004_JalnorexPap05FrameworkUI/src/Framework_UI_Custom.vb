@@ -322,7 +322,7 @@ Public Class JuyoInfoWatcher
     ''' Stays Nothing until StartWatch finds that news may be shown, so a later StartWatch call
     ''' can still start it.
     ''' </summary>
-    Private WithEvents m_bgw As ComponentModel.BackgroundWorker
+    Private WithEvents m_bgw As System.ComponentModel.BackgroundWorker
 
 
     ''' <summary>
@@ -436,7 +436,7 @@ Public Class JuyoInfoWatcher
 
     End Sub
 
-    Private Sub m_bgw_ProgressChanged(ByVal sender As Object, ByVal e As ComponentModel.ProgressChangedEventArgs) Handles m_bgw.ProgressChanged
+    Private Sub m_bgw_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles m_bgw.ProgressChanged
         Try
             Dim result As Information = CType(e.UserState, Information)
             ' Both properties are replaced on every report. A failed fetch therefore clears
@@ -462,7 +462,7 @@ Public Class JuyoInfoWatcher
             ' CheckJuyo checks this again, so a later change in environment also suppresses
             ' display.
             If CanShowNews() = True Then
-                m_bgw = New ComponentModel.BackgroundWorker()
+                m_bgw = New System.ComponentModel.BackgroundWorker()
                 m_bgw.WorkerReportsProgress = True
                 m_bgw.RunWorkerAsync()
             End If

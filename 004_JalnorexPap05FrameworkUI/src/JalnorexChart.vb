@@ -659,6 +659,34 @@ Public Class JalnorexChart
     End Sub
 #End Region
 
+#Region "chtControl_MouseDown"
+    ''' <summary>
+    ''' Keeps the point for the double-click drill-down and the context menu, and the name of the
+    ''' chart label under it for the label menu. The left button on a label starts dragging it;
+    ''' diffPoint is the offset of the pointer from the label's attach point.
+    ''' </summary>
+    Private Sub chtControl_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me.clickGraphX = e.X
+        Me.clickGraphY = e.Y
+        Me.isRightButton = (e.Button = Windows.Forms.MouseButtons.Right)
+        Me.labelName = String.Empty
+        If Me.chtControl.ChartRegionFromCoord(e.X, e.Y) <> ChartRegionEnum.ChartLabel Then Exit Sub
+        For Each myLabel As C1.Win.C1Chart.Label In Me.chtControl.ChartLabels.LabelsCollection
+            If myLabel.Visible AndAlso myLabel.Rectangle.Contains(e.X, e.Y) Then
+                Me.labelName = myLabel.Name
+                If e.Button = Windows.Forms.MouseButtons.Left Then
+                    Dim x As Integer
+                    Dim y As Integer
+                    Me.chtControl.ChartGroups(0).DataCoordToCoord(CSng(myLabel.AttachMethodData.X), CSng(myLabel.AttachMethodData.Y), x, y)
+                    Me.diffPoint = New Point(e.X - x, e.Y - y)
+                    Me.isDragging = True
+                End If
+                Exit For
+            End If
+        Next
+    End Sub
+#End Region
+
 #Region "chtControl_MouseMove"
     Private Sub chtControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles chtControl.MouseMove
 

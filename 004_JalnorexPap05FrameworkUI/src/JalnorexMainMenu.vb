@@ -126,6 +126,47 @@ Partial Public Class JalnorexMainMenu
     End Sub
 #End Region
 
+#Region "drawitem event"
+
+    ''' <summary>
+    ''' Paints an item with the colours of its entry: the focus pair while it is selected, the
+    ''' disabled pairs while it is disabled. A dropdown item shows its icon, if any, in the left
+    ''' margin; the text is drawn with its hot-key prefix underlined.
+    ''' </summary>
+    Private Sub myDrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+        Dim targetData As JalnorexMainMenuData = Me.GetTargetMenuData(CType(sender, MenuItem))
+        Dim isSelected As Boolean = (e.State And DrawItemState.Selected) = DrawItemState.Selected
+        Dim isEnabled As Boolean = targetData.TargetItem.Enabled
+        Dim backColor As Color
+        Dim foreColor As Color
+        If isSelected Then
+            backColor = If(isEnabled, targetData.FocusBackColor, targetData.FocusDisabledBackColor)
+            foreColor = If(isEnabled, targetData.FocusForeColor, targetData.FocusDisabledForeColor)
+        Else
+            backColor = If(isEnabled, targetData.BackColor, targetData.DisabledBackColor)
+            foreColor = If(isEnabled, targetData.ForeColor, targetData.DisabledForeColor)
+        End If
+        Using backBrush As New SolidBrush(backColor)
+            e.Graphics.FillRectangle(backBrush, e.Bounds)
+        End Using
+
+        Dim textLeft As Integer = e.Bounds.Left + 8
+        If Not Me.IsTopLevel(targetData.TargetItem) Then
+            Dim iconSize As Integer = e.Bounds.Height - 4
+            If targetData.Icon IsNot Nothing Then
+                e.Graphics.DrawIcon(targetData.Icon, New Rectangle(e.Bounds.Left + 2, e.Bounds.Top + 2, iconSize, iconSize))
+            End If
+            textLeft = e.Bounds.Left + iconSize + 7
+        End If
+        Using StrFormat As New StringFormat(), foreBrush As New SolidBrush(foreColor)
+            StrFormat.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.Show
+            StrFormat.LineAlignment = StringAlignment.Center
+            e.Graphics.DrawString(targetData.TargetItem.Text, targetData.Font, foreBrush, _
+                                  New RectangleF(textLeft, e.Bounds.Top, e.Bounds.Right - textLeft, e.Bounds.Height), StrFormat)
+        End Using
+    End Sub
+#End Region
+
 End Class
 
 

@@ -1721,7 +1721,7 @@ Partial Public Class JalnorexMultiLineTextBox
     ''' <remarks>
     ''' フォーカス・バックカラーを保持しエラーの色へ変更する。
     ''' </remarks>
-    Public Sub SetError() Implements IJalnorexErrorControl.SetError
+    Public Overloads Sub SetError() Implements IJalnorexErrorControl.SetError
         ' Repeated calls keep the colours and tip saved by the first call.
         If Not Me.IsError Then
             ' While the control is active, the error colours go into the saved fields and

@@ -13,7 +13,7 @@ Public Class JalnorexMultiRowSheetEx2
 
 #Region "項目ヘルプ表示用プロパティ"
     ''' <summary>項目ヘルプ表示バラメータ</summary>
-    Private m_HelpKind As Data.FwkConst.MultiRowSheetHelpKind = Data.FwkConst.MultiRowSheetHelpKind.All
+    Private m_HelpKind As Data.FwkConst.MultiRowSheetHelpKind = Global.Jalnorex.Pap05.Framework.Data.FwkConst.MultiRowSheetHelpKind.All
 
     ''' <summary>項目ヘルプの表示タイプを取得または設定します。</summary>
     <Category("Jalnorex"), Description("項目ヘルプの表示タイプを設定を取得 または設定します。"), _

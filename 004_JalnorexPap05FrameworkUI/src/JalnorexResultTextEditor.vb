@@ -5,7 +5,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
 ''' <summary>
 ''' 上書き機能付き 結果入力コントロール
 ''' </summary>
-<Designer(GetType(ResultTextEditorDesigner))> _
+<Designer(GetType(JalnorexResultTextEditor.ResultTextEditorDesigner))> _
 Public Class JalnorexResultTextEditor
     Inherits JalnorexTextEditor
 

@@ -69,7 +69,7 @@ Public Class JalnorexSheet
     ''' <summary>自コントロールが含まれるフォーム</summary>
     Dim WithEvents MyForm As Form
 
-    Private m_HelpKind As Data.FwkConst.SheetHelpKind = Data.FwkConst.SheetHelpKind.All
+    Private m_HelpKind As Data.FwkConst.SheetHelpKind = Global.Jalnorex.Pap05.Framework.Data.FwkConst.SheetHelpKind.All
 
 #Region "___コントロールプロパティ"
 

@@ -17,6 +17,17 @@ Partial Public Class JalnorexTransparentLabel
     Private _IsVertical As Boolean
 #End Region
 
+    ''' <summary>
+    ''' Runs the designer code and creates the string format that ResetAlign sets up; the text
+    ''' starts at the top left and is grey while disabled.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        _drawFormat = New StringFormat()
+        _textAlign = ContentAlignment.TopLeft
+        _DisabledForColor = SystemColors.GrayText
+    End Sub
+
 #Region "Transparency Img Hack"
 
     '-------------------------------------------------------------------------------
@@ -351,6 +362,13 @@ Partial Public Class JalnorexTransparentLabel
                 _drawFormat.Alignment = StringAlignment.Far
             Case Else
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' The text is drawn inside the client area less the padding.
+    ''' </summary>
+    Private Sub ResetRect()
+        _textRect = New RectangleF(Padding.Left, Padding.Top, ClientSize.Width - Padding.Horizontal, ClientSize.Height - Padding.Vertical)
     End Sub
 
     Private Sub Parent_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs)

@@ -23,6 +23,14 @@ Namespace C1.Win.C1Chart
             Return Owner.PlotRect.Contains(x, y)
         End Function
 
+        ''' <summary>The point of the control where data coordinates lie; False outside the plot area.</summary>
+        Public Function DataCoordToCoord(ByVal dataX As Single, ByVal dataY As Single, ByRef x As Integer, ByRef y As Integer) As Boolean
+            Dim c As PointF = Owner.ToCoord(New PointF(dataX, dataY))
+            x = CInt(Math.Round(c.X))
+            y = CInt(Math.Round(c.Y))
+            Return Owner.PlotRect.Contains(x, y)
+        End Function
+
         ''' <summary>
         ''' The series and point nearest to (x, y) in the chosen direction and its distance in pixels
         ''' (0 inside a bar or pie slice); False when the group has no point.

@@ -259,6 +259,12 @@ Namespace C1.Win.C1Chart
         Public ReadOnly Property Style As New Style
         ''' <summary>Where the label was last drawn.</summary>
         Friend Bounds As RectangleF
+
+        Public ReadOnly Property Rectangle As Rectangle
+            Get
+                Return System.Drawing.Rectangle.Round(Bounds)
+            End Get
+        End Property
     End Class
 
     Public Class LabelsCollection
