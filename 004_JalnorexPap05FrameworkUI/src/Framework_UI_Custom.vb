@@ -63,7 +63,7 @@ Public Class JalnorexComboEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' The hosting form must be a FormBase, or the cast throws. Parent must not be Nothing.
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
@@ -133,7 +133,7 @@ Public Class JalnorexButtonForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -184,7 +184,7 @@ Public Class JalnorexResultTextEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -214,7 +214,7 @@ Public Class JalnorexTextEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -248,7 +248,7 @@ Public Class JalnorexTextEditorForUserControl2
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -299,7 +299,7 @@ Public Class JalnorexCheckEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then

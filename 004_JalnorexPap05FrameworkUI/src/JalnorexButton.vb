@@ -136,7 +136,7 @@ Public Class JalnorexButton
     ''' When SetHelpControl has supplied a control, help is shown for that control instead of this
     ''' button.
     ''' </summary>
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
+    Protected Overridable Sub HelpMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
         HelpController.Instance.SetItemHelpMode(CType(Me.FindForm, FormBase))
         If Me.m_HelpControl Is Nothing Then
             HelpController.Instance.ShowItemHelp(Me)

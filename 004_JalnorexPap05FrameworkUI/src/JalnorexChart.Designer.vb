@@ -34,7 +34,6 @@ Partial Class JalnorexChart
         Me.chtControl.Font = New System.Drawing.Font("ＭＳ 明朝", 9.0!)
         Me.chtControl.Location = New System.Drawing.Point(0, 0)
         Me.chtControl.Name = "chtControl"
-        Me.chtControl.PropBag = resources.GetString("chtControl.PropBag")
         Me.chtControl.Size = New System.Drawing.Size(960, 600)
         Me.chtControl.TabIndex = 0
         '

@@ -87,7 +87,7 @@ Public Class JalnorexCheckEditor
     End Sub
 #End Region
 #Region " Private Sub HelpMenu_Click "
-    Private Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overridable Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
         ' ヘルプコントローラのヘルプモードをLOADする
         HelpController.Instance.SetItemHelpMode(CType(Me.FindForm(), FormBase))
         ' When a help control is set, help is shown for that control instead of this one.

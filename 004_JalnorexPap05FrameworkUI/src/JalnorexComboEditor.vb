@@ -385,7 +385,7 @@ Public Class JalnorexComboEditor
     End Sub
 
     ''項目ヘルプ(HELPメニュー)
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overridable Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
         ' Switches the owning form into item-help mode before showing help for this control or the
         ' control set as its help target.
         HelpController.Instance.SetItemHelpMode(CType(Me.FindForm(), FormBase))

@@ -1211,17 +1211,17 @@ Public Class JalnorexDateTimeEditor2
 #Region "ヘルプ"
 
     Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
+        If Not HelpController.Instance.IsItemHelp Then
+            Return
+        End If
+        Me.ResetCursor()
+    End Sub
+    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
         If HelpController.Instance.IsItemHelp Then
             Return
         End If
         Me.Cursor = Cursors.Arrow
         Me.Cursor = Cursors.Help
-    End Sub
-    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
-        If Not HelpController.Instance.IsItemHelp Then
-            Return
-        End If
-        Me.ResetCursor()
     End Sub
 
 
@@ -1236,7 +1236,7 @@ Public Class JalnorexDateTimeEditor2
         End If
     End Sub
 
-    Private Sub RaiseKeyExit(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbEra.KeyExit, cmbDay.KeyExit
+    Private Sub RaiseKeyExit(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbEra.KeyExit, cmbYear.KeyExit, cmbMonth.KeyExit, cmbDay.KeyExit
         Dim LstCmb As JalnorexComboEditor
         Dim CmbArray() As JalnorexComboEditor
         Dim FstCmb As JalnorexComboEditor = Nothing

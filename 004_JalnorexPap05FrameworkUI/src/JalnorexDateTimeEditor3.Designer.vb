@@ -202,7 +202,7 @@ Partial Public Class JalnorexDateTimeEditor3
         '
         'btnEra
         '
-        Appearance4.Image = CType(resources.GetObject("Appearance4.Image"), Object)
+        Appearance4.Image = New System.Drawing.Bitmap(4, 4)
         Appearance4.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance4.ImageVAlign = Infragistics.Win.VAlign.Middle
         Appearance4.TextHAlignAsString = "Center"
@@ -228,7 +228,7 @@ Partial Public Class JalnorexDateTimeEditor3
         '
         'btnYear
         '
-        Appearance7.Image = CType(resources.GetObject("Appearance7.Image"), Object)
+        Appearance7.Image = New System.Drawing.Bitmap(4, 4)
         Appearance7.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance7.ImageVAlign = Infragistics.Win.VAlign.Middle
         Appearance7.TextHAlignAsString = "Center"
@@ -254,7 +254,7 @@ Partial Public Class JalnorexDateTimeEditor3
         '
         'btnMonth
         '
-        Appearance10.Image = CType(resources.GetObject("Appearance10.Image"), Object)
+        Appearance10.Image = New System.Drawing.Bitmap(4, 4)
         Appearance10.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance10.ImageVAlign = Infragistics.Win.VAlign.Middle
         Appearance10.TextHAlignAsString = "Center"
@@ -280,7 +280,7 @@ Partial Public Class JalnorexDateTimeEditor3
         '
         'btnDay
         '
-        Appearance13.Image = CType(resources.GetObject("Appearance13.Image"), Object)
+        Appearance13.Image = New System.Drawing.Bitmap(4, 4)
         Appearance13.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance13.ImageVAlign = Infragistics.Win.VAlign.Middle
         Appearance13.TextHAlignAsString = "Center"

@@ -971,7 +971,7 @@ Public Class JalnorexDateTimeEditor3
         If Not FlgAllVisible Then Exit Sub
         With m_ObjDateUtil.ToJapaneseEra(DefaultValue)
             ' Only hidden parts take the default; visible parts keep what was entered.
-            If cmbEra.Visible = False Then cmbEra.Text = .Era
+            If cmbEra.Visible = False Then cmbEra.Text = .Abbreviation
             If cmbYear.Visible = False Then cmbYear.Text = CStr(.Year)
             If cmbMonth.Visible = False Then cmbMonth.Text = CStr(.Month)
             If cmbDay.Visible = False Then cmbDay.Text = CStr(.Day)
@@ -1335,20 +1335,20 @@ Public Class JalnorexDateTimeEditor3
 
     ''' <summary>すべての項目のヘルプカーソルを解除する</summary>
     Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
+        ' Outside item-help mode the cursor is left as it is. In item-help mode it returns to the
+        ' inherited default.
+        If HelpController.Instance.IsItemHelp = False Then Exit Sub
+        Me.ResetCursor()
+    End Sub
+
+    ''' <summary>すべての項目のヘルプカーソルの設定をする</summary>
+    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
         ' In item-help mode the cursor is not changed here.
         If HelpController.Instance.IsItemHelp Then
             Exit Sub
         End If
         Me.Cursor = Cursors.Arrow
         Me.Cursor = Cursors.Help
-    End Sub
-
-    ''' <summary>すべての項目のヘルプカーソルの設定をする</summary>
-    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
-        ' Outside item-help mode the cursor is left as it is. In item-help mode it returns to the
-        ' inherited default.
-        If HelpController.Instance.IsItemHelp = False Then Exit Sub
-        Me.ResetCursor()
     End Sub
 
     ''' <summary>項目ヘルプを表示する</summary>
@@ -1389,10 +1389,7 @@ Public Class JalnorexDateTimeEditor3
 
 #End Region
 
-    ''' <summary>
-    ''' Only the era and day boxes are wired to this handler.
-    ''' </summary>
-    Private Sub RaiseKeyExit(sender As Object, e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbEra.KeyExit, cmbDay.KeyExit
+    Private Sub RaiseKeyExit(sender As Object, e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbEra.KeyExit, cmbYear.KeyExit, cmbMonth.KeyExit, cmbDay.KeyExit
         Dim LastControl As JalnorexComboEditor = Nothing
         Dim LastBeforControl As JalnorexComboEditor = Nothing
         ' LastControl ends as the first visible box. LastBeforControl ends as the box just before

@@ -88,7 +88,7 @@ Partial Class JalnorexDateTimeEditor4
         '
         'btnEra
         '
-        Appearance1.Image = CType(resources.GetObject("Appearance1.Image"), Object)
+        Appearance1.Image = New System.Drawing.Bitmap(4, 4)
         Appearance1.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance1.ImageVAlign = Infragistics.Win.VAlign.Middle
         Appearance1.TextHAlignAsString = "Center"

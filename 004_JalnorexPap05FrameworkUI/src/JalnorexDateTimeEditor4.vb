@@ -1127,7 +1127,7 @@ Public Class JalnorexDateTimeEditor4
 
         If AllVisibleFlg Then
             Dim tmpJapaneseEra As JapaneseEra = Me.m_ObjDateUtil.ToJapaneseEra(Me.DefaultValue)
-            If Not Me.cmbEra.Visible Then Me.cmbEra.Text = tmpJapaneseEra.Era
+            If Not Me.cmbEra.Visible Then Me.cmbEra.Text = tmpJapaneseEra.Abbreviation
             If Not Me.cmbYear.Visible Then Me.cmbYear.Text = tmpJapaneseEra.Year.ToString()
             If Not Me.cmbMonth.Visible Then Me.cmbMonth.Text = tmpJapaneseEra.Month.ToString()
             If Not Me.cmbDay.Visible Then Me.cmbDay.Text = tmpJapaneseEra.Day.ToString()
@@ -1225,11 +1225,7 @@ Public Class JalnorexDateTimeEditor4
         Return True
     End Function
 
-    ''' <summary>
-    ''' This handles only cmbDay.Leave, so clamping on focus loss happens when leaving the day
-    ''' field, not the others.
-    ''' </summary>
-    Private Sub cmb_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbDay.Leave
+    Private Sub cmb_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbEra.Leave, cmbYear.Leave, cmbMonth.Leave, cmbDay.Leave
         Me.AdjustDate()
     End Sub
 
@@ -1474,14 +1470,14 @@ Public Class JalnorexDateTimeEditor4
 #Region "項目ヘルプ"
 
     Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
-        If HelpController.Instance.IsItemHelp Then Exit Sub
-        Me.Cursor = Cursors.Arrow
-        Me.Cursor = Cursors.Help
+        If HelpController.Instance.IsItemHelp = False Then Exit Sub
+        ResetCursor()
     End Sub
 
     Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
-        If HelpController.Instance.IsItemHelp = False Then Exit Sub
-        ResetCursor()
+        If HelpController.Instance.IsItemHelp Then Exit Sub
+        Me.Cursor = Cursors.Arrow
+        Me.Cursor = Cursors.Help
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -1517,11 +1513,10 @@ Public Class JalnorexDateTimeEditor4
 
     Public Event KeyExit(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.KeyExitEventArgs)
     ''' <summary>
-    ''' This handles only cmbDay.KeyExit, so sender is always cmbDay. KeyExit is re-raised only when
-    ''' the key leaves the group: backward from the first visible field, or forward from the last
-    ''' field of the first run of visible fields.
+    ''' KeyExit is re-raised only when the key leaves the group: backward from the first visible
+    ''' field, or forward from the last field of the first run of visible fields.
     ''' </summary>
-    Private Sub RaiseKeyExit(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbDay.KeyExit
+    Private Sub RaiseKeyExit(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.KeyExitEventArgs) Handles cmbEra.KeyExit, cmbYear.KeyExit, cmbMonth.KeyExit, cmbDay.KeyExit
 
         Dim FirstVisibleCmb As JalnorexComboEditor = Nothing
         Dim LastVisibleCmb As JalnorexComboEditor = Nothing

@@ -59,7 +59,7 @@ Partial Class JalnorexDssMenu
         '
         Me.JalnorexLabel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Appearance2.ImageBackground = CType(resources.GetObject("Appearance2.ImageBackground"), System.Drawing.Image)
+        Appearance2.ImageBackground = New System.Drawing.Bitmap(278, 26)
         Appearance2.TextHAlignAsString = "Center"
         Appearance2.TextVAlignAsString = "Middle"
         Me.JalnorexLabel1.Appearance = Appearance2

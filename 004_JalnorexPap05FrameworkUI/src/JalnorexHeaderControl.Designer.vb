@@ -55,7 +55,7 @@ Partial Class JalnorexHeaderControl
         'btnHelp
         '
         Me.btnHelp.AcceptsFocus = False
-        Appearance1.Image = CType(resources.GetObject("Appearance1.Image"), Object)
+        Appearance1.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnHelp.Appearance = Appearance1
         Me.btnHelp.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnHelp.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -70,7 +70,7 @@ Partial Class JalnorexHeaderControl
         '
         Me.btnSearch.AcceptsFocus = False
         Me.btnSearch.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Appearance2.Image = CType(resources.GetObject("Appearance2.Image"), Object)
+        Appearance2.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnSearch.Appearance = Appearance2
         Me.btnSearch.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnSearch.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -100,7 +100,7 @@ Partial Class JalnorexHeaderControl
         'btnTodokede
         '
         Me.btnTodokede.AcceptsFocus = False
-        Appearance4.Image = CType(resources.GetObject("Appearance4.Image"), Object)
+        Appearance4.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnTodokede.Appearance = Appearance4
         Me.btnTodokede.BackColorInternal = System.Drawing.SystemColors.Control
         Me.btnTodokede.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))

@@ -206,20 +206,20 @@ Public Class JalnorexHeaderControl
     Public Property KomonKubun() As Integer
         Get
             ' Any other text, including the empty text shown for an unknown Kubun, reads as 0.
-            If Me.lblKomonKubun.Text = "個人" Then
+            If Me.lblKomonKubun.Text = "法人" Then
                 Return 0
-            ElseIf Me.lblKomonKubun.Text = "法人" Then
+            ElseIf Me.lblKomonKubun.Text = "個人" Then
                 Return 1
             Else
                 Return CType(0, Byte)
             End If
         End Get
         Set(ByVal Value As Integer)
-            ' Any nonzero value writes 法人.
+            ' Any nonzero value writes 個人.
             If Value = 0 Then
-                Me.lblKomonKubun.Text = "個人"
-            Else
                 Me.lblKomonKubun.Text = "法人"
+            Else
+                Me.lblKomonKubun.Text = "個人"
             End If
         End Set
     End Property

@@ -331,20 +331,20 @@ Public Class JalnorexHojinNumberEditor : Inherits UserControl : Implements IJaln
     End Function
 
     Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
+        If HelpController.Instance.IsItemHelp = False Then
+            Return
+        End If
+
+        Me.ResetCursor()
+    End Sub
+
+    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
         If HelpController.Instance.IsItemHelp = True Then
             Return
         End If
 
         Me.Cursor = System.Windows.Forms.Cursors.Arrow
         Me.Cursor = System.Windows.Forms.Cursors.Help
-    End Sub
-
-    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
-        If HelpController.Instance.IsItemHelp = False Then
-            Return
-        End If
-
-        Me.ResetCursor()
     End Sub
 
     ''' <summary>

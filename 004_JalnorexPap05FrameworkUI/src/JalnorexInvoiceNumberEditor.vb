@@ -205,22 +205,22 @@ Public Class JalnorexInvoiceNumberEditor
     End Sub
 
     ''' <summary>
-    ''' カーソルをヘルプカーソルに戻す
-    ''' </summary>
-    ''' <remarks></remarks>
-    Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
-        If HelpController.Instance.IsItemHelp = True Then Exit Sub
-        Me.Cursor = Cursors.Arrow
-        Me.Cursor = Cursors.Help
-    End Sub
-
-    ''' <summary>
     ''' カーソルを通常カーソルに戻す
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
+    Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
         If HelpController.Instance.IsItemHelp = False Then Exit Sub
         Me.ResetCursor()
+    End Sub
+
+    ''' <summary>
+    ''' カーソルをヘルプカーソルにする
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
+        If HelpController.Instance.IsItemHelp = True Then Exit Sub
+        Me.Cursor = Cursors.Arrow
+        Me.Cursor = Cursors.Help
     End Sub
 
     ''' <summary>

@@ -27,6 +27,8 @@ Public Class JalnorexMergeController
             ' e.g. MaxCols 3 gives 5 new columns, DispCol to DispCol+5.
             If m_MaxCols > 0 Then
                 m_DispSheet.InsertColumn(m_DispCol + 1, (m_MaxCols * 2) - 1, False)
+                ' the controller's cell table follows the new column count
+                m_DispSheet.Controller.InitCell()
             End If
 
             width = m_DispSheet.Columns(m_DispCol).Width

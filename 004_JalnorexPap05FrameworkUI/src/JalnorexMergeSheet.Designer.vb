@@ -21,10 +21,6 @@ Partial Class JalnorexMergeSheet
         CType(Me, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'Data
-        '
-        Me.Data = CType(resources.GetObject("$this.Data"), GrapeCity.Win.ElTabelle.SheetData)
-        '
         'JalnorexMergeSheet
         '
         Me.Size = New System.Drawing.Size(472, 232)

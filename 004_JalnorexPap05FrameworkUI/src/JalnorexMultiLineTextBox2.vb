@@ -79,9 +79,9 @@ Public Class JalnorexMultiLineTextBox2
         holdLocation = Me.Location
 
         Dim topleft As Point = Me.Location
-        Dim topright As New Point(Me.Location.X + Me.Width, Me.Location.Y)
-        Dim bottomleft As New Point(Me.Location.X, Me.Location.Y + Me.Height)
-        Dim bottomright As New Point(Me.Location.X + Me.Width, Me.Location.Y + Me.Height)
+        Dim topright As New Point(Me.Location.X + holdSize.Width, Me.Location.Y)
+        Dim bottomleft As New Point(Me.Location.X, Me.Location.Y + holdSize.Height)
+        Dim bottomright As New Point(Me.Location.X + holdSize.Width, Me.Location.Y + holdSize.Height)
 
         'Select ExpansionBasePoint 
         Select Case Me.ExpansionBasePointSetting

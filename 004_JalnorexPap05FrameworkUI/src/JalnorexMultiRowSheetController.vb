@@ -984,7 +984,7 @@ Public Class JalnorexMultiRowSheetController
                     ' 13文字(00000,0000の様な数値)を想定している
                     Dim Max As Integer
                     ' The mask width is a sum over the pieces of the pattern split at each
-                    ' closing brace. Each piece adds the NInt value of its text before the
+                    ' closing brace. Each piece adds the NInt value of its text after the
                     ' first comma. Pieces whose comma is missing or in first position add
                     ' nothing.
                     Max = 0
@@ -994,7 +994,7 @@ Public Class JalnorexMultiRowSheetController
                     For Each MaxLen In slist
                         c = MaxLen.IndexOf(","c)
                         If c > 0 Then
-                            Max = Max + CType(Library.NullReplace.NInt(MaxLen.Remove(c, MaxLen.Length - c)), Integer)
+                            Max = Max + CType(Library.NullReplace.NInt(MaxLen.Remove(0, c + 1)), Integer)
                         End If
                     Next
 
@@ -1747,7 +1747,7 @@ Public Class JalnorexMultiRowSheetController
                                             0, _
                                             0)
             Else
-                MyMPosition = New MPosition(m_MyCellTemplate.MaxRows - 1, _
+                MyMPosition = New MPosition(m_MySheet.MaxMRows - 1, _
                                             m_MyCellTemplate.MaxColumns - 1, _
                                             m_MyCellTemplate.MaxRows - 1)
             End If

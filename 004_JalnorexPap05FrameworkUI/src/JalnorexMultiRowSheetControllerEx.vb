@@ -461,7 +461,7 @@ Public Sub Dispose()
                     If Not MCellMgr Is Nothing Then
                         If Not MCellMgr.MyContext Is Nothing Then
                             Dim MyMenu As System.Windows.Forms.MenuItem
-                            For Each MyMenu In MCellMgr.MyContext.MenuItems
+                            For Each MyMenu In New ArrayList(MCellMgr.MyContext.MenuItems)
                                 If Not MyMenu Is Nothing Then
                                     MyMenu.Dispose()
                                     MyMenu = Nothing

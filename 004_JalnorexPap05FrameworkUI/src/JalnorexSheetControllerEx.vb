@@ -3043,7 +3043,7 @@ Public Class JalnorexSheetControllerEx
                     Dim data As CellManager = m_ManageTable(i, y)
                     If data Is Nothing Then Continue For
                     If data.MyContext IsNot Nothing Then
-                        For Each mItem As MenuItem In data.MyContext.MenuItems
+                        For Each mItem As MenuItem In New ArrayList(data.MyContext.MenuItems)
                             If mItem IsNot Nothing Then
                                 mItem.Dispose()
                                 mItem = Nothing

@@ -275,9 +275,8 @@ Imports Jalnorex.Pap05.Framework.Library
 
     ''' <summary>カーソルをヘルプカーソルから元に戻します</summary>
     Public Sub ClearHelpCursor() Implements IJalnorexHelpControl.ClearHelpCursor
-        If HelpController.Instance.IsItemHelp Then Exit Sub
-        Me.Cursor = Cursors.Arrow
-        Me.Cursor = Cursors.Help
+        If HelpController.Instance.IsItemHelp = False Then Exit Sub
+        Me.ResetCursor()
     End Sub
 
     ''' <summary>ヘルプコントロールを取得する</summary>
@@ -292,8 +291,9 @@ Imports Jalnorex.Pap05.Framework.Library
 
     ''' <summary>ヘルプカーソルに設定する</summary>
     Public Sub SetHelpCursor() Implements IJalnorexHelpControl.SetHelpCursor
-        If HelpController.Instance.IsItemHelp = False Then Exit Sub
-        Me.ResetCursor()
+        If HelpController.Instance.IsItemHelp Then Exit Sub
+        Me.Cursor = Cursors.Arrow
+        Me.Cursor = Cursors.Help
     End Sub
 
     ''' <summary>ヘルプコントロール</summary>

@@ -984,7 +984,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         ''' <remarks>
         '''     該当コントロールの項目ヘルプに遷移する
         ''' </remarks>
-        Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
+        Protected Overridable Sub HelpMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
 
             '項目ヘルプ対応(START)2011/01/14〔評価連絡票No:120〕
             HelpController.Instance.SetItemHelpMode(CType(Me.FindForm, FormBase))

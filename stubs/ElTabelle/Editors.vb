@@ -308,6 +308,8 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Public Property MaxLength As Integer
         ''' <summary>MaxLength counts Shift_JIS bytes (the Jalnorex controllers cut the text).</summary>
         Public Property LengthAsByte As Boolean
+        ''' <summary>Width of the drop-down list; 0 is the cell's width.</summary>
+        Public Property DropDownWidth As Integer
 
         Public Overrides Function Clone() As Object
             Dim c As ComboBoxEditor = DirectCast(MyBase.Clone(), ComboBoxEditor)
@@ -324,6 +326,7 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Friend Overrides Sub PrepareHost(ByVal box As Control)
             Dim cb As ComboBox = DirectCast(box, ComboBox)
             cb.DropDownStyle = ComboBoxStyle.DropDown
+            cb.DropDownWidth = Math.Max(DropDownWidth, 1)
             cb.Items.Clear()
             For Each s As String In Items
                 cb.Items.Add(s)
@@ -336,6 +339,9 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Inherits GridEditor
         Public Property Items As New List(Of ComboItem)
         Public Property Editable As Boolean
+        ''' <summary>Width of the drop-down list; 0 is the cell's width.</summary>
+        Public Property DropDownWidth As Integer
+        Public Property ItemHeight As Integer
 
         Public Overrides Function Clone() As Object
             Dim c As SuperiorComboEditor = DirectCast(MyBase.Clone(), SuperiorComboEditor)
@@ -352,6 +358,8 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Friend Overrides Sub PrepareHost(ByVal box As Control)
             Dim cb As ComboBox = DirectCast(box, ComboBox)
             cb.DropDownStyle = If(Editable, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)
+            cb.DropDownWidth = Math.Max(DropDownWidth, 1)
+            If ItemHeight > 0 Then cb.ItemHeight = ItemHeight
             cb.Items.Clear()
             For Each it As ComboItem In Items
                 cb.Items.Add(it)

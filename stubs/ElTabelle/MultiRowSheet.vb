@@ -202,6 +202,7 @@ Namespace GrapeCity.Win.ElTabelle
                 Dim tc As TCell = m_Template.Cells(c, tr)
                 Dim cell As New MCell(Me, Cols(c), rw, tc.Key)
                 If tc.Font IsNot Nothing Then cell.Font = tc.Font
+                If tc.Editor IsNot Nothing Then cell.Editor = DirectCast(tc.Editor.Clone(), Editors.GridEditor)
                 rw.Cells.Add(cell)
             Next
             Return rw
@@ -456,6 +457,16 @@ Namespace GrapeCity.Win.ElTabelle
         Public Property Key As String = ""
         Public Property DataField As String = ""
         Public Property Font As Font
+        ''' <summary>The editor each record's cell starts with (kept by Clone, not written to a file).</summary>
+        <NonSerialized()> Private m_Editor As Editors.GridEditor
+        Public Property Editor As Editors.GridEditor
+            Get
+                Return m_Editor
+            End Get
+            Set(ByVal value As Editors.GridEditor)
+                m_Editor = value
+            End Set
+        End Property
     End Class
 
     ''' <summary>The cells of a template: sizes, keys, DataFields and merges.</summary>
@@ -548,7 +559,13 @@ Namespace GrapeCity.Win.ElTabelle
             Using ms As New MemoryStream
                 TemplateFileProcessor.Save(ms, Me)
                 ms.Position = 0
-                Return TemplateFileProcessor.Load(ms)
+                Dim copy As Template = TemplateFileProcessor.Load(ms)
+                For r As Integer = 0 To Cells.MaxRows - 1
+                    For c As Integer = 0 To Cells.MaxColumns - 1
+                        If Cells(c, r).Editor IsNot Nothing Then copy.Cells(c, r).Editor = DirectCast(Cells(c, r).Editor.Clone(), Editors.GridEditor)
+                    Next
+                Next
+                Return copy
             End Using
         End Function
     End Class

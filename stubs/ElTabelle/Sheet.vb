@@ -367,6 +367,18 @@ Namespace GrapeCity.Win.ElTabelle
         Public Property ProcessTabKey As Boolean
         Public Property AllowTabsResize As Boolean
 
+        ''' <summary>KeepHighlighted of the sheets in the book.</summary>
+        Public Property KeepHighlighted As Boolean
+            Get
+                Return Controls.OfType(Of GridBase).Any(Function(s) s.KeepHighlighted)
+            End Get
+            Set(ByVal value As Boolean)
+                For Each s As GridBase In Controls.OfType(Of GridBase)
+                    s.KeepHighlighted = value
+                Next
+            End Set
+        End Property
+
         Protected Overrides Sub OnControlAdded(ByVal e As ControlEventArgs)
             MyBase.OnControlAdded(e)
             Dim sh As GridBase = TryCast(e.Control, GridBase)

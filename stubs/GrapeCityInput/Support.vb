@@ -9,6 +9,14 @@ Namespace GrapeCity.Win.Input
         Public Property Caption As String = ""
         Public Property Text As String = ""
         Public Property Icon As IconType = IconType.None
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>As the designers write it: caption and text, each with its font and colour, then the icon (the look is the ToolTip's).</summary>
+        Public Sub New(ByVal caption As String, ByVal captionFont As Font, ByVal captionUnderline As Boolean, ByVal captionColor As Color, ByVal text As String, ByVal textFont As Font, ByVal textUnderline As Boolean, ByVal textColor As Color, ByVal backColor As Color, ByVal icon As IconType, ByVal duration As Integer, ByVal balloon As Boolean)
+            Me.Caption = caption : Me.Text = text : Me.Icon = icon
+        End Sub
     End Class
 
     ''' <summary>Keys mapped to actions; the input controls run them before their own key handling.</summary>
@@ -67,6 +75,14 @@ Namespace GrapeCity.Win.Input
     Public Class Spin
         Public Property Enabled As Boolean = True
         Public Property Visible As Visibility = Visibility.Auto
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>As the designers write it; of the look only Visible is kept.</summary>
+        Public Sub New(ByVal increment As Integer, ByVal speed As Integer, ByVal allowSpin As Boolean, ByVal wrap As Boolean, ByVal position As ButtonPosition, ByVal onKeys As Boolean, ByVal visible As Visibility, ByVal style As FlatStyle)
+            Me.Visible = visible
+        End Sub
     End Class
 
     Public Class Margins
