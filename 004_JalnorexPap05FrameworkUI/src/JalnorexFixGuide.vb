@@ -8,7 +8,7 @@ Imports System.ComponentModel
 ''' The designer hides the base font, colour and similar properties; the guide's look is set through
 ''' FixGuideFont, ContentBackColor and ContentBorderColor instead.
 ''' </summary>
-<System.ComponentModel.Designer(GetType(myDesigner))> _
+<System.ComponentModel.Designer(GetType(JalnorexFixGuide.myDesigner))> _
 Public Class JalnorexFixGuide
     Inherits System.Windows.Forms.UserControl
 
