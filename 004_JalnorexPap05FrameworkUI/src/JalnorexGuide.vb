@@ -15,6 +15,20 @@ Partial Public Class JalnorexGuide
 
     End Sub
 
+    ''' <summary>
+    ''' The properties start at the values their DefaultValue attributes name, since the designer
+    ''' writes no line for a property left at its default.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        m_GuidePosition = GuidePos.AutoPosition
+        m_AddGuide = True
+        m_IsViewConnect = True
+        m_GridCodeWidth = 50
+        m_GridNameWidth = 135
+    End Sub
+
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If (disposing) Then
             If components IsNot Nothing Then

@@ -27,6 +27,12 @@ Partial Public Class JalnorexGuide2
         InitializeComponent()
 
         'InitializeComponent() 呼び出しの後で初期化処理を追加してください。
+        ' The values the DefaultValue attributes name; the designer writes no line for them.
+        m_AddGuide = True
+        m_IsViewConnect = True
+        m_isChangeSelectGuide = True
+        m_isHeaderSort = True
+        m_isPrefixSearch = True
     End Sub
 
     'コンポーネントは IContainer を使用して、破棄する必要のあるコンポーネントを追跡します。
@@ -682,6 +688,60 @@ Partial Public Class JalnorexGuide2
             Throw New Pap05InvalidOperationException("入力ガイドが表示できませんでした。", ex2)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' ガイドフォーム（GuideFormType、既定は JalnorexGuideForm2）を作成し、ターゲットの横に表示します
+    ''' </summary>
+    ''' <param name="InitTargetText">ガイドの初期選択に使うターゲットの文字列</param>
+    ''' <param name="GuideData">表示するデータ。Nothing のときは GuideViewName のビューから取得します</param>
+    ''' <remarks>ガイドが表示中、またはターゲットが無いときは何もしません。</remarks>
+    Private Sub DisplayGuide(ByVal InitTargetText As String, ByVal GuideData As DataSet)
+        If Me.ParentForm Is Nothing Then
+            Throw New Pap05InvalidOperationException("ParentFormプロパティが設定されていません")
+        End If
+        If Not Me.m_GuideForm Is Nothing Then
+            Return
+        End If
+
+        Dim NarrowText As String = ""
+        If Me.m_IsNarrow Then
+            If Not Me.m_NarrowControl Is Nothing Then
+                NarrowText = Me.m_NarrowControl.Text
+            ElseIf Not Me.m_NarrowWorkSheet Is Nothing Then
+                NarrowText = Me.m_NarrowWorkSheet(Me.m_NarrowWorkSheetPosition.Column, Me.m_NarrowWorkSheetPosition.Row).Text
+            ElseIf Not Me.m_NarrowMRowSheet Is Nothing Then
+                NarrowText = Me.m_NarrowMRowSheet(Me.m_NarrowMRowSheetPosition).Text
+            End If
+        End If
+
+        ' TargetRect is in screen coordinates, as GetGuideRectangle of the guide form expects.
+        If Me.IsExcuteTargetEvent(Me.m_TargetControl) Then
+            Me.m_TargetRect = Me.m_TargetControl.Parent.RectangleToScreen(New Rectangle(Me.m_TargetControl.Location, Me.m_TargetControl.Size))
+        ElseIf Me.IsExcuteTargetEvent(Me.m_TargetWorkSheet) Then
+            Me.m_TargetRect = Me.m_TargetWorkSheet.RectangleToScreen(Me.m_TargetWorkSheet.PositionToRectangle(Me.m_TargetWorkSheet.ActivePosition))
+        ElseIf Me.IsExcuteTargetEvent(Me.m_TargetMRowSheet) Then
+            Me.m_TargetRect = Me.m_TargetMRowSheet.RectangleToScreen(Me.m_TargetMRowSheet.PositionToRectangle(Me.m_TargetMRowSheet.ActivePosition))
+        Else
+            Return
+        End If
+
+        Me.m_CloseRaised = False
+        Dim FormType As Type = Me.m_GuideFormType
+        If FormType Is Nothing Then
+            FormType = GetType(JalnorexGuideForm2)
+        End If
+        Dim GuideForm As JalnorexGuideForm2 = CType(Activator.CreateInstance(FormType), JalnorexGuideForm2)
+        ' With no size set, the guide keeps the size of its design.
+        If Me.m_GuideSize.IsEmpty Then
+            Me.m_GuideSize = GuideForm.Size
+        End If
+        GuideForm.SetGuideData(GuideData, Me, InitTargetText, NarrowText, True)
+        ' Set after SetGuideData, so the moves made while it sets up do not overwrite the saved
+        ' layout that LoadGuideInfo reads.
+        Me.m_GuideForm = GuideForm
+        Me.LoadGuideInfo()
+        GuideForm.Show()
     End Sub
 
     ''' <summary>

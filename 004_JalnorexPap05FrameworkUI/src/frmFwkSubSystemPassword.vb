@@ -63,7 +63,7 @@ Public Class frmFwkSubSystemPassword
         Catch ex As Exception
             '例外が発生した時の処理
             Logger.Instance.WriteLine(LogLevel.ERROR_LEVEL, ex.ToString)
-            ShowErrorMessage("起動中にシステムエラーが発生しました。" + vbCrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
+            UIUtil.ShowErrorMessage("起動中にシステムエラーが発生しました。" + vbCrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
             CloseMe()
         End Try
     End Sub
@@ -107,14 +107,14 @@ Public Class frmFwkSubSystemPassword
                 Me.Close()
             Else
                 'パスワードが異なる
-                ShowMessage(UserContext, "Fwk_Err_PwdInput001", "", "", "", "", "", "")
+                UIUtil.ShowMessage(UserContext, "Fwk_Err_PwdInput001", "", "", "", "", "", "")
                 txtPassword.SetError()
                 txtPassword.Focus()
             End If
         Catch ex As Exception
             '例外が発生した時の処理
             Logger.Instance.WriteLine(LogLevel.ERROR_LEVEL, ex.ToString)
-            ShowErrorMessage("OKボタンの処理中にシステムエラーが発生しました。" + vbCrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
+            UIUtil.ShowErrorMessage("OKボタンの処理中にシステムエラーが発生しました。" + vbCrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
             Me.Close()
         End Try
     End Sub
@@ -233,7 +233,7 @@ Public Class frmFwkSubSystemPassword
             End If
         Catch ex As Exception
             Logger.Instance.WriteLine(LogLevel.ERROR_LEVEL, ex.ToString)
-            ShowErrorMessage(ex.Message.ToString, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
+            UIUtil.ShowErrorMessage(ex.Message.ToString, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
         End Try
     End Sub
 

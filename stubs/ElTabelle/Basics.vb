@@ -205,6 +205,7 @@ Namespace GrapeCity.Win.ElTabelle
         ValueChangedProgrammatically
         EndEdit
         CellLostFocus
+        ActiveCellChanged
     End Enum
 
     ''' <summary>IME sentence mode of a cell, stored only (no IME here).</summary>
@@ -398,8 +399,19 @@ Namespace GrapeCity.Win.ElTabelle
         Inherits EventArgs
         Public Sub New(ByVal index As Integer)
             Me.Index = index
+            SpanSize = New Span(index, index)
         End Sub
         Public ReadOnly Property Index As Integer
+        ''' <summary>The resized columns (here the one dragged).</summary>
+        Public ReadOnly Property SpanSize As Span
+    End Class
+
+    Public Class Span
+        Public Sub New(ByVal start As Integer, ByVal [end] As Integer)
+            Me.Start = start : Me.End = [end]
+        End Sub
+        Public ReadOnly Property Start As Integer
+        Public ReadOnly Property [End] As Integer
     End Class
 #End Region
 

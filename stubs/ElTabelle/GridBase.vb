@@ -305,6 +305,7 @@ Namespace GrapeCity.Win.ElTabelle
             End If
             Changed()
             If r >= 0 Then
+                If Not m_Suspend Then DoCellNotify(CellNotifyEvents.ActiveCellChanged, c, r)
                 DoEnteredCell()
                 If EditType = EditType.AlwaysEdit AndAlso ContainsFocus Then BeginEdit(Nothing)
             End If

@@ -366,6 +366,20 @@ Namespace GrapeCity.Win.ElTabelle
         Public Property ScrollBars As ScrollBars = ScrollBars.Both
         Public Property ProcessTabKey As Boolean
         Public Property AllowTabsResize As Boolean
+        Private m_KeepHighlighted As Boolean
+
+        ''' <summary>Keeps the selection shown on the book's sheets while they are not focused.</summary>
+        Public Property KeepHighlighted As Boolean
+            Get
+                Return m_KeepHighlighted
+            End Get
+            Set(ByVal value As Boolean)
+                m_KeepHighlighted = value
+                For Each c As Control In Controls
+                    If TypeOf c Is GridBase Then DirectCast(c, GridBase).KeepHighlighted = value
+                Next
+            End Set
+        End Property
 
         Protected Overrides Sub OnControlAdded(ByVal e As ControlEventArgs)
             MyBase.OnControlAdded(e)

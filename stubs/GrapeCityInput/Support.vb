@@ -9,6 +9,14 @@ Namespace GrapeCity.Win.Input
         Public Property Caption As String = ""
         Public Property Text As String = ""
         Public Property Icon As IconType = IconType.None
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>The designer's form: caption and text with their fonts and colours, the icon and the show time; the stand-in keeps the texts and the icon.</summary>
+        Public Sub New(ByVal caption As String, ByVal captionFont As Font, ByVal captionRtl As Boolean, ByVal captionColor As Color, ByVal text As String, ByVal textFont As Font, ByVal textRtl As Boolean, ByVal textColor As Color, ByVal backColor As Color, ByVal icon As IconType, ByVal duration As Integer, ByVal balloon As Boolean)
+            Me.Caption = caption : Me.Text = text : Me.Icon = icon
+        End Sub
     End Class
 
     ''' <summary>Keys mapped to actions; the input controls run them before their own key handling.</summary>
@@ -67,6 +75,14 @@ Namespace GrapeCity.Win.Input
     Public Class Spin
         Public Property Enabled As Boolean = True
         Public Property Visible As Visibility = Visibility.Auto
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>The designer's form; the stand-in keeps Enabled (the third value) and Visible.</summary>
+        Public Sub New(ByVal increment As Integer, ByVal wheelIncrement As Integer, ByVal enabled As Boolean, ByVal wrap As Boolean, ByVal position As ButtonPosition, ByVal flat As Boolean, ByVal visible As Visibility, ByVal flatStyle As FlatStyle)
+            Me.Enabled = enabled : Me.Visible = visible
+        End Sub
     End Class
 
     Public Class Margins

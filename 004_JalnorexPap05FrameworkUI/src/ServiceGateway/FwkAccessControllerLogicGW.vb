@@ -67,6 +67,9 @@ Namespace ServiceGateway
         Public Function GetRemoteKbn(ByVal usercontext As UserContextData) As String
             Return logic.GetRemoteKbn(usercontext)
         End Function
+        Public Function GetSubSystemPassword(ByVal UserContext As UserContextData, ByVal KomonsakiID As String, ByVal SubSystemID As String) As DataSet
+            Return logic.GetSubSystemPassword(UserContext, KomonsakiID, SubSystemID)
+        End Function
         Public Function GetZaiOptionLicenseInfo(ByVal UserContext As UserContextData, ByVal OptionName As String) As ZaiOptionData
             Return logic.GetZaiOptionLicenseInfo(UserContext, OptionName)
         End Function

@@ -55,6 +55,9 @@ Namespace ServiceGateway
         Public Function GetKomonsakiDssZeirishiName(ByVal userContext As UserContextData) As String
             Return FwkKomonsakiUtilLogic.GetKomonsakiDssZeirishiName(userContext)
         End Function
+        Public Function GetKomonsakiValue(ByVal UserContext As UserContextData) As DataSet
+            Return logic.GetKomonsakiValue(UserContext)
+        End Function
         Public Function GetKomonsakiInfoAllByNaibuID(ByVal userContext As UserContextData) As DataSet
             Return logic.GetKomonsakiInfoAllByNaibuID(userContext)
         End Function
