@@ -52,7 +52,7 @@ Partial Class JalnorexBankSearchForm
         '
         'dgdGuide
         '
-        Me.dgdGuide.Data = CType(resources.GetObject("dgdGuide.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.dgdGuide.Data = New GrapeCity.Win.ElTabelle.SheetData()
         '
         'lblBankCategory
         '

@@ -173,14 +173,14 @@ Partial Class JalnorexFileDialog
 		'
 		'imageList2
 		'
-		Me.imageList2.ImageStream = CType(resources.GetObject("imageList2.ImageStream"), System.Windows.Forms.ImageListStreamer)
+		Me.imageList2.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16)})
 		Me.imageList2.TransparentColor = System.Drawing.Color.Transparent
 		Me.imageList2.Images.SetKeyName(0, "")
 		Me.imageList2.Images.SetKeyName(1, "")
 		'
 		'imageList1
 		'
-		Me.imageList1.ImageStream = CType(resources.GetObject("imageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+		Me.imageList1.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16)})
 		Me.imageList1.TransparentColor = System.Drawing.Color.Transparent
 		Me.imageList1.Images.SetKeyName(0, "")
 		Me.imageList1.Images.SetKeyName(1, "")
@@ -265,7 +265,7 @@ Partial Class JalnorexFileDialog
 		'btnParent
 		'
 		Me.btnParent.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-		Me.btnParent.Image = CType(resources.GetObject("btnParent.Image"), System.Drawing.Image)
+		Me.btnParent.Image = New System.Drawing.Bitmap(16, 16)
 		Me.btnParent.Location = New System.Drawing.Point(355, 30)
 		Me.btnParent.Name = "btnParent"
 		Me.btnParent.Size = New System.Drawing.Size(26, 20)
@@ -275,7 +275,7 @@ Partial Class JalnorexFileDialog
 		'btnNew
 		'
 		Me.btnNew.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-		Me.btnNew.Image = CType(resources.GetObject("btnNew.Image"), System.Drawing.Image)
+		Me.btnNew.Image = New System.Drawing.Bitmap(16, 16)
 		Me.btnNew.Location = New System.Drawing.Point(385, 30)
 		Me.btnNew.Name = "btnNew"
 		Me.btnNew.Size = New System.Drawing.Size(26, 20)

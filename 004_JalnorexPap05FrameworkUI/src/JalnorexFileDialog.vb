@@ -332,6 +332,7 @@ Public Class JalnorexFileDialog
 
 		itemPoint = lstFile.PointToClient(Control.MousePosition)
 		item = lstFile.GetItemAt(itemPoint.X, itemPoint.Y)
+		If item Is Nothing Then Return
 		' Every item's Tag is {"Directory" or "File", full path}. Drive entries are tagged
 		' "Directory", so double-clicking one enters it.
 		clickFileEntry = CType(item.Tag, String())
@@ -348,6 +349,7 @@ Public Class JalnorexFileDialog
 
 		itemPoint = lstFile.PointToClient(Control.MousePosition)
 		item = lstFile.GetItemAt(itemPoint.X, itemPoint.Y)
+		If item Is Nothing Then Return
 		clickFileEntry = CType(item.Tag, String())
 
 		Select Case clickFileEntry(0)

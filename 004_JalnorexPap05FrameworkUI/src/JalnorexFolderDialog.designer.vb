@@ -80,7 +80,7 @@ Partial Class JalnorexFolderDialog
         'btnNew
         '
         Me.btnNew.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.btnNew.Image = CType(resources.GetObject("btnNew.Image"), System.Drawing.Image)
+        Me.btnNew.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnNew.Location = New System.Drawing.Point(352, 30)
         Me.btnNew.Name = "btnNew"
         Me.btnNew.Size = New System.Drawing.Size(26, 20)
@@ -166,7 +166,7 @@ Partial Class JalnorexFolderDialog
         '
         'imageList1
         '
-        Me.imageList1.ImageStream = CType(resources.GetObject("imageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.imageList1.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16)})
         Me.imageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.imageList1.Images.SetKeyName(0, "Folder")
         Me.imageList1.Images.SetKeyName(1, "DataFile")

@@ -68,7 +68,7 @@ Partial Class JalnorexGuideForm
         Me.dgdGuide.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.dgdGuide.Data = CType(resources.GetObject("dgdGuide.Data"), GrapeCity.Win.ElTabelle.TemplateData)
+        Me.dgdGuide.Data = New GrapeCity.Win.ElTabelle.TemplateData()
         Me.dgdGuide.EditType = GrapeCity.Win.ElTabelle.EditType.Normal
         Me.dgdGuide.ExitOnArrows = True
         Me.dgdGuide.HighlightColor = System.Drawing.Color.Beige

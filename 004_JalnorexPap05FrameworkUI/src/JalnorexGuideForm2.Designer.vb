@@ -84,7 +84,7 @@ Partial Class JalnorexGuideForm2
         'dgdGuide
         '
         Me.dgdGuide.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.dgdGuide.Data = CType(resources.GetObject("dgdGuide.Data"), Grapecity.Win.ElTabelle.SheetData)
+        Me.dgdGuide.Data = New Grapecity.Win.ElTabelle.SheetData()
         Me.dgdGuide.Location = New System.Drawing.Point(2, 2)
         Me.dgdGuide.Name = "dgdGuide"
         Me.dgdGuide.Size = New System.Drawing.Size(243, 234)

@@ -66,7 +66,7 @@ Partial Class JalnorexQuickHelp
         '
         'btnQuickHelp3
         '
-        Appearance2.Image = CType(resources.GetObject("Appearance2.Image"), Object)
+        Appearance2.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnQuickHelp3.Appearance = Appearance2
         Me.btnQuickHelp3.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnQuickHelp3.ExecuteEnterClick = False
@@ -78,7 +78,7 @@ Partial Class JalnorexQuickHelp
         '
         'btnQuickHelp4
         '
-        Appearance3.Image = CType(resources.GetObject("Appearance3.Image"), Object)
+        Appearance3.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnQuickHelp4.Appearance = Appearance3
         Me.btnQuickHelp4.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnQuickHelp4.ExecuteEnterClick = False
@@ -90,7 +90,7 @@ Partial Class JalnorexQuickHelp
         '
         'btnQuickHelp2
         '
-        Appearance4.Image = CType(resources.GetObject("Appearance4.Image"), Object)
+        Appearance4.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnQuickHelp2.Appearance = Appearance4
         Me.btnQuickHelp2.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnQuickHelp2.ExecuteEnterClick = False
@@ -102,7 +102,7 @@ Partial Class JalnorexQuickHelp
         '
         'btnQuickHelp1
         '
-        Appearance5.Image = CType(resources.GetObject("Appearance5.Image"), Object)
+        Appearance5.Image = New System.Drawing.Bitmap(16, 16)
         Me.btnQuickHelp1.Appearance = Appearance5
         Me.btnQuickHelp1.BackColorInternal = System.Drawing.SystemColors.ControlLight
         Me.btnQuickHelp1.ExecuteEnterClick = False

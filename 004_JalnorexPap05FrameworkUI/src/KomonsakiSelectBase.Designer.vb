@@ -64,7 +64,7 @@ Partial Class KomonsakiSelectBase
         '
         Me.shtKomonsakiList.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.shtKomonsakiList.AutoScroll = True
-        Me.shtKomonsakiList.Data = CType(resources.GetObject("shtKomonsakiList.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.shtKomonsakiList.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"コード", "顧問先名"}, New Integer() {80, 400})
         Me.shtKomonsakiList.FocusBackColor = System.Drawing.Color.Transparent
         Me.shtKomonsakiList.HoldBackColor = System.Drawing.Color.Empty
         Me.shtKomonsakiList.HoldForeColor = System.Drawing.Color.Empty

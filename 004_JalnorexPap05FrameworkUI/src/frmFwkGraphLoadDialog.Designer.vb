@@ -78,7 +78,7 @@ Partial Class frmFwkGraphLoadDialog
         '
         Me.shtMain.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.shtMain.CustomToolTipInfo = CustomToolTipInfo1
-        Me.shtMain.Data = CType(resources.GetObject("shtMain.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.shtMain.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"名称", "バージョン", "保存日", "ステータス"}, New Integer() {200, 70, 110, 70})
         Me.shtMain.EnterMoveDirection = Jalnorex.Pap05.Framework.UI.JalnorexSheetEx.Direction.Vertical
         Me.shtMain.FocusBackColor = System.Drawing.Color.White
         Me.shtMain.HoldBackColor = System.Drawing.Color.Empty

@@ -221,13 +221,11 @@ Public Class frmFwkGraphLoadDialog
         Dim c() As DataRow = myData.Tables(n_SaveDataInfo).Select("SaveName='" & Jalnorex.Pap05.Framework.Library.Strings.EscapeQ(DeleteName, False) & "'")
         If c.Length = 0 Then
             UIUtil.ShowInfomationMessage("ファイルが選択されていません、ファイルを選択してください。", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, False)
-            IsClose = False
             Return
         End If
 
 
         If UIUtil.ShowConfirmMessage("「" & DeleteName & "」を削除してよろしいですか？", MessageBoxButtons.YesNo, MessageBoxIcon.Question, False) = Windows.Forms.DialogResult.No Then
-            IsClose = False
             Return
         End If
 

@@ -64,7 +64,7 @@ Partial Class frmFwkGraphSaveDialog
         '
         Me.shtMain.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.shtMain.CustomToolTipInfo = sheettooltipdatacollection1
-        Me.shtMain.Data = CType(resources.GetObject("shtMain.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.shtMain.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"名称", "バージョン", "保存日"}, New Integer() {220, 90, 130})
         Me.shtMain.EnterMoveDirection = Jalnorex.Pap05.Framework.UI.JalnorexSheetEx.Direction.Vertical
         Me.shtMain.FocusBackColor = System.Drawing.Color.White
         Me.shtMain.HoldBackColor = System.Drawing.Color.Empty

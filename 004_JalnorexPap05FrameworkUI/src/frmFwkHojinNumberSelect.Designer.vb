@@ -202,7 +202,7 @@ Partial Class frmFwkHojinNumberSelect
                         Or System.Windows.Forms.AnchorStyles.Left) _
                         Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.shtHojinNumberList.CustomToolTipInfo = SheetToolTipDataCollection1
-        Me.shtHojinNumberList.Data = CType(resources.GetObject("shtHojinNumberList.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.shtHojinNumberList.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"法人番号", "商号又は名称", "所在地", "国外所在地"}, New Integer() {110, 200, 170, 120})
         Me.shtHojinNumberList.EnterMoveDirection = Jalnorex.Pap05.Framework.UI.JalnorexSheetEx.Direction.Vertical
         Me.shtHojinNumberList.HoldBackColor = System.Drawing.Color.Empty
         Me.shtHojinNumberList.HoldForeColor = System.Drawing.Color.Empty

@@ -50,7 +50,7 @@ Partial Class frmFwkInvitation
         'picInfo
         '
         Me.picInfo.BorderShadowColor = System.Drawing.Color.Empty
-        Me.picInfo.Image = CType(resources.GetObject("picInfo.Image"), System.Drawing.Image)
+        Me.picInfo.Image = New System.Drawing.Bitmap(32, 32)
         Me.picInfo.Location = New System.Drawing.Point(14, 15)
         Me.picInfo.Name = "picInfo"
         Me.picInfo.Size = New System.Drawing.Size(32, 32)

@@ -74,7 +74,7 @@ Partial Class frmFwkInvitationList
         'picInfoIcon
         '
         Me.picInfoIcon.BorderShadowColor = System.Drawing.Color.Empty
-        Me.picInfoIcon.Image = resources.GetObject("picInfoIcon.Image")
+        Me.picInfoIcon.Image = New System.Drawing.Bitmap(32, 32)
         Me.picInfoIcon.Location = New System.Drawing.Point(14, 13)
         Me.picInfoIcon.Name = "picInfoIcon"
         Me.picInfoIcon.Size = New System.Drawing.Size(32, 32)
@@ -93,7 +93,7 @@ Partial Class frmFwkInvitationList
         '
         Me.shtStandByPerson.ActiveBorder = New GrapeCity.Win.ElTabelle.BorderLine(System.Drawing.Color.SteelBlue, GrapeCity.Win.ElTabelle.BorderLineStyle.Thin)
         Me.shtStandByPerson.CustomToolTipInfo = SheetToolTipDataCollection1
-        Me.shtStandByPerson.Data = CType(resources.GetObject("shtStandByPerson.Data"), GrapeCity.Win.ElTabelle.TemplateData)
+        Me.shtStandByPerson.Data = StandByPersonTemplate()
         Me.shtStandByPerson.EditType = GrapeCity.Win.ElTabelle.EditType.[ReadOnly]
         Me.shtStandByPerson.ExitOnArrows = True
         Me.shtStandByPerson.GrayAreaColor = System.Drawing.Color.White

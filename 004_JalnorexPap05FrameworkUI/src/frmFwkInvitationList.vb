@@ -7,6 +7,23 @@ Imports System.IO
 <Global.Jalnorex.Pap05.Framework.Library.Attribute.ClassVersionAttribute("3.40.8")> Partial Public Class frmFwkInvitationList
     Inherits Jalnorex.Pap05.Framework.UI.FormBase
 
+    ''' <summary>
+    ''' 待機者一覧のテンプレート（InvitationTable の列に対応。xmlFile は非表示でキー "xmlFile"）
+    ''' </summary>
+    Private Shared Function StandByPersonTemplate() As GrapeCity.Win.ElTabelle.TemplateData
+        Dim fields As String() = {"userID", "userName", "windowsAccount", "xmlFile"}
+        Dim captions As String() = {"ユーザーID", "ユーザー名", "Windowsアカウント", ""}
+        Dim widths As Integer() = {100, 150, 140, 0}
+        Dim t As New GrapeCity.Win.ElTabelle.Template(fields.Length, 1, 1, 1)
+        For c As Integer = 0 To fields.Length - 1
+            t.ColumnHeaders(c, 0).Caption = captions(c)
+            t.Cells(c, 0).DataField = fields(c)
+            t.Cells(c, 0).Key = fields(c)
+            t.Cells.SetColumnWidth(c, widths(c))
+        Next
+        Return New GrapeCity.Win.ElTabelle.TemplateData With {.Template = t}
+    End Function
+
 	Private Sub frmFwkInvitationList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim dataTable As New DataTable("InvitationTable")
         dataTable.Columns.Add("userID", GetType(String))

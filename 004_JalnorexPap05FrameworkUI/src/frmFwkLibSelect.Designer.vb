@@ -65,7 +65,7 @@ Partial Class frmFwkLibSelect
         '
         'btnHardDisk
         '
-        Appearance3.ImageBackground = CType(resources.GetObject("Appearance3.ImageBackground"), System.Drawing.Image)
+        Appearance3.ImageBackground = New System.Drawing.Bitmap(16, 16)
         Appearance3.TextVAlignAsString = "Bottom"
         Me.btnHardDisk.Appearance = Appearance3
         Me.btnHardDisk.BackColorInternal = System.Drawing.SystemColors.ControlLight
@@ -82,7 +82,7 @@ Partial Class frmFwkLibSelect
         '
         'btnKomonsakiBox
         '
-        Appearance1.ImageBackground = CType(resources.GetObject("Appearance1.ImageBackground"), System.Drawing.Image)
+        Appearance1.ImageBackground = New System.Drawing.Bitmap(16, 16)
         Appearance1.TextVAlignAsString = "Bottom"
         Me.btnKomonsakiBox.Appearance = Appearance1
         Me.btnKomonsakiBox.BackColorInternal = System.Drawing.SystemColors.ControlLight

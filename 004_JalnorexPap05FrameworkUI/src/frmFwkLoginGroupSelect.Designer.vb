@@ -157,7 +157,7 @@ Partial Class frmFwkLoginGroupSelect
         'shtLoginGroup
         '
         Me.shtLoginGroup.CustomToolTipInfo = SheetToolTipDataCollection2
-        Me.shtLoginGroup.Data = CType(resources.GetObject("shtLoginGroup.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.shtLoginGroup.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"グループID", "グループ名", "フリガナ"}, New Integer() {110, 260, 190})
         Me.shtLoginGroup.FocusBackColor = System.Drawing.SystemColors.Window
         Me.shtLoginGroup.HoldBackColor = System.Drawing.Color.Empty
         Me.shtLoginGroup.HoldForeColor = System.Drawing.Color.Empty

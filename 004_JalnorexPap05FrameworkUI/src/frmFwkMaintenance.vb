@@ -58,6 +58,7 @@ Public Class frmFwkMaintenance
         Monitor = 2
         ImportExport = 3
         IkoToolStartup = 4
+        ScanSnapCloudCooperation = 5
     End Enum
 
 #End Region
@@ -97,7 +98,8 @@ Public Class frmFwkMaintenance
             ' Monitor never shows this button, so only the other callers return OK.
             If Caller = CallerType.Startup OrElse
                Caller = CallerType.ImportExport OrElse
-               Caller = CallerType.IkoToolStartup Then
+               Caller = CallerType.IkoToolStartup OrElse
+               Caller = CallerType.ScanSnapCloudCooperation Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
         Catch ex As Exception
@@ -217,7 +219,7 @@ Public Class frmFwkMaintenance
                     Me.IsForceClose = False
 
                     Select Case Me.Caller
-                        Case CallerType.Startup
+                        Case CallerType.Startup, CallerType.ScanSnapCloudCooperation
                             Me.btnContinue.Visible = True
                             Me.btnContinue.Text = "ログイン画面へ"
                             Me.btnClose.Location = New Point(414, Me.btnClose.Location.Y)
@@ -271,7 +273,8 @@ Public Class frmFwkMaintenance
                     Me.btnClose.Location = New Point(288, Me.btnClose.Location.Y)
 
                     If Caller = CallerType.Startup Or
-                       Caller = CallerType.IkoToolStartup Then
+                       Caller = CallerType.IkoToolStartup Or
+                       Caller = CallerType.ScanSnapCloudCooperation Then
                         Me.lblCountDown.Visible = False
                         Me.lblMessage.Text = String.Format(ExcuteMessage, .StartDate, .EndDate)
 

@@ -186,7 +186,8 @@ Partial Class frmFwkMessageInfo
         '
         'ImageList1
         '
-        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageList1.ImageSize = New System.Drawing.Size(32, 32)
+        Me.ImageList1.Images.AddRange(New System.Drawing.Image() {System.Drawing.SystemIcons.Error.ToBitmap, System.Drawing.SystemIcons.Exclamation.ToBitmap, System.Drawing.SystemIcons.Question.ToBitmap, System.Drawing.SystemIcons.Asterisk.ToBitmap})
         Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageList1.Images.SetKeyName(0, "")
         Me.ImageList1.Images.SetKeyName(1, "")

@@ -114,7 +114,7 @@ Partial Class frmFwkZipcodeSearch
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.dgdZipcode.CustomToolTipInfo = SheetToolTipDataCollection1
-        Me.dgdZipcode.Data = CType(resources.GetObject("dgdZipcode.Data"), GrapeCity.Win.ElTabelle.SheetData)
+        Me.dgdZipcode.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"郵便番号", "住所", "フリガナ"}, New Integer() {70, 200, 130})
         Me.dgdZipcode.EnterMoveDirection = Jalnorex.Pap05.Framework.UI.JalnorexSheetEx.Direction.Vertical
         Me.dgdZipcode.HoldBackColor = System.Drawing.Color.Empty
         Me.dgdZipcode.HoldForeColor = System.Drawing.Color.Empty

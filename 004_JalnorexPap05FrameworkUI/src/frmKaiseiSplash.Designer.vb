@@ -59,7 +59,7 @@ Partial Class frmKaiseiSplash
         '
         Me.picShowPDF.BorderShadowColor = System.Drawing.Color.Empty
         Me.picShowPDF.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.picShowPDF.Image = resources.GetObject("picShowPDF.Image")
+        Me.picShowPDF.Image = New System.Drawing.Bitmap(30, 30)
         Me.picShowPDF.Location = New System.Drawing.Point(393, 348)
         Me.picShowPDF.Name = "picShowPDF"
         Me.picShowPDF.Size = New System.Drawing.Size(30, 30)

@@ -341,6 +341,11 @@ Namespace GrapeCity.Win.ElTabelle
             m_Captions = New String() {} : m_Widths = New Integer() {}
         End Sub
 
+        ''' <summary>A layout written out in a designer: the column captions and widths, no rows.</summary>
+        Public Sub New(ByVal captions As String(), ByVal widths As Integer())
+            m_Captions = captions : m_Widths = widths
+        End Sub
+
         Friend Sub New(ByVal sheet As Sheet)
             m_Rows = sheet.MaxRows
             ReDim m_Captions(sheet.MaxColumns - 1), m_Widths(sheet.MaxColumns - 1)
