@@ -13,8 +13,8 @@ Namespace GrapeCity.Win.Input
         Public Sub New()
         End Sub
 
-        ''' <summary>As the designers write it: caption and text, each with its font and colour, then the icon (the look is the ToolTip's).</summary>
-        Public Sub New(ByVal caption As String, ByVal captionFont As Font, ByVal captionUnderline As Boolean, ByVal captionColor As Color, ByVal text As String, ByVal textFont As Font, ByVal textUnderline As Boolean, ByVal textColor As Color, ByVal backColor As Color, ByVal icon As IconType, ByVal duration As Integer, ByVal balloon As Boolean)
+        ''' <summary>The designer's form: caption and text with their fonts and colours, the icon and the show time; the stand-in keeps the texts and the icon.</summary>
+        Public Sub New(ByVal caption As String, ByVal captionFont As Font, ByVal captionRtl As Boolean, ByVal captionColor As Color, ByVal text As String, ByVal textFont As Font, ByVal textRtl As Boolean, ByVal textColor As Color, ByVal backColor As Color, ByVal icon As IconType, ByVal duration As Integer, ByVal balloon As Boolean)
             Me.Caption = caption : Me.Text = text : Me.Icon = icon
         End Sub
     End Class
@@ -79,9 +79,9 @@ Namespace GrapeCity.Win.Input
         Public Sub New()
         End Sub
 
-        ''' <summary>As the designers write it; of the look only Visible is kept.</summary>
-        Public Sub New(ByVal increment As Integer, ByVal speed As Integer, ByVal allowSpin As Boolean, ByVal wrap As Boolean, ByVal position As ButtonPosition, ByVal onKeys As Boolean, ByVal visible As Visibility, ByVal style As FlatStyle)
-            Me.Visible = visible
+        ''' <summary>The designer's form; the stand-in keeps Enabled (the third value) and Visible.</summary>
+        Public Sub New(ByVal increment As Integer, ByVal wheelIncrement As Integer, ByVal enabled As Boolean, ByVal wrap As Boolean, ByVal position As ButtonPosition, ByVal flat As Boolean, ByVal visible As Visibility, ByVal flatStyle As FlatStyle)
+            Me.Enabled = enabled : Me.Visible = visible
         End Sub
     End Class
 
