@@ -574,6 +574,11 @@ Partial Public Class HirobaWebFtpClient
 
         RaiseEvent OnFtpCompleteEventHandler(Me, New FtpEventArgs())
     End Sub
+    'コンポーネントの進捗・完了通知を受け取る
+    Private Sub BindBEvents()
+        AddHandler m_BFup.Progress, AddressOf OnBProgress
+        AddHandler m_BFup.Complete, AddressOf OnBComplete
+    End Sub
     '完了通知（通知と同時にメッセージボックスが開く）
     Private Sub OnBComplete(ByVal s As String)
         ' Exceptions from subscribers are caught and ignored here.
