@@ -1158,6 +1158,15 @@ Public Class FormController
        Public Function GetLastActivateForm() As FormBase
            Return FormController.LastActivateForm
        End Function
+
+       ''' <summary>
+       ''' 最後にアクティブだったフォームを、閉じられていなければアクティブにします。
+       ''' </summary>
+       Public Sub ActivateLastForm()
+           If FormController.LastActivateForm IsNot Nothing AndAlso Not FormController.LastActivateForm.IsDisposed Then
+               FormController.LastActivateForm.Activate()
+           End If
+       End Sub
 #End Region
 
 #Region "フォームノードクラス"

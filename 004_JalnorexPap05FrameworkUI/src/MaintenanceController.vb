@@ -112,5 +112,32 @@ Partial Public Class MaintenanceController
 
 	Private Delegate Sub MaintenanceInfoUpdateDelegate(ByVal maintenanceInfo As EpapCloud.EpapWebapi.Model.MaintenanceModel)
 
+	' Polls the cloud every MonitoringTime seconds until Dispose. A notice or running maintenance
+	' shows the message window, or refreshes the one already shown.
+	Private Sub Monitoring()
+		Do
+			For i As Integer = 1 To MonitoringTime
+				If BreakThread Then Exit Sub
+				Thread.Sleep(1000)
+			Next
+			Try
+				maintenanceInfo = m_CloudUtil.GetMaintenanceInfo()
+				If maintenanceInfo.ReturnCode = "00" AndAlso _
+				   (maintenanceInfo.Status = MaintenanceModel.MaintenanceStatus.Start OrElse _
+				    maintenanceInfo.Status = MaintenanceModel.MaintenanceStatus.Starting) Then
+					If IsNothing(messageThread) OrElse Not messageThread.IsAlive Then
+						messageThread = New Thread(AddressOf ShowMessage)
+						messageThread.SetApartmentState(ApartmentState.STA)
+						messageThread.Start()
+					ElseIf Not IsNothing(frmMessage) AndAlso frmMessage.IsHandleCreated Then
+						frmMessage.Invoke(New MaintenanceInfoUpdateDelegate(AddressOf frmMessage.MaintenanceInfoUpdate), maintenanceInfo)
+					End If
+				End If
+			Catch ex As Exception
+				Logger.Instance.WriteLine(LogLevel.Error, "クラウドのメンテナンス情報の確認時に例外が発生しました。" & ControlChars.CrLf & ex.ToString())
+			End Try
+		Loop
+	End Sub
+
 
 End Class

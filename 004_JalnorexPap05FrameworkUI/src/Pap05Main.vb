@@ -824,9 +824,9 @@ Public Class Pap05Main
 
             If AccessController.Instance.isCloud() AndAlso uc.User.GroupKbn = "1" Then
                 'e-papAの場合
-                FormController.Instance.Open("frmCmmCloudKigyoTopMenu", Nothing, Nothing)
+                FormController.Instance.Open("frmCmmCloudKigyoTopMenu", Nothing, CType(Nothing, DataHolder))
             Else
-                FormController.Instance.Open("frmCmmTopMenu", Nothing, Nothing)
+                FormController.Instance.Open("frmCmmTopMenu", Nothing, CType(Nothing, DataHolder))
             End If
             LoadFlg = True
 
