@@ -64,9 +64,6 @@ Namespace ServiceGateway
         Public Function GetKomonsakiJimushoName(ByVal userContext As UserContextData) As String
             Return FwkKomonsakiUtilLogic.GetKomonsakiJimushoName(userContext)
         End Function
-        Public Function GetKomonsakiValue(ByVal UserContext As UserContextData) As DataSet
-            Return logic.GetKomonsakiValue(UserContext)
-        End Function
         Public Function GetKomonsakiZeirishiName(ByVal userContext As UserContextData) As String
             Return FwkKomonsakiUtilLogic.GetKomonsakiZeirishiName(userContext)
         End Function
