@@ -437,6 +437,7 @@ CREATE TABLE M_CmmKomonsakiInfo (
   ParentNaibuID int NULL,
   ParentKbn bit NOT NULL DEFAULT 0,
   FukusuJigyoKbn bit NOT NULL DEFAULT 0,
+  GroupID int NULL,
   FromJigyoNendo datetime NULL,
   ToJigyoNendo datetime NULL,
   FromBasicJigyoNendo datetime NULL,
@@ -696,8 +697,8 @@ INSERT INTO M_FwkClassInfo (ClassName, SubSystemVersion, AssemblyFile, IsSystem,
   ('frmCmmKomonsakiSelect', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmCmmSubsystemPasswordSetti', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmCmmTodokedeRenkei', 0, 'Common.UI.dll', 1, 'UI'),
-  ('frmCmmKomonsakiInfo', 0, 'Common.UI.dll', 1, 'UI'),
-  ('frmCmmKomonsakiInfoKojin', 0, 'Common.UI.dll', 1, 'UI'),
+  ('frmCmmKomonsakiInfo', 0, 'Common2.UI.dll', 1, 'UI'),
+  ('frmCmmKomonsakiInfoKojin', 0, 'Common2.UI.dll', 1, 'UI'),
   ('frmCmmInfo', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmFwkMsgOutput', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkMessageBoard', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
@@ -710,7 +711,8 @@ INSERT INTO M_FwkClassInfo (ClassName, SubSystemVersion, AssemblyFile, IsSystem,
   ('frmFwkSubSystemPassword', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkUserNotPermission', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkNetworkMsg', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
-  ('frmFwkMaintenance', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI');
+  ('frmFwkMaintenance', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
+  ('frmFwkGraphBase', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI');
 
 -- Messages shown by ID; %1% and the like are replaced by the caller's parameters.
 INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageLevel) VALUES

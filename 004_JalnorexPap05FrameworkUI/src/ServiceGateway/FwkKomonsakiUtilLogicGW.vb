@@ -61,6 +61,9 @@ Namespace ServiceGateway
         Public Function GetKomonsakiInfoAllByNaibuID(ByVal userContext As UserContextData) As DataSet
             Return logic.GetKomonsakiInfoAllByNaibuID(userContext)
         End Function
+        Public Function GetKomonsakiList(ByVal UserContext As UserContextData) As DataSet
+            Return logic.GetKomonsakiList(UserContext)
+        End Function
         Public Function GetKomonsakiJimushoName(ByVal userContext As UserContextData) As String
             Return FwkKomonsakiUtilLogic.GetKomonsakiJimushoName(userContext)
         End Function
