@@ -63,7 +63,7 @@ Public Class JalnorexComboEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' The hosting form must be a FormBase, or the cast throws. Parent must not be Nothing.
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
@@ -133,7 +133,7 @@ Public Class JalnorexButtonForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -184,7 +184,7 @@ Public Class JalnorexResultTextEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -214,7 +214,7 @@ Public Class JalnorexTextEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -248,7 +248,7 @@ Public Class JalnorexTextEditorForUserControl2
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -299,7 +299,7 @@ Public Class JalnorexCheckEditorForUserControl
         End If
     End Sub
 
-    Protected Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpMenu.Click
+    Protected Overrides Sub HelpMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         HelpController.Instance.SetItemHelpMode(CType(Me.Parent.FindForm(), FormBase))
 
         If Me.GetHelpControl Is Nothing Then
@@ -322,7 +322,7 @@ Public Class JuyoInfoWatcher
     ''' Stays Nothing until StartWatch finds that news may be shown, so a later StartWatch call
     ''' can still start it.
     ''' </summary>
-    Private WithEvents m_bgw As ComponentModel.BackgroundWorker
+    Private WithEvents m_bgw As System.ComponentModel.BackgroundWorker
 
 
     ''' <summary>
@@ -436,7 +436,7 @@ Public Class JuyoInfoWatcher
 
     End Sub
 
-    Private Sub m_bgw_ProgressChanged(ByVal sender As Object, ByVal e As ComponentModel.ProgressChangedEventArgs) Handles m_bgw.ProgressChanged
+    Private Sub m_bgw_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles m_bgw.ProgressChanged
         Try
             Dim result As Information = CType(e.UserState, Information)
             ' Both properties are replaced on every report. A failed fetch therefore clears
@@ -462,7 +462,7 @@ Public Class JuyoInfoWatcher
             ' CheckJuyo checks this again, so a later change in environment also suppresses
             ' display.
             If CanShowNews() = True Then
-                m_bgw = New ComponentModel.BackgroundWorker()
+                m_bgw = New System.ComponentModel.BackgroundWorker()
                 m_bgw.WorkerReportsProgress = True
                 m_bgw.RunWorkerAsync()
             End If
