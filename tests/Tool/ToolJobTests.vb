@@ -156,6 +156,25 @@ Public Class ToolJobTests
     End Sub
 
     <Fact>
+    Public Sub CloudLoginTellsOnceThatTheServerCannotBeReached()
+        Dim key = Registry.CurrentUser.CreateSubKey("Software\JalnorexSoftware\ePAPCloud\SystemInfo")
+        Dim api = key.GetValue("CommonApiUrl")
+        key.SetValue("CommonApiUrl", "http://127.0.0.1:9/api/")
+        ScanSnapCommonUtil.strcCloudInfo.isCloud = True
+        Try
+            Dim messages = Drive(Sub() Call New frmePAPCloudLogin().ShowDialog(),
+                Enter(Of frmePAPCloudLogin)(Function(f) f.txtPassWord, "cloud-pass1", Function(f) f.btnLogin),
+                Enter(Of frmePAPCloudLogin)(Function(f) f.txtPassWord, Nothing, Function(f) f.btnCancel))
+            Assert.Equal({"e-PAPクラウドのサーバが現在利用できません。申し訳ありませんが、しばらく待ってから再度、e-PAPクラウドを起動してください。"}, messages)
+        Finally
+            key.SetValue("CommonApiUrl", api)
+            RegUtil.ForceCloud = False
+            CloudUtil.ForceCloud = False
+            ScanSnapCommonUtil.strcCloudInfo.isCloud = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FoldersAreMadePerClientAndEmployeeForTheClientsChosen()
         Dim chooserRow As String = Nothing, trees As New List(Of String())
         If Directory.Exists(OcrRoot) Then Directory.Delete(OcrRoot, True)
