@@ -59,8 +59,8 @@ Public Class ToolJobTests
                         If target IsNot Nothing Then
                             done += 1
                             touched.Add(target)
+                            running.Add(target)
                             target.BeginInvoke(Sub()
-                                                   running.Add(target)
                                                    s.Act(target)
                                                    running.Remove(target)
                                                End Sub)
