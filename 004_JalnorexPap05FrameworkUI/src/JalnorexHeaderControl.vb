@@ -932,6 +932,8 @@ Public Class JalnorexHeaderControl
 
     '和暦文字列に変換
     Private Function GetDateString(ByVal DateData As DateTime) As String
+        ' 顧問先を選んでいない (年度のない) 画面では空にします。
+        If DateData = Nothing Then Return ""
         Dim dateUtil As New DateUtil()
         Return dateUtil.ToJapaneseEra(DateData).Text
     End Function

@@ -84,6 +84,7 @@ Partial Class frmLogin
         '
         'btnLogin
         '
+        Me.btnLogin.ExecuteEnterClick = False
         Me.btnLogin.Location = New System.Drawing.Point(126, 108)
         Me.btnLogin.Name = "btnLogin"
         Me.btnLogin.Size = New System.Drawing.Size(88, 26)
@@ -92,6 +93,7 @@ Partial Class frmLogin
         '
         'btnCancel
         '
+        Me.btnCancel.ExecuteEnterClick = False
         Me.btnCancel.Location = New System.Drawing.Point(222, 108)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(88, 26)

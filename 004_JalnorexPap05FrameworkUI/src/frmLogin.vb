@@ -71,7 +71,7 @@ Public Class frmLogin
 
     ''' <summary>
     ''' クラウドで認証し、ログインするグループを選んでそのデータベースに接続します。
-    ''' クラウドのユーザ情報を事務所のデータベースに反映し、e-PAPを使う権限があれば True です。
+    ''' そのユーザに e-PAP を使う権限があれば True です。
     ''' </summary>
     Private Function CloudLogin() As Boolean
         Dim cloud As New CloudUtil
@@ -112,7 +112,6 @@ Public Class frmLogin
             Dim loginGW As New FwkLoginLogicGW
             loginGW.SetCloudServerConfiguration(UserContext, groupInfo.DbServer, groupInfo.Pap05dbName, groupInfo.Pap05logdbName,
                                                 groupInfo.NMDBName, groupInfo.NMLogDBName, groupInfo.ShareDBName, groupInfo.DbUserID, groupInfo.DbPassword, 0)
-            loginGW.SetUserInfo(UserContext, groupInfo)
             AccessController.Instance.SetCloudFreeLicence(groupInfo.License.SystemControls)
 
             If Not AccessController.Instance.HasPermissionCloud(UserContext, UserContext.User.UserID) Then
@@ -122,7 +121,7 @@ Public Class frmLogin
                 End Using
                 Return False
             End If
-            ' クラウドのユーザのパスワードはクラウドが確かめたので、データベースの行 (SetUserInfo が空で書く) と照らします。
+            ' パスワードはクラウドが確かめました。グループのデータベースのクラウドユーザの行はパスワードを持ちません。
             UserContext.User.Password = String.Empty
             Return True
         Catch

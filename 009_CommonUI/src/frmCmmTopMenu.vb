@@ -13,8 +13,9 @@ Public Class frmCmmTopMenu
 
     Private Sub frmCmmTopMenu_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.DesignMode Then Return
-        bankSearch = New FwkJalnorexBankSearch(Me) With {.TargetControl = txtResult}
-        todofukenGuide = New JalnorexGuide2 With {.ParentForm = Me, .TargetControl = txtResult, .GuideTitle = "都道府県",
+        ' どちらのガイドもボタンで開き、データはビューでなくここで渡します。
+        bankSearch = New FwkJalnorexBankSearch(Me) With {.TargetControl = txtResult, .IsViewConnect = False}
+        todofukenGuide = New JalnorexGuide2 With {.ParentForm = Me, .TargetControl = txtResult, .IsViewConnect = False, .GuideTitle = "都道府県",
                                                   .DataIndexTargetCode = 0, .DataIndexTargetName = 1,
                                                   .ColumnFormats = {New JalnorexGuide2.GuideColumnFormat With {.Name = "コード", .ColumnWidth = 60, .Visible = True},
                                                                     New JalnorexGuide2.GuideColumnFormat With {.Name = "都道府県", .ColumnWidth = 120, .Visible = True}}}
@@ -38,6 +39,7 @@ Public Class frmCmmTopMenu
     End Sub
 
     Private Sub btnBank_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBank.Click
+        txtResult.Focus()
         bankSearch.ShowGuide()
     End Sub
 
@@ -52,6 +54,7 @@ Public Class frmCmmTopMenu
     End Sub
 
     Private Sub btnTodofuken_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnTodofuken.Click
+        txtResult.Focus()
         todofukenGuide.DisplayGuide(New FwkCmmTodofukenCodeLogicGW().GetData(Me.UserContext).CmmTodofukenCodeDs)
     End Sub
 

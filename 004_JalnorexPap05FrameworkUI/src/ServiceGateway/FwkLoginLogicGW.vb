@@ -1,6 +1,5 @@
 Imports Jalnorex.Pap05.Framework.BusinessLogic
 Imports Jalnorex.Pap05.Framework.Data
-Imports Jalnorex.EpapCloud.EpapWebapi.Model
 
 Namespace ServiceGateway
 
@@ -19,9 +18,6 @@ Namespace ServiceGateway
         End Function
         Public Sub SetCloudServerConfiguration(ByVal usercontext As UserContextData, ByVal dbServer As String, ByVal pap05DbName As String, ByVal pap05LogDbName As String, ByVal nmDbName As String, ByVal nmLogDbName As String, ByVal shareDbName As String, ByVal dbUserID As String, ByVal dbPassword As String, ByVal timeout As Integer)
             logic.SetCloudServerConfiguration(usercontext, dbServer, pap05DbName, pap05LogDbName, nmDbName, nmLogDbName, shareDbName, dbUserID, dbPassword, timeout)
-        End Sub
-        Public Sub SetUserInfo(ByVal usercontext As UserContextData, ByVal groupInfo As LoginGroupModel)
-            logic.SetUserInfo(usercontext, groupInfo)
         End Sub
         Public Sub PollingUser(ByVal UserContext As UserContextData, ByVal TerminalGuid As String)
             logic.PollingUser(UserContext, TerminalGuid)
