@@ -698,6 +698,8 @@ Public Class JalnorexProgressDialog
     Private Sub Run()
         Me.form = New JalnorexProgressForm()
         AddHandler form.Activated, AddressOf form_Activated
+        ' Without a window manager (Mono under Xvfb) the dialog is never activated: once shown it lets the caller go on too.
+        AddHandler form.Shown, AddressOf form_Activated
         AddHandler form.btnCancel.Click, AddressOf btnCancel_Click
 
         '初期値

@@ -14,7 +14,7 @@ Public Class frmCmmTopMenu
     Private Sub frmCmmTopMenu_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.DesignMode Then Return
         ' どちらのガイドもボタンで開き、データはビューでなくここで渡します。
-        bankSearch = New FwkJalnorexBankSearch(Me) With {.TargetControl = txtResult, .IsViewConnect = False}
+        bankSearch = New FwkJalnorexBankSearch(Me) With {.IsViewConnect = False}
         todofukenGuide = New JalnorexGuide2 With {.ParentForm = Me, .TargetControl = txtResult, .IsViewConnect = False, .GuideTitle = "都道府県",
                                                   .DataIndexTargetCode = 0, .DataIndexTargetName = 1,
                                                   .ColumnFormats = {New JalnorexGuide2.GuideColumnFormat With {.Name = "コード", .ColumnWidth = 60, .Visible = True},
@@ -39,6 +39,8 @@ Public Class frmCmmTopMenu
     End Sub
 
     Private Sub btnBank_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBank.Click
+        ' 銀行検索は閉じるたびに対象を外すので、開くたびに指定します。
+        bankSearch.TargetControl = txtResult
         txtResult.Focus()
         bankSearch.ShowGuide()
     End Sub

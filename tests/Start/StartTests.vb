@@ -28,7 +28,7 @@ Public Class StartTests
 
     ''' <summary>Runs body with the steps and returns the texts of the message boxes closed meanwhile.</summary>
     Private Shared Function Drive(body As Action, ParamArray steps() As [Step]) As List(Of String)
-        Dim messages As New List(Of String), running As New HashSet(Of Form), done = 0
+        Dim messages As New List(Of String), running As New HashSet(Of Form), done = 0, waiting = 0
         Dim watch = Stopwatch.StartNew()
         Using timer As New System.Windows.Forms.Timer With {.Interval = 50}
             AddHandler timer.Tick,
@@ -41,7 +41,8 @@ Public Class StartTests
                     ElseIf watch.Elapsed.TotalSeconds > 30 Then
                         timer.Stop()
                         open.AsEnumerable().Reverse().ToList().ForEach(Sub(f) f.Close())
-                    ElseIf done < steps.Length Then
+                    ElseIf done < steps.Length AndAlso New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().DeclaringType Is GetType(Application) AndAlso fr.GetMethod().Name = "DoEvents") <= waiting Then
+                        ' not while the program itself lets events through in the middle of its work
                         Dim s = steps(done)
                         Dim target = open.LastOrDefault(Function(f) s.Type.IsInstanceOfType(f) AndAlso Not running.Contains(f) AndAlso f.DialogResult = DialogResult.None)
                         If target IsNot Nothing Then
@@ -56,6 +57,7 @@ Public Class StartTests
                 End Sub
             timer.Start()
             body()
+            waiting = 1
             While (done < steps.Length OrElse running.Count > 0) AndAlso watch.Elapsed.TotalSeconds < 31
                 Application.DoEvents()
                 Thread.Sleep(20)
@@ -105,9 +107,10 @@ Public Class StartTests
         Return New frmLogin With {.UserContext = uc, .TerminalName = terminal, .TerminalGuid = terminal & "-guid", .TimeOut = 15}
     End Function
 
-    ''' <summary>Forgets a screen tree left by an earlier test, as a new start of the program has none.</summary>
-    Private Shared Sub NewTree()
+    ''' <summary>Forgets the screen tree and remembered positions an earlier test left, as a new start of the program has none.</summary>
+    Private Shared Sub NewStart()
         GetType(FormController).GetField("m_RootNode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(FormController.Instance, Nothing)
+        GetType(GuideController).GetField("GuideDS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(GuideController.Instance, New DataSet)
     End Sub
 
     <Fact>
@@ -186,7 +189,7 @@ Public Class StartTests
         other.Join()
         Assert.Equal({"e-PAPが起動中です。"}, refused)
 
-        NewTree()
+        NewStart()
         Dim seen As New List(Of Object)
         Dim messages = Drive(Sub() Pap05Main.Main({}), Login("u1", "pw"),
                              [On](Of MenuBase)(Sub(f)
@@ -200,11 +203,12 @@ Public Class StartTests
 
     ''' <summary>Opens the top menu through the class info as the program does, for the user given.</summary>
     Private Shared Function TopMenu(userID As String) As MenuBase
-        NewTree()
+        NewStart()
         Dim uc As New UserContextData With {.JimushoID = "Jalnorex00"}
         uc.User.UserID = userID
         uc.User.IsKomonsakiUser = userID = "k1"
         FormController.Instance.UserContext = uc
+        GuideController.Instance.Load()
         If Logger.Instance.LogFileName Is Nothing Then Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-start-tests.log")
         FormController.Instance.Open("frmCmmTopMenu", Nothing)
         Return CType(FormController.Instance.RootNode.Form, MenuBase)
@@ -249,17 +253,20 @@ Public Class StartTests
                                                                  Find(Of Button)(f, "btnOK").PerformClick()
                                                              End Sub))
             Assert.True(rows("bank") > 0)
-            result.Text = "サンプル"
-            Press(menu, "btnHojinNumber", [On](Of frmFwkHojinNumberSelect)(Sub(f)
-                                                                         Find(Of Button)(f, "btnSearch").PerformClick()
-                                                                         rows("hojin") = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtHojinNumberList").MaxRows
-                                                                         Find(Of Button)(f, "btnOk").PerformClick()
-                                                                     End Sub))
+            Assert.Empty(Press(menu, "btnHojinNumber", [On](Of frmFwkHojinNumberSelect)(Sub(f)
+                                                                                      Find(Of Control)(f, "txtCompanyName").Text = "サンプル"
+                                                                                      Find(Of Button)(f, "btnSearch").PerformClick()
+                                                                                      Dim sheet = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtHojinNumberList")
+                                                                                      rows("hojin") = sheet.MaxRows
+                                                                                      sheet.Focus()
+                                                                                      Find(Of Button)(f, "btnOk").PerformClick()
+                                                                                  End Sub)))
             Assert.Equal(3, rows("hojin"))
             Assert.Equal("1010001000001 株式会社サンプル商事", result.Text)
             result.Text = ""
             Press(menu, "btnTodofuken", [On](Of JalnorexGuideForm2)(Sub(f)
                                                                   rows("todofuken") = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "dgdGuide").MaxRows
+                                                                  Find(Of GrapeCity.Win.ElTabelle.WorkBook)(f, "dgdBook").KeepHighlighted = True
                                                                   Find(Of Button)(f, "btnOK").PerformClick()
                                                               End Sub))
             Assert.Equal(47, rows("todofuken"))
@@ -267,6 +274,7 @@ Public Class StartTests
             Dim boxMessage = Press(menu, "btnLibSelect", [On](Of frmFwkLibSelect)(Sub(f) Find(Of Button)(f, "btnKomonsakiBox").PerformClick()),
                                    CloseIt(Of frmFwkLibSelect)())
             Assert.Equal({"顧問先BOXの利用者IDが設定されていません。"}, boxMessage)
+            result.Text = ""
             Press(menu, "btnFolder", [On](Of JalnorexFolderDialog)(Sub(f) Find(Of Button)(f, "btnOk").PerformClick()))
             Assert.NotEqual("", result.Text)
             Press(menu, "btnOpenFile", [On](Of JalnorexOpenFileDialog)(Sub(f) Find(Of Button)(f, "btnCancel").PerformClick()))
