@@ -108,6 +108,7 @@ Public Class frmLogin
             UserContext.GroupID = login.GroupID
             UserContext.LoginGroupID = group.GroupID
             UserContext.User.GroupKbn = group.GroupKbn
+            JalnorexStatusBar.LoginGroupName = group.GroupName
 
             Dim loginGW As New FwkLoginLogicGW
             loginGW.SetCloudServerConfiguration(UserContext, groupInfo.DbServer, groupInfo.Pap05dbName, groupInfo.Pap05logdbName,
