@@ -32,7 +32,7 @@ Public Class JalnorexMergeController
             End If
 
             width = m_DispSheet.Columns(m_DispCol).Width
-            For setIndex = m_DispCol + 1 To m_DispCol + m_MaxCols * 2
+            For setIndex = m_DispCol + 1 To m_DispCol + m_MaxCols * 2 - 1
                 m_DispSheet.Columns(setIndex).Width = width
             Next
             For nowRow = 0 To m_DispSheet.MaxRows - 1

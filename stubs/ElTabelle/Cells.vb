@@ -22,9 +22,14 @@ Namespace GrapeCity.Win.ElTabelle
             Me.Grid = grid : ColRef = col : RowRef = row
         End Sub
 
-        ''' <summary>Setting it from code notifies ValueChangedProgrammatically.</summary>
+        ''' <summary>Setting it from code notifies ValueChangedProgrammatically. A number cell being
+        ''' typed into holds the number typed so far.</summary>
         Public Property Value As Object
             Get
+                If Grid IsNot Nothing AndAlso Grid.EditingCell Is Me AndAlso Grid.EditTyped AndAlso TypeOf Editor Is NumberEditor Then
+                    Dim typed As Object = Nothing
+                    If Editor.Parse(Grid.HostText(), typed) Then Return typed
+                End If
                 Return m_Value
             End Get
             Set(ByVal value As Object)
@@ -36,6 +41,13 @@ Namespace GrapeCity.Win.ElTabelle
         Friend Sub SetValue(ByVal value As Object)
             m_Value = value
         End Sub
+
+        ''' <summary>The value stored, whatever is being typed.</summary>
+        Friend ReadOnly Property StoredValue As Object
+            Get
+                Return m_Value
+            End Get
+        End Property
 
         ''' <summary>The text shown by the editor for the value (the live text while edited);
         ''' setting it stores the value the editor reads from the text.</summary>

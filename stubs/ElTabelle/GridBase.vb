@@ -409,8 +409,17 @@ Namespace GrapeCity.Win.ElTabelle
 
         Private Sub LoadHost()
             Dim ed As GridEditor = m_EditCell.Editor
-            SetHostText(ed.EditText(m_EditCell.Value))
+            SetHostText(ed.EditText(m_EditCell.StoredValue))
+            m_Typed = False
         End Sub
+
+        ''' <summary>True once the text of the cell being edited was changed by typing.</summary>
+        Friend ReadOnly Property EditTyped As Boolean
+            Get
+                Return m_Typed
+            End Get
+        End Property
+        Private m_Typed As Boolean
 
         Private Sub SetHostText(ByVal text As String)
             m_Loading = True
@@ -459,7 +468,7 @@ Namespace GrapeCity.Win.ElTabelle
             If hadFocus Then Focus()
             Dim isNew As Boolean = False
             Dim v As Object = Nothing
-            If commit AndAlso Not ed.ReadOnly AndAlso ed.Parse(text, v) AndAlso Not Object.Equals(v, cell.Value) Then
+            If commit AndAlso Not ed.ReadOnly AndAlso ed.Parse(text, v) AndAlso Not Object.Equals(v, cell.StoredValue) Then
                 cell.SetValue(v) : isNew = True
             End If
             Dim r As Integer = RowList.IndexOf(cell.RowRef), c As Integer = cell.RowRef.Cells.IndexOf(cell)
@@ -482,6 +491,7 @@ Namespace GrapeCity.Win.ElTabelle
         End Sub
 
         Friend Sub EditorTextChanged()
+            If Not m_Loading Then m_Typed = True
             If m_Loading OrElse m_Suspend OrElse m_EditCell Is Nothing Then Return
             Notify(CellNotifyEvents.TextChanged)
             Notify(CellNotifyEvents.NotifyChanged)
@@ -1011,11 +1021,15 @@ Namespace GrapeCity.Win.ElTabelle
             End Select
             Return MyBase.IsInputKey(keyData)
         End Function
+        ''' <summary>A key the sheet took (Handled) types no character either.</summary>
+        Private m_Taken As Boolean
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
             m_Grid.EditorKeyDown(e)
+            m_Taken = e.Handled
             If Not e.Handled Then MyBase.OnKeyDown(e)
         End Sub
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+            If m_Taken Then m_Taken = False : e.Handled = True : Return
             If e.KeyChar = ControlChars.Cr OrElse e.KeyChar = ControlChars.Tab OrElse e.KeyChar = ChrW(27) Then e.Handled = True : Return
             If Not Char.IsControl(e.KeyChar) Then m_Grid.EditorKeyPress()
             MyBase.OnKeyPress(e)

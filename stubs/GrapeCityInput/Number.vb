@@ -92,11 +92,21 @@ Namespace GrapeCity.Win.Input
                     Return False
                 End If
             End If
-            Dim changed As Boolean = Not Nullable.Equals(m_Value, v)
+            ' ValueChanged follows the new text (handlers read Text)
+            m_TypedChange = Not Nullable.Equals(m_Value, v)
             m_Value = v
-            If changed Then RaiseEvent ValueChanged(Me, EventArgs.Empty)
             Return True
         End Function
+
+        Private m_TypedChange As Boolean
+
+        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+            MyBase.OnTextChanged(e)
+            If m_TypedChange Then
+                m_TypedChange = False
+                RaiseEvent ValueChanged(Me, EventArgs.Empty)
+            End If
+        End Sub
 
         Protected Overrides Function RunAction(ByVal action As KeyActions) As Boolean
             If (action = KeyActions.Increase OrElse action = KeyActions.Decrease) AndAlso Spin.Enabled AndAlso Not [ReadOnly] Then

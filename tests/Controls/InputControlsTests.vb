@@ -1,86 +1,12 @@
-Imports System.Reflection
 Imports System.Windows.Forms
+Imports GrapeCity.Win.Input
 Imports Jalnorex.Pap05.Framework.UI
 Imports Xunit
 
 Namespace Controls
 
-    ''' <summary>
-    ''' The Jalnorex input controls on a shown form, driven through their own key and mouse
-    ''' handling: keys go to the focused control as window messages, through the same
-    ''' pre-processing (shortcut keys) and message handler as typed keys (SendKeys needs an
-    ''' active window, which Xvfb without a window manager does not give).
-    ''' </summary>
+    ''' <summary>The single-box Jalnorex editors on a shown form, driven through their own key, mouse and menu handling.</summary>
     Public Class InputControlsTests
-
-        Private Shared ReadOnly WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic)
-
-        Private Shared Function Show(ByVal ParamArray controls() As Control) As Form
-            Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0), .Size = New Size(600, 200)}
-            Dim y As Integer = 8
-            For Each c As Control In controls
-                c.Location = New Point(8, y)
-                y += 32
-                f.Controls.Add(c)
-            Next
-            f.Show()
-            Application.DoEvents()
-            Return f
-        End Function
-
-        ''' <summary>
-        ''' Keys as the message loop hands them to the focused control: key down (which shortcut
-        ''' keys may take), then the character, then key up. {ENTER}, {BACK} and {DELETE}
-        ''' name keys; other characters are typed as they are.
-        ''' </summary>
-        Private Shared Sub TypeInto(ByVal c As Control, ByVal keys As String)
-            c.Focus()
-            Application.DoEvents()
-            For Each part As String In System.Text.RegularExpressions.Regex.Split(keys, "({[A-Z]+})")
-                If part.StartsWith("{") Then
-                    Dim key As Keys = CType([Enum].Parse(GetType(Keys), part.Trim("{"c, "}"c), True), Keys)
-                    Press(key, If(key = Windows.Forms.Keys.Delete, CType(Nothing, Char?), ChrW(If(key = Windows.Forms.Keys.Enter, 13, 8))))
-                Else
-                    For Each ch As Char In part
-                        Press(CType(AscW(Char.ToUpperInvariant(ch)), Keys), ch)
-                    Next
-                End If
-            Next
-        End Sub
-
-        Private Shared Sub Press(ByVal key As Keys, ByVal ch As Char?)
-            If Not Deliver(&H100, key) AndAlso ch.HasValue Then Deliver(&H102, CType(AscW(ch.Value), Keys))
-            Deliver(&H101, key)
-            Application.DoEvents()
-        End Sub
-
-        ''' <summary>True when pre-processing (shortcut and dialog keys) took the message.</summary>
-        Private Shared Function Deliver(ByVal msg As Integer, ByVal wParam As Keys) As Boolean
-            Dim c As Control = Focused()
-            Dim m As Message = Message.Create(c.Handle, msg, New IntPtr(wParam), IntPtr.Zero)
-            If c.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Return True
-            WndProc.Invoke(c, {m})
-            Return False
-        End Function
-
-        Private Shared Function Focused() As Control
-            For Each f As Form In Application.OpenForms
-                Dim c As Control = f
-                While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
-                    c = CType(c, ContainerControl).ActiveControl
-                End While
-                If c.Focused Then Return c
-            Next
-            Throw New InvalidOperationException("no focused control")
-        End Function
-
-        ''' <summary>A left click as the window system delivers it: button down and up at a point.</summary>
-        Private Shared Sub Click(ByVal c As Control, ByVal at As Point)
-            Dim lParam As New IntPtr(at.Y << 16 Or at.X)
-            WndProc.Invoke(c, {Message.Create(c.Handle, &H201, New IntPtr(1), lParam)})
-            WndProc.Invoke(c, {Message.Create(c.Handle, &H202, IntPtr.Zero, lParam)})
-            Application.DoEvents()
-        End Sub
 
         <Fact>
         Public Sub TextEditorTakesOnlyTheDigitsItsFormatAllowsUpToMaxLength()
@@ -126,6 +52,18 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub NumericEditorCutsOrRefusesAnOverflowingDBValue()
+            Dim editor As New JalnorexNumericEditor
+            Using f As Form = Show(editor)
+                editor.DBValue = 123456D
+                Assert.Equal(99999D, editor.DBValue)
+                editor.RaiseException = True
+                Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05Exception)(Sub() editor.DBValue = -123456D)
+                Assert.Equal(99999D, editor.DBValue)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub DateEditorShowsItsValueInTheJapaneseEraAndReadsAnEraDateTyped()
             Dim editor As New JalnorexDateTimeEditor
             Dim other As New TextBox
@@ -144,13 +82,114 @@ Namespace Controls
         End Sub
 
         <Fact>
-        Public Sub StatusBarPanelClickRunsACollection()
-            Dim bar As New JalnorexStatusBar
-            Using f As Form = Show(bar)
-                Dim panels As Control = bar.Controls(0)
-                Dim before As Integer = GC.CollectionCount(GC.MaxGeneration)
-                Click(panels, New Point(10, panels.Height \ 2))
-                Assert.True(GC.CollectionCount(GC.MaxGeneration) > before)
+        Public Sub FocusColoursHoldAnErrorUntilLeaveAndTypingClearsIt()
+            Dim editor As New JalnorexTextEditor
+            Dim other As New TextBox
+            Using f As Form = Show(other, editor)
+                Dim normal As Color = editor.BackColor
+                editor.Focus()
+                Application.DoEvents()
+                Assert.Equal(Color.FromArgb(244, 226, 189), editor.BackColor)
+                ' an error found while the box has the focus shows once it leaves
+                editor.SetError("入力エラー", "必須項目です。")
+                Assert.Equal(Color.FromArgb(244, 226, 189), editor.BackColor)
+                other.Focus()
+                Application.DoEvents()
+                Assert.Equal(Color.FromArgb(255, 48, 48), editor.BackColor)
+                Assert.Equal(Color.White, editor.ForeColor)
+                Assert.Equal(IconType.Error, editor.TipInfo.Icon)
+                Assert.Equal("必須項目です。", editor.TipInfo.Text)
+                TypeInto(editor, "a")
+                other.Focus()
+                Application.DoEvents()
+                Assert.False(editor.IsError)
+                Assert.Equal(normal, editor.BackColor)
+                Assert.Equal("", editor.TipInfo.Caption)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ContextMenuAlignmentPadsTheTextToMaxLength()
+            Dim editor As New JalnorexTextEditor With {.MaxLength = 10, .IsSpaceAlign = True, .MenuRightEnabled = True}
+            Dim other As New TextBox
+            Using f As Form = Show(editor, other)
+                TypeInto(editor, "ABC")
+                ChooseMenuItem(editor.ContextMenu, "右寄せ")
+                other.Focus()
+                Application.DoEvents()
+                Assert.Equal("       ABC", editor.Text)
+                ' the padding stays, the check mark of the alignment is cleared on leaving
+                Assert.False(MenuItemAfterPopup(editor.ContextMenu, "右寄せ").Checked)
+                ' the alignment items stay off unless the screen allows them
+                Assert.False(MenuItemAfterPopup(editor.ContextMenu, "中央寄せ").Enabled)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub KeypadMultipliesByHundredAndThousandWithinTheLimits()
+            Dim text As New JalnorexTextEditor With {.IsAddToZero = True, .MaxLength = 4}
+            Dim number As New JalnorexNumericEditor
+            Using f As Form = Show(text, number)
+                TypeInto(text, "12{MULTIPLY}")
+                Assert.Equal("1200", text.Text)
+                ' 1200000 does not fit four characters: the key changes nothing
+                TypeInto(text, "{DIVIDE}")
+                Assert.Equal("1200", text.Text)
+                TypeInto(number, "12{DIVIDE}")
+                Assert.Equal(12000D, number.CalculateValue)
+                TypeInto(number, "{MULTIPLY}")
+                Assert.Equal(12000D, number.CalculateValue)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub KeypadPeriodIsNotAMultiplierWithoutTheOptionLicence()
+            ' the input settings ask for x100 on the keypad period; the seed holds no option licence
+            Dim config As String = IO.Path.Combine(FwkEPapInputControlData.LocalClientConfigPathRoot, "JalnorexSoftware\Setting\ePapInputControl.config")
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(config))
+            IO.File.WriteAllText(config, "<?xml version=""1.0""?><ePapInputControl><TenKeyPadPeriodKeyReplaceType>Hundredfold</TenKeyPadPeriodKeyReplaceType></ePapInputControl>")
+            Dim editor As New JalnorexNumericEditor With {.IsUseTenKeyDecimalReplace = True}
+            Try
+                Using f As Form = Show(New TextBox, editor)
+                    FwkEPapInputControlData.Instance.Dispose()
+                    TypeInto(editor, "12{DECIMAL}")
+                    Assert.Equal(12D, editor.CalculateValue)
+                    Assert.False(FwkEPapInputControlData.Instance.CanUseTenKeyPadPeriodKeyReplace())
+                End Using
+            Finally
+                IO.Directory.Delete(IO.Path.Combine(FwkEPapInputControlData.LocalClientConfigPathRoot, "JalnorexSoftware"), True)
+                FwkEPapInputControlData.Instance.Dispose()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub ResultEditorsAreReadOnlyUntilOverwriteIsChosen()
+            Dim result As New JalnorexResultTextEditor
+            Dim number As New JalnorexResultNumericEditor
+            Dim changes As Integer = 0
+            AddHandler result.OverWriteCheckedChanged, Sub() changes += 1
+            Using f As Form = Show(New TextBox, result, number)
+                result.Text = "計算値"
+                Assert.True(result.ReadOnly)
+                Assert.Equal(Color.FromArgb(216, 228, 248), result.BackColor)
+                TypeInto(result, "x")
+                Assert.Equal("計算値", result.Text)
+
+                ChooseMenuItem(result.ContextMenu, "上書きする")
+                Assert.Equal(1, changes)
+                Assert.False(result.ReadOnly)
+                TypeInto(result, "x")
+                Assert.Equal("x", result.Text)
+                number.Focus()
+                Application.DoEvents()
+                Assert.Equal(Color.FromArgb(216, 228, 187), result.BackColor)
+
+                ChooseMenuItem(number.ContextMenu, "上書きする")
+                TypeInto(number, "5")
+                Assert.Equal(5D, number.CalculateValue)
+                number.ViewOnly = True
+                Assert.True(number.ReadOnly)
+                Assert.Equal(Color.FromArgb(220, 210, 255), number.BackColor)
             End Using
         End Sub
 

@@ -3,6 +3,7 @@ Imports GrapeCity.Win.ElTabelle
 Imports GrapeCity.Win.ElTabelle.Editors
 Imports Jalnorex.Pap05.Framework.Library
 Imports Jalnorex.Pap05.Framework.UI
+Imports Jalnorex.Tests.Controls
 Imports Xunit
 
 ''' <summary>The Jalnorex sheets of the UI part on a shown form, driven as a user would.</summary>
@@ -151,6 +152,133 @@ Public Class SheetTests
         Assert.Equal(3, sheet.MaxMRows)
         Assert.Equal("a.xml", sheet(1, "xmlFile").Text)
         Assert.Equal("u2", sheet(2, 0, 0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub TheActiveCellTakesTheFocusColourOfItsRowKindAndGivesItBack()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 2, .MaxRows = 2, .AlterLineColor = True})
+        sheet.Controller.InitSheet()
+        sheet.Focus()
+        sheet.ActivePosition = New Position(0, 1)
+        Assert.Equal(sheet.EvenFocusBackColor, sheet(0, 1).BackColor)
+        sheet.ActivePosition = New Position(0, 0)
+        Assert.Equal(sheet.OddFocusBackColor, sheet(0, 0).BackColor)
+        ' the row left shows the colour of its row kind again
+        Assert.Equal(Color.Empty, sheet(0, 1).BackColor)
+        Assert.Equal({sheet.OddBackColor, sheet.EvenBackColor}, sheet.RowColorPattern)
+    End Sub
+
+    <Fact>
+    Public Sub KeypadMultipliesANumberCellWithinItsMaximum()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 1, .MaxRows = 1})
+        sheet.Columns(0).Editor = New NumberEditor With {.MaxValue = 99999D}
+        sheet.Controller.InitSheet()
+        TypeInto(sheet, "12{MULTIPLY}")
+        TypeKeys("{DIVIDE}{ENTER}")
+        Assert.Equal(1200D, sheet(0, 0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub CellMenuAlignsTheTextAndOverwriteUnlocksAResultCell()
+        Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 2, .MaxRows = 1})
+        sheet.Controller.InitCell()
+        Dim changed As New List(Of Position)
+        AddHandler sheet.OverWriteCheckedChanged, Sub(p) changed.Add(p)
+        sheet.ActivePosition = New Position(0, 0)
+        sheet.Controller.SetMenuRightEnabled(New Position(0, 0), True)
+        ChooseMenuItem(sheet(0, 0).Editor.ContextMenu, "右寄せ")
+        Assert.Equal(AlignHorizontal.Right, sheet(0, 0).AlignHorizontal)
+
+        UIUtil.SetResultTextStateEX(sheet, New Position(1, 0), UIUtil.TextState.Rendo)
+        Assert.True(sheet(1, 0).Editor.ReadOnly)
+        Assert.Equal(sheet.UseOverWriteBackColor, sheet(1, 0).BackColor)
+        sheet.ActivePosition = New Position(1, 0)
+        ChooseMenuItem(sheet(1, 0).Editor.ContextMenu, "上書きする")
+        Assert.False(sheet(1, 0).Editor.ReadOnly)
+        Assert.Equal({New Position(1, 0)}, changed)
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorCellShowsItsBalloonWhenEnteredAndAnEditClearsIt()
+        Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 2, .MaxRows = 1})
+        sheet.Controller.InitCell()
+        sheet.Focus()
+        sheet.Controller.SetCellError(New Position(1, 0), "入力エラー", "必須項目です。")
+        Assert.Equal(Color.FromArgb(255, 48, 48), sheet(1, 0).BackColor)
+        sheet.ActivePosition = New Position(1, 0)
+        Dim balloon As JalnorexTextEditor = sheet.Controls.OfType(Of JalnorexTextEditor).Single(Function(t) t.TipInfo.Caption = "入力エラー")
+        Assert.Equal("必須項目です。", balloon.TipInfo.Text)
+        TypeInto(sheet, "a{ENTER}")
+        Assert.False(sheet.Controller.IsCellError(New Position(1, 0)))
+        Assert.Equal("a", sheet(1, 0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub DBValuesAreCutToTheNumberCellOrRefusedOnOverflow()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 2, .MaxRows = 1})
+        sheet.Columns(0).Editor = New NumberEditor With {.MaxValue = 999D, .MinValue = -999D}
+        sheet.SetDBValue(New Position(0, 0), 5000)
+        Assert.Equal(999D, sheet(0, 0).Value)
+        Assert.Throws(Of Pap05Exception)(Sub() sheet.SetDBValue(New Position(0, 0), -5000, True))
+        Assert.Equal(DBNull.Value, sheet.GetDBValue(New Position(1, 0)))
+
+        Dim multi As JalnorexMultiRowSheetEx = Host(New JalnorexMultiRowSheetEx)
+        multi.Template = New Template(1, 1, 1, 1)
+        multi.MaxMRows = 1
+        multi(0, 0, 0).Editor = New NumberEditor With {.MaxValue = 99D}
+        multi.Controller.InitCell()
+        multi.SetDBValue(New MPosition(0, 0, 0), 123)
+        Assert.Equal(99D, multi.GetDBValue(New MPosition(0, 0, 0)))
+    End Sub
+
+    <Fact>
+    Public Sub AComboCellIsCutToItsLengthInShiftJisBytes()
+        Dim multi As JalnorexMultiRowSheetEx = Host(New JalnorexMultiRowSheetEx)
+        multi.Template = New Template(1, 1, 1, 1)
+        multi.MaxMRows = 1
+        multi(0, 0, 0).Editor = New ComboBoxEditor With {.LengthAsByte = True, .MaxLength = 4}
+        multi.Controller.InitCell()
+        TypeInto(multi, "abあc")
+        Assert.Equal("abあ", multi(0, 0, 0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub MergeSheetIndentsEachRowByItsLevel()
+        Dim sheet As JalnorexMergeSheet = Host(New JalnorexMergeSheet With {.MaxColumns = 2, .MaxRows = 3})
+        sheet.Controller.InitCell()
+        For r As Integer = 0 To 2
+            sheet(0, r).Text = CStr(r + 1)
+            sheet(1, r).Text = "科目" & r
+        Next
+        sheet.SetParam(0, 1, 3, 2)
+        sheet.SetCellMergeAll()
+        Assert.Equal(7, sheet.MaxColumns)
+        ' level 1 is moved two columns right, level 3 stays
+        Assert.Equal("科目0", sheet(3, 0).Text)
+        Assert.Equal("科目2", sheet(1, 2).Text)
+        Assert.False(sheet(1, 0).Enabled)
+        Assert.Equal("科目1", sheet.GetCellData(1))
+        ' a cell of the new columns can be entered
+        sheet.ActivePosition = New Position(3, 0)
+        Assert.Equal(New Position(3, 0), sheet.ActivePosition)
+        Assert.Throws(Of Pap05ArgumentException)(Sub() sheet.SetParam(0, 1, 3, 4))
+    End Sub
+
+    <Fact>
+    Public Sub EraDateGroupIsCheckedClearedFromTheFaultyPartAndConverted()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 5, .MaxRows = 1})
+        sheet.Controller.InitSheet()
+        sheet(0, 0).Text = "令和" : sheet(1, 0).Text = "2" : sheet(2, 0).Text = "13" : sheet(3, 0).Text = "1"
+        Assert.Equal(2, SheetUtil.DateCheckBySheet(sheet, 0, 1, 2, 3, 0, New Position(4, 0)))
+        Assert.Equal("", sheet(2, 0).Text)
+        Assert.Equal("", sheet(3, 0).Text)
+        Assert.True(sheet.Controller.IsCellError(New Position(2, 0)))
+
+        sheet(2, 0).Text = "4" : sheet(3, 0).Text = "30"
+        Assert.Equal(-1, SheetUtil.DateCheckBySheet(sheet, 0, 1, 2, 3, 0, New Position(4, 0)))
+        Dim converted As Jalnorex.Pap05.Framework.Data.SheetUtilResultData = SheetUtil.DateConvertBySheet(sheet, 0, 1, 2, 3, 0, New Position(4, 0))
+        Assert.True(converted.ErrCode)
+        Assert.Equal(#4/30/2020#, converted.ReturnDate)
     End Sub
 
 End Class

@@ -1,0 +1,131 @@
+Imports System.Windows.Forms
+Imports C1.Win.C1Chart
+Imports Jalnorex.Pap05.Framework.UI
+Imports Xunit
+
+Namespace Controls
+
+    ''' <summary>The bands, buttons and chart of a framework screen (FormBase), driven as a user would.</summary>
+    Public Class ScreenControlsTests
+
+        <Fact>
+        Public Sub HeaderShowsTheClientOfTheScreen()
+            Dim header As New JalnorexHeaderControl
+            Using f As Form = ShowOnScreen(header)
+                Assert.Equal("0001", header.KomonNumber)
+                Assert.Equal("テスト商事", header.KomonName)
+                ' client kind 0 is a corporation, shown and read back as such
+                Assert.Equal(0, header.KomonKubun)
+                header.KomonKubun = 1
+                Assert.Equal(1, header.KomonKubun)
+                Assert.Equal("R05.04.01", header.NendoFrom)
+                Assert.Equal("R06.03.31", header.NendoTo)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FunctionKeysRaiseTheirEventsUnlessDisabledAndShiftPicksTheSecondSet()
+            Dim strip As New JalnorexFunctionControl With {.F2KeyText = "登録", .SF2KeyText = "削除", .F4KeyText = "参照", .F4Enabled = False}
+            Dim box As New TextBox
+            Dim raised As New List(Of String)
+            AddHandler strip.F2KeyDown, Sub() raised.Add("F2")
+            AddHandler strip.SF2KeyDown, Sub() raised.Add("SF2")
+            AddHandler strip.F4KeyDown, Sub() raised.Add("F4")
+            Using f As Form = ShowOnScreen(box, strip)
+                TypeInto(box, "{F2}{F4}")
+                Press(Keys.F2 Or Keys.Shift, Nothing)
+                Assert.Equal({"F2", "SF2"}, raised)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub StatusBarPanelClickRunsACollection()
+            Dim bar As New JalnorexStatusBar
+            Using f As Form = Show(bar)
+                Dim panels As Control = bar.Controls(0)
+                Dim before As Integer = GC.CollectionCount(GC.MaxGeneration)
+                Click(panels, New Point(10, panels.Height \ 2))
+                Assert.True(GC.CollectionCount(GC.MaxGeneration) > before)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ButtonsAndCheckBoxesPassTheFocusOnWithEnter()
+            Dim button As New JalnorexButton With {.Text = "OK"}
+            Dim check As New JalnorexCheckEditor With {.Text = "確認"}
+            Dim box As New TextBox
+            Using f As Form = ShowOnScreen(button, check, box)
+                TypeInto(button, "{ENTER}")
+                Assert.True(check.Focused)
+                TypeInto(check, "{ENTER}")
+                Assert.True(box.Focused)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TransparentLabelDrawsItsTextOverTheParent()
+            Dim label As New JalnorexTransparentLabel With {.Text = "■■■", .TextAlign = ContentAlignment.MiddleCenter, .IsEllipse = True}
+            Using f As Form = Show(label)
+                Using shot As New Bitmap(label.Width, label.Height)
+                    label.DrawToBitmap(shot, New Rectangle(0, 0, label.Width, label.Height))
+                    Dim dark As Integer = 0
+                    For x As Integer = 0 To shot.Width - 1
+                        If shot.GetPixel(x, shot.Height \ 2).GetBrightness() < 0.5 Then dark += 1
+                    Next
+                    Assert.True(dark > 10)
+                End Using
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ChartLabelsAreAddedAtTheRightClickAndADoubleClickOnABarDrillsDown()
+            Dim chart As New JalnorexChart With {.Size = New Size(480, 300)}
+            Dim series As ChartDataSeries = chart.chtControl.ChartGroups(0).ChartData.SeriesList.AddNewSeries()
+            series.PointData = {New PointF(1, 100), New PointF(2, 300)}
+            chart.chtControl.ChartGroups(0).ChartType = Chart2DTypeEnum.Bar
+            Dim drills As New List(Of Integer())
+            AddHandler chart.DrillDown, Sub(s, p, d) drills.Add({s, p, d})
+            Using f As Form = Show(chart)
+                Dim cht As C1Chart = chart.chtControl
+                Dim x, y As Integer
+                cht.ChartGroups(0).DataCoordToCoord(2, 150, x, y)
+                Click(cht, New Point(x, y), twice:=True)
+                Assert.Equal({New Integer() {0, 1, 0}}, drills)
+
+                cht.ChartGroups(0).DataCoordToCoord(1.5, 250, x, y)
+                Click(cht, New Point(x, y), right:=True)
+                AnswerInputBox("注記")
+                ChooseMenuItem(chart.ContextMenu, "ラベル追加")
+                Dim added As C1.Win.C1Chart.Label = cht.ChartLabels("AdditionLabel1")
+                Assert.Equal("注記", added.Text)
+                Assert.Equal(250.0, added.AttachMethodData.Y, 0)
+                cht.Refresh()
+
+                Dim at As Rectangle = added.Rectangle
+                Click(cht, New Point(at.X + 2, at.Y + at.Height \ 2), right:=True)
+                ChooseMenuItem(chart.ContextMenu, "ラベル削除")
+                Assert.Null(cht.ChartLabels("AdditionLabel1"))
+            End Using
+        End Sub
+
+        ''' <summary>Types text into the input box the next menu action opens, and presses OK.</summary>
+        Private Shared Sub AnswerInputBox(ByVal text As String)
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick,
+                Sub()
+                    For Each open As Form In Application.OpenForms
+                        Dim box As frmFwkInputBox = TryCast(open, frmFwkInputBox)
+                        If box IsNot Nothing AndAlso box.Visible Then
+                            timer.Stop()
+                            box.InputText = text
+                            box.DialogResult = DialogResult.OK
+                            Exit For
+                        End If
+                    Next
+                End Sub
+            timer.Start()
+        End Sub
+
+    End Class
+
+End Namespace
