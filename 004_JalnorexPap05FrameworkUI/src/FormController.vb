@@ -647,8 +647,6 @@ Public Class FormController
                ' While this flag is set, CloseAt returns True without closing anything. Finally
                ' clears it even when an exception is thrown.
                m_AllCloseingFlg = True
-               Dim clearDelegate As AllCloseChildrenDelegate
-               Dim result As IAsyncResult
                Dim targetNode As FormNode
                targetNode = Me.m_RootNode
 
@@ -657,13 +655,11 @@ Public Class FormController
                    Throw New Pap05InvalidOperationException("トップメニュー がフォームツリーから見つかりませんでした。")
                End If
 
-               'Rootではdelegateしない、アプリケーションが終了して子がnothingとなって戻ってくるため、
-               'Rootからの子をDelegateにする。それ以降は子をAllCloseは使わない（LogoffからはRoot［１つ目］を閉じるだけ）
-               clearDelegate = New AllCloseChildrenDelegate(AddressOf Me.AllCloseChildren)
-               ' EndInvoke waits for AllCloseChildren to finish, so AllClose returns only after
-               ' every child under the root has been handled. The root itself is not closed here.
-               result = clearDelegate.BeginInvoke(targetNode, Nothing, Nothing)
-               ret = clearDelegate.EndInvoke(result)
+               'Rootは閉じない、アプリケーションが終了して子がnothingとなって戻ってくるため、
+               'Rootからの子を閉じる（LogoffからはRoot［１つ目］を閉じるだけ）
+               ' The forms are closed on the calling (UI) thread; AllClose returns after every
+               ' child under the root has been handled. The root itself is not closed here.
+               ret = Me.AllCloseChildren(targetNode)
 
            Finally
                m_AllCloseingFlg = False
@@ -674,7 +670,6 @@ Public Class FormController
 
        End Function
 
-       Private Delegate Function AllCloseChildrenDelegate(ByVal nodeParent As FormNode) As Boolean
        Private Function AllCloseChildren(ByVal nodeParent As FormNode) As Boolean
 
            Dim clearNode As FormNode = Nothing

@@ -170,8 +170,9 @@ Public Class GuideController
             Dim ary1 As String()
 
             ' The stored format is name=width pairs joined by commas. For example,
-            ' "Code=80,Name=200" gives ColumnName {"Code","Name"} and ColumnWidth {80,200}.
-            ary1 = tmpColumnWidth.Split(","c)
+            ' "Code=80,Name=200" gives ColumnName {"Code","Name"} and ColumnWidth {80,200};
+            ' a row saved without columns gives empty arrays.
+            ary1 = tmpColumnWidth.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             _ret.ColumnName = New String(ary1.Length - 1) {}
             _ret.ColumnWidth = New Integer(ary1.Length - 1) {}
 

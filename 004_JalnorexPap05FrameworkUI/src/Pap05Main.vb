@@ -987,7 +987,7 @@ Public Class Pap05Main
     ''' <remarks></remarks>
     Private Shared Sub backGWk_timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles backGWk_timer.Tick
         Try
-            If Not backGWk_ResultValue Is Nothing Or JuyoDisp = True Then
+            If Not backGWk_ResultValue Is Nothing Then
                 frmUpdateInfo = New frmFwkUpdateInfo
                 If JuyoDisp = True Then
                     frmUpdateInfo.JuyoInfo = myInfoResultModel

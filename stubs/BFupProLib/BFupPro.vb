@@ -117,7 +117,7 @@ Public Class BFupPro
     End Function
 
     Private Function Copy(ByVal source As Stream, ByVal dest As Stream, ByVal total As Long, ByVal buffer As Byte(), ByRef last As DateTime) As Long
-        Dim done As Long = 0
+        Dim done As Long = 0, percent As Integer = -1
         Do
             Dim n As Integer = source.Read(buffer, 0, buffer.Length)
             If n <= 0 OrElse m_Cancel Then Exit Do
@@ -125,10 +125,11 @@ Public Class BFupPro
             done += n
             If FireEvent <> 0 AndAlso (DateTime.Now - last).TotalMilliseconds >= Refresh Then
                 last = DateTime.Now
-                RaiseEvent Progress(If(total > 0, CInt(done * 100 \ total), 0) & "% " & total & " " & done)
+                percent = If(total > 0, CInt(done * 100 \ total), 0)
+                RaiseEvent Progress(percent & "% " & total & " " & done)
             End If
         Loop
-        If FireEvent <> 0 AndAlso Not m_Cancel Then RaiseEvent Progress("100% " & total & " " & done)
+        If FireEvent <> 0 AndAlso Not m_Cancel AndAlso percent <> 100 Then RaiseEvent Progress("100% " & total & " " & done)
         Return done
     End Function
 End Class
