@@ -341,6 +341,11 @@ Namespace GrapeCity.Win.ElTabelle
             m_Captions = New String() {} : m_Widths = New Integer() {}
         End Sub
 
+        ''' <summary>A layout written out in a designer: the column captions and widths, no rows.</summary>
+        Public Sub New(ByVal captions As String(), ByVal widths As Integer())
+            m_Captions = captions : m_Widths = widths
+        End Sub
+
         Friend Sub New(ByVal sheet As Sheet)
             m_Rows = sheet.MaxRows
             ReDim m_Captions(sheet.MaxColumns - 1), m_Widths(sheet.MaxColumns - 1)
@@ -366,6 +371,20 @@ Namespace GrapeCity.Win.ElTabelle
         Public Property ScrollBars As ScrollBars = ScrollBars.Both
         Public Property ProcessTabKey As Boolean
         Public Property AllowTabsResize As Boolean
+        Private m_KeepHighlighted As Boolean
+
+        ''' <summary>Keeps the selection shown on the book's sheets while they are not focused.</summary>
+        Public Property KeepHighlighted As Boolean
+            Get
+                Return m_KeepHighlighted
+            End Get
+            Set(ByVal value As Boolean)
+                m_KeepHighlighted = value
+                For Each c As Control In Controls
+                    If TypeOf c Is GridBase Then DirectCast(c, GridBase).KeepHighlighted = value
+                Next
+            End Set
+        End Property
 
         Protected Overrides Sub OnControlAdded(ByVal e As ControlEventArgs)
             MyBase.OnControlAdded(e)
