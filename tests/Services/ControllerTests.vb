@@ -50,13 +50,13 @@ Public Class ControllerTests
                 Assert.False(AccessController.Instance.HasSubSystemPermission(OfficeUser(), "k1", "Nen"))
             End Sub)
         Assert.Equal(FwkConst.OptionLicenceKbn.None, AccessController.Instance.HasOptionLicence(OfficeUser(), "Zai", "Ver27").LicenceState)
-        Sql("Pap05DB", "INSERT INTO M_CmmOptionLicenceInfo (JimushoID, SubSystemID, OptionLicenceID, ToKigen) VALUES ('Jalnorex00', 'Zai', 'Ver27', '2000-01-01')")
+        RunSql("Pap05DB", "INSERT INTO M_CmmOptionLicenceInfo (JimushoID, SubSystemID, OptionLicenceID, ToKigen) VALUES ('Jalnorex00', 'Zai', 'Ver27', '2000-01-01')")
         Try
             Assert.Equal(FwkConst.OptionLicenceKbn.Tokigiregire, AccessController.Instance.HasOptionLicence(OfficeUser(), "Zai", "Ver27").LicenceState)
-            Sql("Pap05DB", "UPDATE M_CmmOptionLicenceInfo SET ToKigen = '2999-12-31' WHERE SubSystemID = 'Zai' AND OptionLicenceID = 'Ver27'")
+            RunSql("Pap05DB", "UPDATE M_CmmOptionLicenceInfo SET ToKigen = '2999-12-31' WHERE SubSystemID = 'Zai' AND OptionLicenceID = 'Ver27'")
             Assert.Equal(FwkConst.OptionLicenceKbn.Registered, AccessController.Instance.HasOptionLicence(OfficeUser(), "Zai", "Ver27").LicenceState)
         Finally
-            Sql("Pap05DB", "DELETE FROM M_CmmOptionLicenceInfo WHERE SubSystemID = 'Zai' AND OptionLicenceID = 'Ver27'")
+            RunSql("Pap05DB", "DELETE FROM M_CmmOptionLicenceInfo WHERE SubSystemID = 'Zai' AND OptionLicenceID = 'Ver27'")
         End Try
     End Sub
 
@@ -64,7 +64,7 @@ Public Class ControllerTests
     Public Sub PollingKeepsTheLoginRowAliveAndDisposeDeletesIt()
         Dim uc = OfficeUser()
         Assert.Equal(1, New Jalnorex.Pap05.Framework.BusinessLogic.FwkLoginLogic().Login(uc, "poll-guid", "pc1", 30, FwkConst.LocalType.vLocalClient, 0).Code)
-        Sql("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = '2000-01-01' WHERE TerminalGuid = 'poll-guid'")
+        RunSql("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = '2000-01-01' WHERE TerminalGuid = 'poll-guid'")
         With LoginController.Instance
             .UserContext = uc
             .TerminalGuid = "poll-guid"
@@ -73,12 +73,12 @@ Public Class ControllerTests
             .PollingStart()
             Threading.Thread.Sleep(2500)
             Try
-                Assert.True(CDate(Sql("Pap05DB", "SELECT PollingTime FROM T_FwkLoginUser WHERE TerminalGuid = 'poll-guid'")) > Date.Now.AddSeconds(-5))
+                Assert.True(CDate(RunSql("Pap05DB", "SELECT PollingTime FROM T_FwkLoginUser WHERE TerminalGuid = 'poll-guid'")) > Date.Now.AddSeconds(-5))
             Finally
                 .Dispose()
             End Try
         End With
-        Assert.Null(Sql("Pap05DB", "SELECT PollingTime FROM T_FwkLoginUser WHERE TerminalGuid = 'poll-guid'"))
+        Assert.Null(RunSql("Pap05DB", "SELECT PollingTime FROM T_FwkLoginUser WHERE TerminalGuid = 'poll-guid'"))
     End Sub
 
     <Fact>

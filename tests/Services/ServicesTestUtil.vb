@@ -50,6 +50,14 @@ Public Module ServicesTestUtil
         Next
     End Sub
 
+    '''<summary>Runs a statement on a database of the SQL Server stand-in; the first column of the first row.</summary>
+    Public Function RunSql(ByVal db As String, ByVal text As String) As Object
+        Using con As SqlClient.SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create(db)
+            con.Open()
+            Return New SqlClient.SqlCommand(text, con).ExecuteScalar()
+        End Using
+    End Function
+
     Public Function Reg(ByVal section As String, ByVal name As String) As String
         Using key = Registry.CurrentUser.OpenSubKey(Root & section)
             Return If(key Is Nothing, Nothing, CStr(key.GetValue(name)))
@@ -58,7 +66,9 @@ Public Module ServicesTestUtil
 
     ''' <summary>A logged-in office user (u1) of the seed, with client 00001 of 2025 selected.</summary>
     Public Function OfficeUser(Optional ByVal userID As String = "u1") As UserContextData
-        Dim uc = Context(userID, "Nen")
+        Dim uc As New UserContextData With {.JimushoID = "Jalnorex00", .SubSystemID = "Nen"}
+        uc.User.UserID = userID
+        uc.User.Password = "pw"
         uc.SubSystemVersion = 2025
         uc.Komonsaki.NaibuID = 2
         uc.Komonsaki.KomonsakiID = "00001"

@@ -39,18 +39,18 @@ Public Class UtilTests
     <Fact>
     Public Sub ANewerDataVersionAsksBeforeConvertingAndNoKeepsTheOldVersion()
         Dim uc = OfficeUser()
-        Sql("Pap05DB", "INSERT INTO T_FwkVersionControl (JimushoID, SubSystemID, DataVersion, Revision, DisplayVersion) VALUES ('Jalnorex00', 'Nen', 2026, '26.1.0', N'令和8年版')")
-        Sql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ParentKbn = 1 WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2")
+        RunSql("Pap05DB", "INSERT INTO T_FwkVersionControl (JimushoID, SubSystemID, DataVersion, Revision, DisplayVersion) VALUES ('Jalnorex00', 'Nen', 2026, '26.1.0', N'令和8年版')")
+        RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ParentKbn = 1 WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2")
         Try
             Using answer As New DialogAnswer(DialogResult.No)
                 Assert.False(FwkKomonsakiUtil.ConvertTable(uc, Nothing))
                 Assert.Contains("変換処理をおこないます。よろしいですか？", answer.Texts(0))
                 Assert.Contains("旧バージョンのプログラムで処理を開始します。", answer.Texts(1))
             End Using
-            Assert.Equal(2025, CInt(Sql("Pap05DB", "SELECT DataVersion FROM M_CmmKomonsakiShoriKbn WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2 AND SubSystemID = 'Nen'")))
+            Assert.Equal(2025, CInt(RunSql("Pap05DB", "SELECT DataVersion FROM M_CmmKomonsakiShoriKbn WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2 AND SubSystemID = 'Nen'")))
         Finally
-            Sql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ParentKbn = 0 WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2")
-            Sql("Pap05DB", "DELETE FROM T_FwkVersionControl WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen' AND DataVersion = 2026")
+            RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ParentKbn = 0 WHERE JimushoID = 'Jalnorex00' AND NaibuID = 2")
+            RunSql("Pap05DB", "DELETE FROM T_FwkVersionControl WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen' AND DataVersion = 2026")
         End Try
     End Sub
 

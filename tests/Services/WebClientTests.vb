@@ -35,8 +35,8 @@ Public Class WebClientTests
 
     <Fact>
     Public Sub ClientLinkageSendsTheClientAndTheChargeStaysLimitedUntilContracted()
-        Sql("Pap05DB", "UPDATE M_FwkSystemInfo SET KomonsakiRenkeiID = 'yk-office01', KomonsakiRenkeiPassword = 'ScvWe1PgUKtc9yZWvMvnfg==' WHERE JimushoID = 'Jalnorex00'")
-        Sql("Pap05DB", "INSERT INTO M_CmmKomonsakiRenkei (JimushoID, KomonsakiID, KomonsakiRenkeiStatus, UpdateKbn, UpdateTime) VALUES ('Jalnorex00', '00001', '0', '1', '2025-04-01')")
+        RunSql("Pap05DB", "UPDATE M_FwkSystemInfo SET KomonsakiRenkeiID = 'yk-office01', KomonsakiRenkeiPassword = 'ScvWe1PgUKtc9yZWvMvnfg==' WHERE JimushoID = 'Jalnorex00'")
+        RunSql("Pap05DB", "INSERT INTO M_CmmKomonsakiRenkei (JimushoID, KomonsakiID, KomonsakiRenkeiStatus, UpdateKbn, UpdateTime) VALUES ('Jalnorex00', '00001', '0', '1', '2025-04-01')")
         Try
             WithRegistry({New String() {"SystemInfo", "YurikagoWebServiceUrl", YurikagoUrl}, New String() {"SystemInfo", "ProxyServer", Nothing}},
                 Sub()
@@ -45,13 +45,13 @@ Public Class WebClientTests
                     Assert.False(yurikago.IsYurikagoKomonsakiUnlimited(OfficeUser()))
                     Dim linked = yurikago.YurikagoKomonsakiUpdate(OfficeUser(), {New YurikagoUpdateData With {.KomonsakiID = "00001", .UpdateKbn = "A"}})
                     Dim clientNo = linked.Single().YurikagoClientNo
-                    Assert.Equal(clientNo, CStr(Sql("Pap05DB", "SELECT YurikagoClientNo FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")))
+                    Assert.Equal(clientNo, CStr(RunSql("Pap05DB", "SELECT YurikagoClientNo FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")))
                     Dim sent = yurikago.GetYurikagoKomonsakiList(OfficeUser()).Tables("T_CAF_CLIENT_M").Select("CLIENT_ID = '" & clientNo & "'").Single()
                     Assert.Equal({"00001", "株式会社サンプル商事", "1"}, {sent("EXTERNAL_ID"), sent("CLIENT_NAME"), sent("CORPORATE")})
                 End Sub)
         Finally
-            Sql("Pap05DB", "DELETE FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")
-            Sql("Pap05DB", "UPDATE M_FwkSystemInfo SET KomonsakiRenkeiID = NULL, KomonsakiRenkeiPassword = NULL WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "DELETE FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemInfo SET KomonsakiRenkeiID = NULL, KomonsakiRenkeiPassword = NULL WHERE JimushoID = 'Jalnorex00'")
         End Try
     End Sub
 
