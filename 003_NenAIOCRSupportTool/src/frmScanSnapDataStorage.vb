@@ -81,7 +81,7 @@ Public Class frmScanSnapDataStorage
 
 
             If chkCreateFolOpen.Checked = True Then
-                System.Diagnostics.Process.Start(rootFolPath)
+                System.Diagnostics.Process.Start("explorer.exe", rootFolPath)
             End If
 
             ' Only cleared on success; after an exception the last progress text stays visible.
@@ -222,7 +222,7 @@ Public Class frmScanSnapDataStorage
 
             ' Reached only when the scan succeeded.
             If chkScanDataFolOpen.Checked = True Then
-                System.Diagnostics.Process.Start(txtScanDataPath.Text)
+                System.Diagnostics.Process.Start("explorer.exe", txtScanDataPath.Text)
             End If
 
             lblProgress.Text = ""

@@ -7,9 +7,9 @@ _web() {
   local i
   mkdir -p "$WEB_STATE/ftp" "$WEB_STATE/empty"
   [ -s "$WEB_STATE/ftp.pw" ] || (umask 077; head -c 12 /dev/urandom | base64 | tr -d '/+=' > "$WEB_STATE/ftp.pw")
+  id -u webftp >/dev/null 2>&1 || useradd --system --no-create-home --home-dir "$WEB_STATE/ftp" --shell /bin/sh webftp
+  echo "webftp:$(cat "$WEB_STATE/ftp.pw")" | chpasswd
   if ! web_up 2121; then
-    id -u webftp >/dev/null 2>&1 || useradd --system --no-create-home --home-dir "$WEB_STATE/ftp" --shell /bin/sh webftp
-    echo "webftp:$(cat "$WEB_STATE/ftp.pw")" | chpasswd
     setsid vsftpd "$ROOT/stubs/WebServices/vsftpd.conf" -olocal_root="$WEB_STATE/ftp" -osecure_chroot_dir="$WEB_STATE/empty" \
       -oxferlog_file="$WEB_STATE/vsftpd.log" -ovsftpd_log_file="$WEB_STATE/vsftpd.log" </dev/null >>"$WEB_STATE/vsftpd.log" 2>&1 &
     echo $! > "$WEB_STATE/vsftpd.pid"
