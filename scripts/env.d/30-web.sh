@@ -1,5 +1,5 @@
 # Web stand-ins (stubs/WebServices): the HTTP server of the cloud Web API and the SOAP services on
-# 127.0.0.1:18080, and vsftpd on 127.0.0.1:2121 (passive 30000-30009) for the ShareBox downloads, with a
+# 127.0.0.1:18080, and vsftpd on 127.0.0.1:2121 (passive 30000-30009) for the ShareBox downloads and the FTP client's uploads, with a
 # local user "webftp" whose password is made once per machine. Sourced by scripts/env.sh; safe to source twice.
 export WEB_STATE="${WEB_STATE:-/tmp/jalnorex-web}"   # maintenance status file, FTP root, logs, pids
 web_up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
