@@ -824,9 +824,9 @@ Public Class Pap05Main
 
             If AccessController.Instance.isCloud() AndAlso uc.User.GroupKbn = "1" Then
                 'e-papAの場合
-                FormController.Instance.Open("frmCmmCloudKigyoTopMenu", Nothing, Nothing)
+                FormController.Instance.Open("frmCmmCloudKigyoTopMenu", Nothing, CType(Nothing, DataHolder))
             Else
-                FormController.Instance.Open("frmCmmTopMenu", Nothing, Nothing)
+                FormController.Instance.Open("frmCmmTopMenu", Nothing, CType(Nothing, DataHolder))
             End If
             LoadFlg = True
 
@@ -987,7 +987,7 @@ Public Class Pap05Main
     ''' <remarks></remarks>
     Private Shared Sub backGWk_timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles backGWk_timer.Tick
         Try
-            If Not backGWk_ResultValue Is Nothing Or JuyoDisp = True Then
+            If Not backGWk_ResultValue Is Nothing Then
                 frmUpdateInfo = New frmFwkUpdateInfo
                 If JuyoDisp = True Then
                     frmUpdateInfo.JuyoInfo = myInfoResultModel
