@@ -518,7 +518,7 @@ Public Class JalnorexMultiRowSheetController
         Dim TargetCellData As MCellManager = m_ManageTable(TargetCellPos.MRow, TargetCellPos.Column, TargetCellPos.Row)
 
         Dim TargetMCell As MCell = m_MySheet(TargetCellPos.MRow, TargetCellPos.Column, TargetCellPos.Row)
-        Dim SourceMCell As MCell = m_MySheet(SourceCellPos.MRow, TargetCellPos.Column, TargetCellPos.Row)
+        Dim SourceMCell As MCell = m_MySheet(SourceCellPos.MRow, SourceCellPos.Column, SourceCellPos.Row)
 
         With TargetCellData
             .BasicBackColor = SourceCellData.BasicBackColor

@@ -45,6 +45,23 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub ItemHelpModeGivesTheCompositeEditorsTheHelpCursorAndTakesItBack()
+            Dim d2 As New JalnorexDateTimeEditor2
+            Dim tel As New JalnorexTelEditor
+            Using screen As FormBase = ShowOnScreen(New TextBox, d2, tel)
+                HelpController.Instance.SetItemHelpMode(screen)
+                Try
+                    Assert.Equal(Cursors.Help, d2.Cursor)
+                    Assert.Equal(Cursors.Help, tel.Cursor)
+                Finally
+                    HelpController.Instance.ClearItemHelpMode(screen)
+                End Try
+                Assert.Equal(Cursors.Default, d2.Cursor)
+                Assert.Equal(Cursors.Default, tel.Cursor)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TelEditorSplitsTheNumberAndTakesOnlyDigits()
             Dim tel As New JalnorexTelEditor
             Using f As Form = Show(New TextBox, tel)

@@ -108,6 +108,32 @@ Namespace Controls
             End Using
         End Sub
 
+        <Fact>
+        Public Sub MainMenuItemsAreDrawnInTheColoursOfTheirState()
+            Dim menu As New JalnorexMainMenu
+            Dim file As MenuItem = menu.MenuItems.Add("ファイル")
+            Dim open As MenuItem = file.MenuItems.Add("開く")
+            Dim closed As MenuItem = file.MenuItems.Add("閉じる")
+            closed.Enabled = False
+            menu.DesingSetting({New JalnorexMainMenuData(file, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing),
+                                New JalnorexMainMenuData(open, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Red, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing),
+                                New JalnorexMainMenuData(closed, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing)})
+            Using f As New Form With {.Menu = menu}
+                Assert.True(open.OwnerDraw)
+                Assert.Equal(Color.Red.ToArgb, DrawnBackground(open, DrawItemState.Selected).ToArgb)
+                Assert.Equal(Color.FromArgb(220, 220, 220).ToArgb, DrawnBackground(closed, DrawItemState.None).ToArgb)
+            End Using
+        End Sub
+
+        ''' <summary>The colour an owner-drawn item paints its bounds with, as the menu asks it to draw itself.</summary>
+        Private Shared Function DrawnBackground(ByVal item As MenuItem, ByVal state As DrawItemState) As Color
+            Using canvas As New Bitmap(120, 20), g As Graphics = Graphics.FromImage(canvas)
+                Dim e As New DrawItemEventArgs(g, SystemFonts.MenuFont, New Rectangle(0, 0, 120, 20), item.Index, state)
+                GetType(MenuItem).GetMethod("OnDrawItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(item, {e})
+                Return canvas.GetPixel(118, 1)
+            End Using
+        End Function
+
         ''' <summary>Types text into the input box the next menu action opens, and presses OK.</summary>
         Private Shared Sub AnswerInputBox(ByVal text As String)
             Dim timer As New Timer With {.Interval = 50}

@@ -281,4 +281,20 @@ Public Class SheetTests
         Assert.Equal(#4/30/2020#, converted.ReturnDate)
     End Sub
 
+    <Fact>
+    Public Sub MultiRowEx2RecordsCarryTheirMarksThroughInsertsAndDeletesAndAValueSetClearsOne()
+        Dim sheet As New JalnorexMultiRowSheetEx2 With {.Template = New Template(2, 1, 1, 1), .MaxMRows = 3}
+        Host(sheet)
+        sheet.Controller.InitSheet()
+        sheet.Controller.SetCellError(New MPosition(1, 0, 0), "入力エラー", "必須項目です。")
+        sheet.Controller.InsertLine(0)
+        Assert.Equal(4, sheet.MaxMRows)
+        Assert.True(sheet.Controller.IsCellError(New MPosition(2, 0, 0)))
+        Assert.False(sheet.Controller.IsCellError(New MPosition(0, 0, 0)))
+        sheet.Controller.DeleteLine(0)
+        Assert.True(sheet.Controller.IsCellError(New MPosition(1, 0, 0)))
+        sheet.Controller.SetDBValue(New MPosition(1, 0, 0), "a")
+        Assert.False(sheet.Controller.IsCellError(New MPosition(1, 0, 0)))
+    End Sub
+
 End Class
