@@ -63,6 +63,47 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub ListsOptionsPickersAndMasksPassTheFocusOnWithEnter()
+            Dim list As New JalnorexList
+            list.Items.Add("一")
+            Dim radio As New JalnorexRadioButton With {.Text = "はい", .Checked = True}
+            Dim picker As New JalnorexColorPicker
+            Dim mask As New JalnorexMaskedEdit
+            Dim box As New TextBox
+            Using f As Form = ShowOnScreen(list, radio, picker, mask, box)
+                Dim order As Control() = {list, radio, picker, mask, box}
+                For i As Integer = 0 To order.Length - 2
+                    TypeInto(order(i), "{ENTER}")
+                    Assert.True(order(i + 1).Focused, order(i).GetType().Name & " did not pass the focus on")
+                Next
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub EnlargingEditorsGrowAwayFromTheirBaseCornerWhileFocused()
+            Dim number As New JalnorexNumericEditor2 With {.ExpansionBasePointSetting = JalnorexNumericEditor2.ExpansionBasePoint.TopRight, .Size = New Size(40, 20)}
+            Dim lines As New JalnorexMultiLineTextBox2 With {.ExpansionBasePointSetting = JalnorexMultiLineTextBox2.ExpansionBasePoint.BottomRight, .MaxRow = 3, .MaxLength = 20, .Size = New Size(60, 30)}
+            Dim other As New TextBox
+            Using f As Form = Show(other, number, lines)
+                number.Left = 300 : lines.Left = 300
+                Dim numberBefore As Rectangle = number.Bounds, linesBefore As Rectangle = lines.Bounds
+                number.Focus()
+                Application.DoEvents()
+                Assert.True(number.Width > numberBefore.Width)
+                Assert.Equal(numberBefore.Right, number.Right)
+                Assert.Equal(numberBefore.Top, number.Top)
+                other.Focus()
+                Application.DoEvents()
+                Assert.Equal(numberBefore, number.Bounds)
+                lines.Focus()
+                Application.DoEvents()
+                Assert.True(lines.Width > linesBefore.Width AndAlso lines.Height > linesBefore.Height)
+                Assert.Equal(linesBefore.Right, lines.Right)
+                Assert.Equal(linesBefore.Bottom, lines.Bottom)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TransparentLabelDrawsItsTextOverTheParent()
             Dim label As New JalnorexTransparentLabel With {.Text = "■■■", .TextAlign = ContentAlignment.MiddleCenter, .IsEllipse = True}
             Using f As Form = Show(label)
