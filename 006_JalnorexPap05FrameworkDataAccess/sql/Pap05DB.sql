@@ -433,6 +433,7 @@ CREATE TABLE M_CmmKomonsakiInfo (
   KomonsakiID nvarchar(10) NOT NULL,
   KomonsakiName nvarchar(100) NULL,
   KomonsakiNameFurigana nvarchar(100) NULL,
+  ShikibetsuNumber nvarchar(20) NULL,
   ZennenNaibuID int NULL,
   ParentNaibuID int NULL,
   ParentKbn bit NOT NULL DEFAULT 0,

@@ -10,10 +10,15 @@ _web() {
   id -u webftp >/dev/null 2>&1 || useradd --system --no-create-home --home-dir "$WEB_STATE/ftp" --shell /bin/sh webftp
   echo "webftp:$(cat "$WEB_STATE/ftp.pw")" | chpasswd
   chown webftp "$WEB_STATE/ftp"
+  # a vsftpd started with another checkout's configuration, or before its last change, is replaced
+  if [ -f "$WEB_STATE/vsftpd.pid" ] && { [ "$(cat "$WEB_STATE/vsftpd.root" 2>/dev/null)" != "$ROOT" ] || [ "$ROOT/stubs/WebServices/vsftpd.conf" -nt "$WEB_STATE/vsftpd.pid" ]; } \
+     && kill "$(cat "$WEB_STATE/vsftpd.pid")" 2>/dev/null; then
+    for i in $(seq 50); do web_up 2121 || break; sleep 0.1; done
+  fi
   if ! web_up 2121; then
     setsid vsftpd "$ROOT/stubs/WebServices/vsftpd.conf" -olocal_root="$WEB_STATE/ftp" -osecure_chroot_dir="$WEB_STATE/empty" \
       -oxferlog_file="$WEB_STATE/vsftpd.log" -ovsftpd_log_file="$WEB_STATE/vsftpd.log" </dev/null >>"$WEB_STATE/vsftpd.log" 2>&1 &
-    echo $! > "$WEB_STATE/vsftpd.pid"
+    echo $! > "$WEB_STATE/vsftpd.pid"; echo "$ROOT" > "$WEB_STATE/vsftpd.root"
   fi
   # a server started from another checkout, or before the last build of bin/WebServices.exe, is replaced
   if [ -f "$WEB_STATE/web.pid" ] && { [ "$(cat "$WEB_STATE/web.root" 2>/dev/null)" != "$ROOT" ] || [ "$ROOT/bin/WebServices.exe" -nt "$WEB_STATE/web.pid" ]; } \
