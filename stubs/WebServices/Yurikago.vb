@@ -70,6 +70,7 @@ Module Yurikago
             stored = sent.Clone()
             Clients(memberID) = stored
         End If
+        stored.Merge(sent.Clone(), True, MissingSchemaAction.Add)
         Dim added As New DataTable("ADDITIONAL_RESULT")
         added.Columns.Add("EXTERNAL_ID")
         added.Columns.Add("CLIENT_ID")
@@ -91,7 +92,9 @@ Module Yurikago
             ElseIf target Is Nothing Then
                 errors.Rows.Add(row("PROCESS_ORDER"), key, row(key))
             ElseIf kbn = "U" Then
-                target.ItemArray = row.ItemArray
+                For Each c As DataColumn In sent.Columns
+                    target(c.ColumnName) = row(c)
+                Next
             Else
                 stored.Rows.Remove(target)
             End If
