@@ -523,6 +523,11 @@ Public Class frmFwkMessageInfo2
             stwr.Close()
 
             txtBrowserMessageShow.Navigate(MsgFilePath)
+            If CannotShow(txtBrowserMessageShow) Then
+                txtBrowserMessageShow.Visible = False
+                txtMessageShow.Visible = True
+                txtMessageShow.Text = HtmlToText(myMessageText)
+            End If
         Else
             MsgFilePath = System.IO.Path.Combine(MsgFolderPath, System.Guid.NewGuid.ToString() & ".txt")
             'テキスト書き出し

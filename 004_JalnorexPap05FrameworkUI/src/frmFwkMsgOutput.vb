@@ -31,6 +31,11 @@ Public Class frmFwkMsgOutput
                 txtBrowserText.Visible = True
                 txtText.Visible = False
                 txtBrowserText.Navigate(myData.MsgFilePath)
+                If CannotShow(txtBrowserText) Then
+                    txtBrowserText.Visible = False
+                    txtText.Visible = True
+                    txtText.Text = HtmlToText(System.IO.File.ReadAllText(myData.MsgFilePath))
+                End If
             Else
                 txtBrowserText.Visible = False
                 txtText.Visible = True

@@ -134,6 +134,7 @@ Public Class frmKaiseiSplash
             If System.IO.File.Exists(TextPath) = False Then Exit Sub
             'パスからWEBpageののURIを生成する。
             Me.txtGaiyo.Url = New System.Uri(TextPath)
+            ShowFileTextInstead(Me.txtGaiyo, TextPath)
 
             If System.IO.File.Exists(PdfPath) Then
                 'ポインタを合わせてクリックされたらファイルを開く

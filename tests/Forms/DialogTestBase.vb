@@ -1,0 +1,108 @@
+Imports System.Linq
+Imports System.Data.SqlClient
+Imports System.Windows.Forms
+Imports Jalnorex.Pap05.Framework.Data
+Imports Jalnorex.Pap05.Framework.DataAccess
+Imports Jalnorex.Pap05.Framework.UI
+
+Namespace Forms
+
+    ''' <summary>
+    ''' Opens the framework's dialogs through their own entries and drives them from a timer on the
+    ''' UI thread, as a user would: each step waits until a form of its type is the topmost one
+    ''' shown, then acts on it (typing, clicking a button, closing it). A step that opens a nested
+    ''' modal dialog keeps the timer running inside that dialog's loop, so the next step acts there.
+    ''' After 20 seconds every dialog is closed and the test fails.
+    ''' </summary>
+    Public MustInherit Class DialogTestBase
+
+        Private ReadOnly m_Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+        Private m_Next As Integer
+        Private m_Timer As Timer
+        Private m_Watch As Stopwatch
+        Protected TimedOut As Boolean
+
+        ''' <summary>The seeded office, user u1 and client 00001 (NaibuID 1).</summary>
+        Protected Shared Function Context(Optional ByVal userID As String = "u1") As UserContextData
+            Dim uc As New UserContextData With {.JimushoID = "Jalnorex00", .SubSystemID = "Nen"}
+            uc.User.UserID = userID
+            uc.User.Password = "pw"
+            uc.Komonsaki.KomonsakiID = "00001"
+            uc.Komonsaki.NaibuID = 1
+            FormController.Instance.UserContext = uc
+            ' The program names its log file at start-up; here it goes to the temp folder.
+            If Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName Is Nothing Then
+                Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-forms-tests.log")
+            End If
+            ' The screens opened by name hang under a root screen, as under the top menu.
+            If FormController.Instance.RootNode Is Nothing Then FormController.Instance.Open("frmFwkMsgOutput", Nothing)
+            Return uc
+        End Function
+
+        Protected Shared Function Sql(ByVal text As String) As Object
+            Using con As SqlConnection = Connection.Create("Pap05DB")
+                con.Open()
+                Return New SqlCommand(text, con).ExecuteScalar()
+            End Using
+        End Function
+
+        ''' <summary>Adds a step acting on the topmost shown form once it is a T.</summary>
+        Protected Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+            m_Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
+            If m_Timer Is Nothing Then
+                m_Watch = Stopwatch.StartNew()
+                m_Timer = New Timer With {.Interval = 50}
+                AddHandler m_Timer.Tick, AddressOf Tick
+                m_Timer.Start()
+            End If
+        End Sub
+
+        ''' <summary>True when every step has run; stops the timer.</summary>
+        Protected Function AllStepsRan() As Boolean
+            If m_Timer IsNot Nothing Then m_Timer.Stop()
+            Return m_Next = m_Steps.Count
+        End Function
+
+        Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+            If m_Watch.Elapsed.TotalSeconds > 20 Then
+                TimedOut = True
+                m_Timer.Stop()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
+                    f.Close()
+                Next
+                Return
+            End If
+            If m_Next >= m_Steps.Count Then Return
+            Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+            If top Is Nothing OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
+            Dim act As Action(Of Form) = m_Steps(m_Next).Value
+            m_Next += 1
+            act(top)
+        End Sub
+
+        ''' <summary>A plain framework screen to own the dialogs, shown with the seeded context.</summary>
+        Protected Shared Function OwnerForm(ByVal uc As UserContextData) As FormBase
+            Dim f As New FormBase With {.UserContext = uc, .Name = "frmTestOwner", .FormID = "frmTestOwner", .HelpID = "frmTestOwner", .IsModalDialog = True}
+            f.Show()
+            Application.DoEvents()
+            Return f
+        End Function
+
+        ''' <summary>A control of the form by its designer name.</summary>
+        Protected Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+            Return CType(f.Controls.Find(name, True)(0), T)
+        End Function
+
+        ''' <summary>Clicks a button of the form as a user does.</summary>
+        Protected Shared Sub Click(ByVal f As Form, ByVal name As String)
+            Find(Of Button)(f, name).PerformClick()
+        End Sub
+
+        ''' <summary>The text the message box shows.</summary>
+        Protected Shared Function MessageText(ByVal f As Form) As String
+            Return Find(Of Control)(f, "txtMessageShow").Text
+        End Function
+
+    End Class
+
+End Namespace
