@@ -572,12 +572,13 @@ Public Class frmFwkMessageInfo2
     End Sub
 
     ''' <summary>
-    ''' Reactivates the previous form and then disposes this one. Callers read the result through
-    ''' the MessageDialogResult property.
+    ''' Reactivates the previous form and then disposes this one when it was shown modeless; a
+    ''' modal one is left to its caller, since a form disposed while closing never ends Mono's modal
+    ''' loop. Callers read the result through the MessageDialogResult property.
     ''' </summary>
     Private Sub frmFwkMessageInfo2_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         FormController.Instance.ActivateLastForm()
-        Me.Dispose()
+        If Not Me.Modal Then Me.Dispose()
     End Sub
 
     ''' <summary>メッセージを別画面に表示し作業するボタン押下時の処理です</summary>

@@ -18,6 +18,9 @@ Namespace Forms
 
         Private ReadOnly m_Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
         Private m_Next As Integer
+        ''' <summary>The form the last step acted on: the next step waits for another one on top.</summary>
+        Private m_Last As Form
+        Private m_Posted As Boolean
         Private m_Timer As Timer
         Private m_Watch As Stopwatch
         Protected TimedOut As Boolean
@@ -72,12 +75,18 @@ Namespace Forms
                 Next
                 Return
             End If
-            If m_Next >= m_Steps.Count Then Return
-            Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
-            If top Is Nothing OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
+            If m_Posted OrElse m_Next >= m_Steps.Count Then Return
+            Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
+            If top Is Nothing OrElse top Is m_Last OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
             Dim act As Action(Of Form) = m_Steps(m_Next).Value
             m_Next += 1
-            act(top)
+            m_Last = top
+            m_Posted = True
+            ' Run outside the tick, so the timer goes on ticking in a dialog the step opens.
+            top.BeginInvoke(New MethodInvoker(Sub()
+                                                  m_Posted = False
+                                                  act(top)
+                                              End Sub))
         End Sub
 
         ''' <summary>A plain framework screen to own the dialogs, shown with the seeded context.</summary>
