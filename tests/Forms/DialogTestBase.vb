@@ -76,6 +76,10 @@ Namespace Forms
                 Return
             End If
             If m_Posted OrElse m_Next >= m_Steps.Count Then Return
+            ' Each shown modal dialog runs one message loop; a further loop on the stack belongs to a
+            ' dialog that has closed and is still returning to its caller.
+            Dim loops As Integer = New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop")
+            If loops > Application.OpenForms.Cast(Of Form).Count(Function(f) f.Visible AndAlso f.Modal) Then Return
             Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
             If top Is Nothing OrElse top Is m_Last OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
             Dim act As Action(Of Form) = m_Steps(m_Next).Value
