@@ -49,6 +49,9 @@ Namespace ServiceGateway
         Public Function CheckSubsystemLisenceLimit(ByVal usercontext As UserContextData) As SubSystemLisenceLimitData
             Return logic.CheckSubsystemLisenceLimit(usercontext)
         End Function
+        Public Function GetConnectionString(ByVal userContext As UserContextData, ByVal dataBaseType As FwkConst.DataBaseType) As String
+            Return logic.GetConnectionString(userContext, dataBaseType)
+        End Function
         Public Function GetDataSetForCheckDssLicenceByDS(ByVal userContext As UserContextData) As ArrayList
             Return logic.GetDataSetForCheckDssLicenceByDS(userContext)
         End Function
