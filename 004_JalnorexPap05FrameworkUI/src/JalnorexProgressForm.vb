@@ -680,8 +680,8 @@ Public Class JalnorexProgressDialog
         Me.thread.ApartmentState = System.Threading.ApartmentState.MTA
         Me.thread.Start()
 
-        ' Blocks the caller until form_Activated sets the event. If the form is never activated,
-        ' Show does not return.
+        ' Blocks the caller until form_Activated sets the event, on the form's first activation or
+        ' display (an X display without a window manager activates no window).
         Me.startEvent.WaitOne()
     End Sub
 
@@ -698,6 +698,7 @@ Public Class JalnorexProgressDialog
     Private Sub Run()
         Me.form = New JalnorexProgressForm()
         AddHandler form.Activated, AddressOf form_Activated
+        AddHandler form.Shown, AddressOf form_Activated
         AddHandler form.btnCancel.Click, AddressOf btnCancel_Click
 
         '初期値

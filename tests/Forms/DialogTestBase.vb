@@ -17,6 +17,7 @@ Namespace Forms
     Public MustInherit Class DialogTestBase
 
         Private ReadOnly m_Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+        Private ReadOnly m_Again As New List(Of Boolean)
         Private m_Next As Integer
         ''' <summary>The form the last step acted on: the next step waits for another one on top.</summary>
         Private m_Last As Form
@@ -38,7 +39,11 @@ Namespace Forms
                 Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-forms-tests.log")
             End If
             ' The screens opened by name hang under a root screen, as under the top menu.
-            If FormController.Instance.RootNode Is Nothing Then FormController.Instance.Open("frmFwkMsgOutput", Nothing)
+            ' At start-up the program also loads the saved guide positions.
+            If FormController.Instance.RootNode Is Nothing Then
+                GuideController.Instance.Load()
+                FormController.Instance.Open("frmFwkMsgOutput", Nothing)
+            End If
             Return uc
         End Function
 
@@ -49,9 +54,14 @@ Namespace Forms
             End Using
         End Function
 
-        ''' <summary>Adds a step acting on the topmost shown form once it is a T.</summary>
-        Protected Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+        ''' <summary>
+        ''' Adds a step acting on the topmost shown form once it is a T; with again, it may be the
+        ''' form the step before acted on (the next step on the same dialog, after it has handled
+        ''' the last one).
+        ''' </summary>
+        Protected Sub WhenShown(Of T As Form)(ByVal act As Action(Of T), Optional ByVal again As Boolean = False)
             m_Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
+            m_Again.Add(again)
             If m_Timer Is Nothing Then
                 m_Watch = Stopwatch.StartNew()
                 m_Timer = New Timer With {.Interval = 50}
@@ -81,7 +91,7 @@ Namespace Forms
             Dim loops As Integer = New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop")
             If loops > Application.OpenForms.Cast(Of Form).Count(Function(f) f.Visible AndAlso f.Modal) Then Return
             Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
-            If top Is Nothing OrElse top Is m_Last OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
+            If top Is Nothing OrElse (top Is m_Last AndAlso Not m_Again(m_Next)) OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
             Dim act As Action(Of Form) = m_Steps(m_Next).Value
             m_Next += 1
             m_Last = top
