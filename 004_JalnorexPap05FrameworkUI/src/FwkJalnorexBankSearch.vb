@@ -603,8 +603,9 @@ Imports Jalnorex.Pap05.Framework.Library.NullReplace
         End If
 
         ' ターゲットにすでに移動している場合、選択されてクローズ
+        ' (Enter on a text that selects no row selects nothing.)
         If isOKClose = True AndAlso _
-            m_IsKeyNextControl = True Then
+            m_IsKeyNextControl = True AndAlso selectData IsNot Nothing Then
             e.FocusInfo = FocusMethod.NextControl
             e.NameSelected = True
             e.Code = code

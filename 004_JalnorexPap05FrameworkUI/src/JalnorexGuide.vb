@@ -22,7 +22,6 @@ Partial Public Class JalnorexGuide
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        m_GuidePosition = GuidePos.AutoPosition
         m_AddGuide = True
         m_IsViewConnect = True
         m_GridCodeWidth = 50
