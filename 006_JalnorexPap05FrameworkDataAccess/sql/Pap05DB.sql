@@ -438,6 +438,7 @@ CREATE TABLE M_CmmKomonsakiInfo (
   ParentNaibuID int NULL,
   ParentKbn bit NOT NULL DEFAULT 0,
   FukusuJigyoKbn bit NOT NULL DEFAULT 0,
+  GroupID int NULL,
   FromJigyoNendo datetime NULL,
   ToJigyoNendo datetime NULL,
   FromBasicJigyoNendo datetime NULL,
@@ -622,7 +623,9 @@ INSERT INTO M_FwkPrintItemGeneral (JimushoID, OutputInitSetting) VALUES
 
 INSERT INTO M_FwkUser (JimushoID, UserID, UserName, UserNameRyakusyo, Password, AdminiPermission, KomonsakiUserKbn, FuncPermissionFlg, KomonsakiPermissionFlg, InternalID, PrintItemSettingKbn, SupplyOrderFlg) VALUES
   ('Jalnorex00', 'u1', N'事務所 太郎', N'太郎', 'pw', 1, 0, 1, 1, 'I0001', '0', 0),
-  ('Jalnorex00', 'k1', N'顧問先 花子', N'花子', 'pw', 0, 1, 0, 0, 'I0002', '0', 0);
+  ('Jalnorex00', 'k1', N'顧問先 花子', N'花子', 'pw', 0, 1, 0, 0, 'I0002', '0', 0),
+  -- the e-PAP cloud user of stubs/WebServices/data/cloud.xml (group G0001 on this database): the cloud checks the password
+  ('Jalnorex00', 'cloud01', N'山田 太郎', N'山田', '', 1, 0, 1, 1, '100001', '0', 0);
 INSERT INTO T_FwkSubSystemPermission (JimushoID, UserID, SubSystemID, UpdateUserID) VALUES
   ('Jalnorex00', 'u1', 'Nen', 'u1');
 INSERT INTO T_FwkKomonsakiPermission (JimushoID, UserID, KomonsakiID) VALUES
@@ -697,8 +700,8 @@ INSERT INTO M_FwkClassInfo (ClassName, SubSystemVersion, AssemblyFile, IsSystem,
   ('frmCmmKomonsakiSelect', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmCmmSubsystemPasswordSetti', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmCmmTodokedeRenkei', 0, 'Common.UI.dll', 1, 'UI'),
-  ('frmCmmKomonsakiInfo', 0, 'Common.UI.dll', 1, 'UI'),
-  ('frmCmmKomonsakiInfoKojin', 0, 'Common.UI.dll', 1, 'UI'),
+  ('frmCmmKomonsakiInfo', 0, 'Common2.UI.dll', 1, 'UI'),
+  ('frmCmmKomonsakiInfoKojin', 0, 'Common2.UI.dll', 1, 'UI'),
   ('frmCmmInfo', 0, 'Common.UI.dll', 1, 'UI'),
   ('frmFwkMsgOutput', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkMessageBoard', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
@@ -711,7 +714,8 @@ INSERT INTO M_FwkClassInfo (ClassName, SubSystemVersion, AssemblyFile, IsSystem,
   ('frmFwkSubSystemPassword', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkUserNotPermission', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
   ('frmFwkNetworkMsg', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
-  ('frmFwkMaintenance', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI');
+  ('frmFwkMaintenance', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI'),
+  ('frmFwkGraphBase', 0, 'Jalnorex.Pap05.Framework.UI.dll', 1, 'UI');
 
 -- Messages shown by ID; %1% and the like are replaced by the caller's parameters.
 INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageLevel) VALUES
