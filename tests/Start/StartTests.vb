@@ -29,40 +29,50 @@ Public Class StartTests
     ''' <summary>Runs body with the steps and returns the texts of the message boxes closed meanwhile.</summary>
     Private Shared Function Drive(body As Action, ParamArray steps() As [Step]) As List(Of String)
         Dim messages As New List(Of String), running As New HashSet(Of Form), done = 0, waiting = 0
+        Dim failure As Exception = Nothing
         Dim watch = Stopwatch.StartNew()
         Using timer As New System.Windows.Forms.Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
                     Dim open = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsDisposed).ToList()
                     Dim box = open.LastOrDefault(Function(f) TypeOf f Is frmFwkMessageInfo OrElse MsgBoxText.DeclaringType.IsInstanceOfType(f))
-                    If box IsNot Nothing Then
-                        messages.Add(If(TypeOf box Is frmFwkMessageInfo, Find(Of Control)(box, "txtMessageShow").Text, CStr(MsgBoxText.GetValue(box))))
-                        box.Close()
-                    ElseIf watch.Elapsed.TotalSeconds > 30 Then
-                        timer.Stop()
-                        open.AsEnumerable().Reverse().ToList().ForEach(Sub(f) f.Close())
-                    ElseIf done < steps.Length AndAlso New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().DeclaringType Is GetType(Application) AndAlso fr.GetMethod().Name = "DoEvents") <= waiting Then
-                        ' not while the program itself lets events through in the middle of its work
-                        Dim s = steps(done)
-                        Dim target = open.LastOrDefault(Function(f) s.Type.IsInstanceOfType(f) AndAlso Not running.Contains(f) AndAlso f.DialogResult = DialogResult.None)
-                        If target IsNot Nothing Then
-                            done += 1
-                            running.Add(target)
-                            target.BeginInvoke(Sub()
-                                                   s.Act(target)
-                                                   running.Remove(target)
-                                               End Sub)
+                    Try
+                        If box IsNot Nothing Then
+                            messages.Add(If(TypeOf box Is frmFwkMessageInfo, Find(Of Control)(box, "txtMessageShow").Text, CStr(MsgBoxText.GetValue(box))))
+                            box.Close()
+                        ElseIf failure IsNot Nothing OrElse watch.Elapsed.TotalSeconds > 30 Then
+                            open.AsEnumerable().Reverse().ToList().ForEach(Sub(f) f.Close())
+                        ElseIf done < steps.Length AndAlso New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().DeclaringType Is GetType(Application) AndAlso fr.GetMethod().Name = "DoEvents") <= waiting Then
+                            ' not while the program itself lets events through in the middle of its work
+                            Dim s = steps(done)
+                            Dim target = open.LastOrDefault(Function(f) s.Type.IsInstanceOfType(f) AndAlso Not running.Contains(f) AndAlso f.DialogResult = DialogResult.None)
+                            If target IsNot Nothing Then
+                                done += 1
+                                running.Add(target)
+                                target.BeginInvoke(Sub()
+                                                       Try
+                                                           s.Act(target)
+                                                       Catch ex As Exception
+                                                           failure = ex
+                                                       Finally
+                                                           running.Remove(target)
+                                                       End Try
+                                                   End Sub)
+                            End If
                         End If
-                    End If
+                    Catch ex As Exception
+                        failure = If(failure, ex)
+                    End Try
                 End Sub
             timer.Start()
             body()
             waiting = 1
-            While (done < steps.Length OrElse running.Count > 0) AndAlso watch.Elapsed.TotalSeconds < 31
+            While (done < steps.Length OrElse running.Count > 0) AndAlso failure Is Nothing AndAlso watch.Elapsed.TotalSeconds < 31
                 Application.DoEvents()
                 Thread.Sleep(20)
             End While
         End Using
+        If failure IsNot Nothing Then Throw New Exception("a step failed", failure)
         Assert.Equal(steps.Length, done)
         Return messages
     End Function
@@ -107,7 +117,7 @@ Public Class StartTests
         Return New frmLogin With {.UserContext = uc, .TerminalName = terminal, .TerminalGuid = terminal & "-guid", .TimeOut = 15}
     End Function
 
-    ''' <summary>Forgets the screen tree and remembered positions an earlier test left, as a new start of the program has none.</summary>
+    ''' <summary>Forgets the screen tree and remembered positions, as a new start of the program has none (before and after a test).</summary>
     Private Shared Sub NewStart()
         GetType(FormController).GetField("m_RootNode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(FormController.Instance, Nothing)
         GetType(GuideController).GetField("GuideDS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(GuideController.Instance, New DataSet)
@@ -196,6 +206,7 @@ Public Class StartTests
                                                    seen.AddRange({f.Name, SideMenuController.IsShowSideMenu(), LoginRows("u1")})
                                                    f.Close()
                                                End Sub))
+        NewStart()
         Assert.Empty(messages)
         Assert.Equal(New Object() {"frmCmmTopMenu", True, 1}, seen.ToArray())
         Assert.Equal(0, LoginRows("u1"))
@@ -229,6 +240,7 @@ Public Class StartTests
             Assert.NotNull(zip)
         Finally
             menu.Dispose()
+            NewStart()
         End Try
     End Sub
 
@@ -287,6 +299,7 @@ Public Class StartTests
             Press(menu, "btnGraph", CloseIt(Of frmFwkGraphBase)())
         Finally
             menu.Dispose()
+            NewStart()
         End Try
     End Sub
 
