@@ -303,4 +303,24 @@ Public Class StartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ClientSelectWritesTheChosenClientToTheScreenThatOpenedIt()
+        Dim menu = TopMenu("u1")
+        Try
+            ' as the header's client change creates it: by name from Common.UI.dll, with the screen it changes
+            Dim dialog = CType(InstanceUtil.CreateInstance2("Common.UI.dll", "frmCmmKomonsakiSelect", InstanceUtil.PathType.Default, False, False, New Object() {menu}), FormBase)
+            Drive(Sub() FormController.Instance.ShowDialog(dialog, menu), [On](Of KomonsakiSelectBase)(Sub(f)
+                                                                                                    Dim list = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtKomonsakiList")
+                                                                                                    Dim cell = list.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(1, 0))
+                                                                                                    Controls.UiDriver.Click(list, New Point(cell.X + 5, cell.Y + 5), twice:=True)
+                                                                                                End Sub))
+            Assert.Equal("00001", menu.UserContext.Komonsaki.KomonsakiID)
+            Assert.Equal(1, menu.UserContext.Komonsaki.NaibuID)
+            Assert.Equal(12, menu.UserContext.Komonsaki.ShimebiMonth)
+        Finally
+            menu.Dispose()
+            NewStart()
+        End Try
+    End Sub
+
 End Class
