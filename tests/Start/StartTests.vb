@@ -14,6 +14,21 @@ Imports Xunit
 ''' each step once a form of its type is the topmost one shown.
 ''' </summary>
 Public Class StartTests
+    Implements IDisposable
+
+    Private Shared ReadOnly RootNode As FieldInfo = GetType(FormController).GetField("m_RootNode", BindingFlags.NonPublic Or BindingFlags.Instance)
+    Private Shared ReadOnly GuideDS As FieldInfo = GetType(GuideController).GetField("GuideDS", BindingFlags.NonPublic Or BindingFlags.Instance)
+    ''' <summary>The screen tree and remembered positions of the process before the test, put back after it.</summary>
+    Private ReadOnly saved As Object() = {RootNode.GetValue(FormController.Instance), GuideDS.GetValue(GuideController.Instance)}
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If saved(0) IsNot Nothing AndAlso CType(saved(0), FormController.FormNode).Form.IsDisposed Then
+            NewStart()   ' the program's exit closed every form of the process: the next start begins anew
+        Else
+            RootNode.SetValue(FormController.Instance, saved(0))
+            GuideDS.SetValue(GuideController.Instance, saved(1))
+        End If
+    End Sub
 
     Private Shared ReadOnly MsgBoxText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
 
@@ -117,10 +132,10 @@ Public Class StartTests
         Return New frmLogin With {.UserContext = uc, .TerminalName = terminal, .TerminalGuid = terminal & "-guid", .TimeOut = 15}
     End Function
 
-    ''' <summary>Forgets the screen tree and remembered positions, as a new start of the program has none (before and after a test).</summary>
+    ''' <summary>Forgets the screen tree and remembered positions, as a new start of the program has none.</summary>
     Private Shared Sub NewStart()
-        GetType(FormController).GetField("m_RootNode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(FormController.Instance, Nothing)
-        GetType(GuideController).GetField("GuideDS", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(GuideController.Instance, New DataSet)
+        RootNode.SetValue(FormController.Instance, Nothing)
+        GuideDS.SetValue(GuideController.Instance, New DataSet)
     End Sub
 
     <Fact>
@@ -194,22 +209,30 @@ Public Class StartTests
                                 End Sub)
         other.Start()
         held.WaitOne()
-        Dim refused = Drive(Sub() Pap05Main.Main({}))
-        release.Set()
-        other.Join()
-        Assert.Equal({"e-PAPが起動中です。"}, refused)
+        Try
+            Dim refused = Drive(Sub() Pap05Main.Main({}))
+            release.Set()
+            other.Join()
+            Assert.Equal({"e-PAPが起動中です。"}, refused)
 
-        NewStart()
-        Dim seen As New List(Of Object)
-        Dim messages = Drive(Sub() Pap05Main.Main({}), Login("u1", "pw"),
-                             [On](Of MenuBase)(Sub(f)
-                                                   seen.AddRange({f.Name, SideMenuController.IsShowSideMenu(), LoginRows("u1")})
-                                                   f.Close()
-                                               End Sub))
-        NewStart()
-        Assert.Empty(messages)
-        Assert.Equal(New Object() {"frmCmmTopMenu", True, 1}, seen.ToArray())
-        Assert.Equal(0, LoginRows("u1"))
+            NewStart()
+            Dim seen As New List(Of Object)
+            Dim messages = Drive(Sub() Pap05Main.Main({}), Login("u1", "pw"),
+                                 [On](Of MenuBase)(Sub(f)
+                                                       seen.AddRange({f.Name, SideMenuController.IsShowSideMenu(), LoginRows("u1")})
+                                                       f.Close()
+                                                   End Sub))
+            Assert.Empty(messages)
+            Assert.Equal(New Object() {"frmCmmTopMenu", True, 1}, seen.ToArray())
+            Assert.Equal(0, LoginRows("u1"))
+        Finally
+            release.Set()
+            ' each start hooked the program's error handlers into this process
+            For i = 1 To 2
+                RemoveHandler Application.ThreadException, AddressOf Pap05Main.ExceptionHandler
+                RemoveHandler AppDomain.CurrentDomain.UnhandledException, AddressOf Pap05Main.UnhandledExceptionHandler
+            Next
+        End Try
     End Sub
 
     ''' <summary>Opens the top menu through the class info as the program does, for the user given.</summary>
@@ -240,7 +263,6 @@ Public Class StartTests
             Assert.NotNull(zip)
         Finally
             menu.Dispose()
-            NewStart()
         End Try
     End Sub
 
@@ -299,7 +321,6 @@ Public Class StartTests
             Press(menu, "btnGraph", CloseIt(Of frmFwkGraphBase)())
         Finally
             menu.Dispose()
-            NewStart()
         End Try
     End Sub
 
@@ -319,7 +340,6 @@ Public Class StartTests
             Assert.Equal(12, menu.UserContext.Komonsaki.ShimebiMonth)
         Finally
             menu.Dispose()
-            NewStart()
         End Try
     End Sub
 
