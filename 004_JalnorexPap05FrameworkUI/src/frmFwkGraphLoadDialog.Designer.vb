@@ -39,7 +39,6 @@ Partial Class frmFwkGraphLoadDialog
         'btnLoad
         '
         Me.btnLoad.BackColorInternal = System.Drawing.SystemColors.ControlLight
-        Me.btnLoad.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnLoad.ExecuteEnterClick = False
         Me.btnLoad.Location = New System.Drawing.Point(364, 288)
         Me.btnLoad.MoveShiftEnter = True

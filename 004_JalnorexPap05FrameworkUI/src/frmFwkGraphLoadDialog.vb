@@ -75,7 +75,6 @@ Public Class frmFwkGraphLoadDialog
         End Set
     End Property
 
-    Private IsClose As Boolean = True
     Private IsCellDoubleClick As Boolean = False
 #End Region
 
@@ -201,17 +200,16 @@ Public Class frmFwkGraphLoadDialog
         Dim c() As DataRow = myData.Tables(n_SaveDataInfo).Select("SaveName='" & Jalnorex.Pap05.Framework.Library.Strings.EscapeQ(CStr(shtMain(0, shtMain.ActivePosition.Row).Value), False) & "'")
         If c.Length = 0 Then
             UIUtil.ShowInfomationMessage("ファイルが選択されていません、ファイルを選択してください。", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, False)
-            IsClose = False
             Return
         End If
         If Not CStr(c(0).Item(n_IsCreate)) = "" Then
             UIUtil.ShowInfomationMessage("選択されたデータは、現在のプログラムのバージョンでは開くことが出来ません。", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, False)
-            IsClose = False
             Return
         End If
         m_ReturnPath = CStr(c(0).Item(n_FileName))
         m_ReturnSaveName = CStr(c(0).Item(n_SaveName))
         m_ReturnFormID = CStr(c(0).Item(n_FormID))
+        Me.DialogResult = DialogResult.OK
 
     End Sub
 
@@ -251,14 +249,6 @@ Public Class frmFwkGraphLoadDialog
         m_ReturnFormID = Nothing
     End Sub
 
-    Private Sub frmFwkGraphLoadDialog_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-
-        If IsClose = False Then
-            e.Cancel = True
-            IsClose = True
-            Return
-        End If
-    End Sub
 
     Private Sub ColumnHeaders_HeaderClick(ByVal sender As System.Object, ByVal e As GrapeCity.Win.ElTabelle.ClickEventArgs) Handles ColumnHeaders.HeaderClick
         If shtMain.MaxRows = 0 Then

@@ -79,7 +79,6 @@ Partial Class frmFwkGraphSaveDialog
         'btnSave
         '
         Me.btnSave.BackColorInternal = System.Drawing.SystemColors.ControlLight
-        Me.btnSave.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnSave.ExecuteEnterClick = False
         Me.btnSave.Location = New System.Drawing.Point(364, 332)
         Me.btnSave.MoveShiftEnter = True

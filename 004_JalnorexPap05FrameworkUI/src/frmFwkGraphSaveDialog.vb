@@ -42,10 +42,6 @@ Public Class frmFwkGraphSaveDialog
     ''' <remarks>戻り値として参照する値を設定</remarks>
     Private m_ReturnSaveName As String
 
-    ''' <summary>閉じていいか否か</summary>
-    ''' <remarks>保存用フラグ True:閉じてOK False:閉じない</remarks>
-    Private IsClose As Boolean = True
-
 #Region " プロパティ "
 
     ''' <summary>戻り値として参照する値を設定(行)</summary>
@@ -227,7 +223,6 @@ Public Class frmFwkGraphSaveDialog
             ' characters and edge spaces.
             UIUtil.ShowErrorMessage("ファイル名が未入力です。" & ControlChars.CrLf & "一文字以上の文字列を入力してください。", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand, False)
             'ユーザーに保存を中止されたと思われたい
-            Me.IsClose = False
             Exit Sub
         End If
 
@@ -237,7 +232,6 @@ Public Class frmFwkGraphSaveDialog
         If FindSaveInfo.Length > 0 Then
             If UIUtil.ShowConfirmMessage("すでに同名のファイルが存在します。" & ControlChars.CrLf & "置換えて保存しますか？", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, False) <> Windows.Forms.DialogResult.Yes Then
                 'ユーザーに保存を中止されたと思われたい
-                Me.IsClose = False
                 Exit Sub
             End If
         End If
@@ -254,7 +248,7 @@ Public Class frmFwkGraphSaveDialog
         Me.m_ReturnSaveName = chooseSaveName
 
         '閉じる
-        Me.CloseMe()
+        Me.DialogResult = Windows.Forms.DialogResult.OK
 
     End Sub
 
@@ -267,23 +261,6 @@ Public Class frmFwkGraphSaveDialog
         ' Nothing in both return values tells the caller nothing was chosen.
         Me.m_ReturnSaveName = Nothing
         Me.CloseMe()
-    End Sub
-
-    ''' <summary>ウィンドウを閉じていいか否か</summary>
-    ''' <param name="sender">呼び元オブジェクト</param>
-    ''' <param name="e">呼び元イベントクラス</param>
-    Private Sub frmFwkGraphSaveDialog_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-
-        ' btnSave has DialogResult OK, so the dialog starts closing after its Click handler even
-        ' when validation stopped the save. The flag cancels that one close and is reset, so the
-        ' next close, including Cancel, goes through.
-        If IsClose = False Then
-            e.Cancel = True
-            Me.IsClose = True
-        Else
-            Exit Sub
-        End If
-
     End Sub
 
     ''' <summary>ヘッダークリックイベント

@@ -63,9 +63,11 @@ Namespace Forms
             m_Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
             m_Again.Add(again)
             If m_Timer Is Nothing Then
-                m_Watch = Stopwatch.StartNew()
                 m_Timer = New Timer With {.Interval = 50}
                 AddHandler m_Timer.Tick, AddressOf Tick
+            End If
+            If Not m_Timer.Enabled Then
+                m_Watch = Stopwatch.StartNew()
                 m_Timer.Start()
             End If
         End Sub

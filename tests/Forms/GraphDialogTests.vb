@@ -1,0 +1,104 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Jalnorex.Pap05.Framework.Data
+Imports Jalnorex.Pap05.Framework.UI
+Imports Xunit
+
+Namespace Forms
+
+    ''' <summary>A chart screen of a subsystem: version 1 of its saved layout.</summary>
+    Public Class TestGraphScreen
+        Inherits frmFwkGraphBase
+        Public Sub New()
+            FormVersion = "1"
+        End Sub
+    End Class
+
+    ''' <summary>The save and load dialogs of the chart screens, on saves in the client's export folder.</summary>
+    Public Class GraphDialogTests
+        Inherits DialogTestBase
+
+        Private m_Export As String
+
+        ''' <summary>A save "A" of TestGraphScreen, made by the screen itself.</summary>
+        Private Function SeedSave(ByVal uc As UserContextData) As String
+            m_Export = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+            Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & m_Export & "' WHERE JimushoID = 'Jalnorex00'")
+            Dim folder As String = Path.Combine(m_Export, "00001", "グラフデータ")
+            Using screen As New TestGraphScreen With {.UserContext = uc}
+                screen.SaveChartData(Path.Combine(folder, "A.Zip"), "A")
+            End Using
+            Return folder
+        End Function
+
+        Private Sub ClearSaves()
+            Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+            If Directory.Exists(m_Export) Then Directory.Delete(m_Export, True)
+        End Sub
+
+        Private Shared Function Names(ByVal f As Form) As String
+            Dim sheet As GrapeCity.Win.ElTabelle.Sheet = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtMain")
+            Return String.Join(",", Enumerable.Range(0, sheet.MaxRows).Select(Function(r) CStr(sheet(0, r).Value)))
+        End Function
+
+        <Fact>
+        Public Sub ASaveUnderAnExistingNameIsAskedForAndANewNameIsHandedBack()
+            Dim uc As UserContextData = Context()
+            Dim folder As String = SeedSave(uc)
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim listed As String = Nothing, asked As String = Nothing
+            Try
+                WhenShown(Of frmFwkGraphSaveDialog)(Sub(f)
+                                                        listed = Names(f)
+                                                        Find(Of Control)(f, "txtFileName").Text = "A"
+                                                        Click(f, "btnSave")
+                                                    End Sub)
+                WhenShown(Of frmFwkMessageInfo)(Sub(f)
+                                                    asked = MessageText(f)
+                                                    Click(f, "btnNo")
+                                                End Sub)
+                WhenShown(Of frmFwkGraphSaveDialog)(Sub(f)
+                                                        Find(Of Control)(f, "txtFileName").Text = "B"
+                                                        Click(f, "btnSave")
+                                                    End Sub)
+                Dim dialog As New frmFwkGraphSaveDialog
+                FormController.Instance.ShowDialog(dialog, owner)
+                Assert.True(AllStepsRan())
+                Assert.Equal("A", listed)
+                Assert.StartsWith("すでに同名のファイルが存在します。", asked)
+                Assert.Equal("B", dialog.ReturnSaveName)
+                Assert.Equal(Path.GetFullPath(Path.Combine(folder, "B.Zip")), Path.GetFullPath(dialog.ReturnPath.Replace("\", "/")))
+            Finally
+                owner.Dispose()
+                ClearSaves()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub AfterADeleteIsCancelledTheNextCancelClosesAndALoadHandsBackTheSave()
+            Dim uc As UserContextData = Context()
+            SeedSave(uc)
+            Dim owner As FormBase = OwnerForm(uc)
+            Try
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f) Click(f, "btnDelete"))
+                WhenShown(Of frmFwkMessageInfo)(Sub(f) Click(f, "btnNo"))
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f) Click(f, "btnCancel"))
+                Assert.Equal(DialogResult.Cancel, FormController.Instance.ShowDialog(New frmFwkGraphLoadDialog, owner))
+                Assert.True(AllStepsRan())
+
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f) Click(f, "btnLoad"))
+                Dim dialog As New frmFwkGraphLoadDialog
+                Assert.Equal(DialogResult.OK, FormController.Instance.ShowDialog(dialog, owner))
+                Assert.True(AllStepsRan())
+                Assert.Equal("A", dialog.ReturnSaveName)
+                Assert.Equal("TestGraphScreen", dialog.ReturnFormID)
+            Finally
+                owner.Dispose()
+                ClearSaves()
+            End Try
+        End Sub
+
+    End Class
+
+End Namespace
