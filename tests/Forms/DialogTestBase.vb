@@ -22,6 +22,8 @@ Namespace Forms
         ''' <summary>The form the last step acted on: the next step waits for another one on top.</summary>
         Private m_Last As Form
         Private m_Posted As Boolean
+        ''' <summary>The message-loop depth at which each step still running started.</summary>
+        Private ReadOnly m_Running As New Stack(Of Integer)
         Private m_Timer As Timer
         Private m_Watch As Stopwatch
         Protected TimedOut As Boolean
@@ -89,9 +91,12 @@ Namespace Forms
             End If
             If m_Posted OrElse m_Next >= m_Steps.Count Then Return
             ' Each shown modal dialog runs one message loop; a further loop on the stack belongs to a
-            ' dialog that has closed and is still returning to its caller.
+            ' dialog that has closed and is still returning to its caller. A step still running
+            ' lets the next one act only in a dialog it opened (a loop deeper than its own), not in
+            ' messages it pumps itself (DoEvents).
             Dim loops As Integer = New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop")
             If loops > Application.OpenForms.Cast(Of Form).Count(Function(f) f.Visible AndAlso f.Modal) Then Return
+            If m_Running.Count > 0 AndAlso loops <= m_Running.Peek() Then Return
             Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
             If top Is Nothing OrElse (top Is m_Last AndAlso Not m_Again(m_Next)) OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
             Dim act As Action(Of Form) = m_Steps(m_Next).Value
@@ -101,7 +106,12 @@ Namespace Forms
             ' Run outside the tick, so the timer goes on ticking in a dialog the step opens.
             top.BeginInvoke(New MethodInvoker(Sub()
                                                   m_Posted = False
-                                                  act(top)
+                                                  m_Running.Push(New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop"))
+                                                  Try
+                                                      act(top)
+                                                  Finally
+                                                      m_Running.Pop()
+                                                  End Try
                                               End Sub))
         End Sub
 
