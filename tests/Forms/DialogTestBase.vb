@@ -133,6 +133,15 @@ Namespace Forms
             Find(Of Button)(f, name).PerformClick()
         End Sub
 
+        Private Shared ReadOnly WndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+        ''' <summary>A key pressed in a control, as the message loop hands it over (key down).</summary>
+        Protected Shared Sub PressKey(ByVal c As Control, ByVal key As Keys)
+            Dim m As Message = Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+            If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then WndProc.Invoke(c, {m})
+            Application.DoEvents()
+        End Sub
+
         ''' <summary>The text the message box shows.</summary>
         Protected Shared Function MessageText(ByVal f As Form) As String
             Return Find(Of Control)(f, "txtMessageShow").Text

@@ -1,5 +1,4 @@
 Imports System.Linq
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Jalnorex.Pap05.Framework.Data
 Imports Jalnorex.Pap05.Framework.UI
@@ -10,15 +9,6 @@ Namespace Forms
     ''' <summary>The input guides on a text box of a shown screen: the view guide and the bank search.</summary>
     Public Class GuideTests
         Inherits DialogTestBase
-
-        Private Shared ReadOnly WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic)
-
-        ''' <summary>A key pressed in the focused control, as the message loop hands it over.</summary>
-        Private Shared Sub PressKey(ByVal c As Control, ByVal key As Keys)
-            Dim m As Message = Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)
-            If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then WndProc.Invoke(c, {m})
-            Application.DoEvents()
-        End Sub
 
         Private Shared Function OpenGuide(Of T As Form)() As T
             Application.DoEvents()
