@@ -22,6 +22,7 @@ Namespace Forms
         ''' <summary>The form the last step acted on: the next step waits for another one on top.</summary>
         Private m_Last As Form
         Private m_Posted As Boolean
+        Private m_Failure As Exception
         ''' <summary>The message-loop depth at which each step still running started.</summary>
         Private ReadOnly m_Running As New Stack(Of Integer)
         Private m_Timer As Timer
@@ -74,9 +75,10 @@ Namespace Forms
             End If
         End Sub
 
-        ''' <summary>True when every step has run; stops the timer.</summary>
+        ''' <summary>True when every step has run; stops the timer and passes on a step's failure.</summary>
         Protected Function AllStepsRan() As Boolean
             If m_Timer IsNot Nothing Then m_Timer.Stop()
+            If m_Failure IsNot Nothing Then Throw New Exception("a step failed", m_Failure)
             Return m_Next = m_Steps.Count
         End Function
 
@@ -109,6 +111,9 @@ Namespace Forms
                                                   m_Running.Push(New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop"))
                                                   Try
                                                       act(top)
+                                                  Catch ex As Exception
+                                                      If m_Failure Is Nothing Then m_Failure = ex
+                                                      top.Close()
                                                   Finally
                                                       m_Running.Pop()
                                                   End Try
@@ -128,9 +133,16 @@ Namespace Forms
             Return CType(f.Controls.Find(name, True)(0), T)
         End Function
 
-        ''' <summary>Clicks a button of the form as a user does.</summary>
+        ''' <summary>Clicks a button of the form as a user does (with the mouse where the button takes no focus).</summary>
         Protected Shared Sub Click(ByVal f As Form, ByVal name As String)
-            Find(Of Button)(f, name).PerformClick()
+            Dim b As Button = Find(Of Button)(f, name)
+            If b.CanSelect Then
+                b.PerformClick()
+            Else
+                Dim at As New IntPtr((b.Height \ 2) << 16 Or (b.Width \ 2))
+                WndProc.Invoke(b, {Message.Create(b.Handle, &H201, New IntPtr(1), at)})
+                WndProc.Invoke(b, {Message.Create(b.Handle, &H202, IntPtr.Zero, at)})
+            End If
         End Sub
 
         Private Shared ReadOnly WndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
