@@ -91,6 +91,31 @@ Namespace Forms
             End Using
         End Sub
 
+
+        ''' <summary>A screen opened by name takes back the size it was closed at (positions are kept per screen and depth).</summary>
+        <Fact>
+        Public Sub AScreenReopensAtTheSizeItWasClosedAt()
+            Context()
+            Dim open = Function() As frmFwkMessageBoard
+                           FormController.Instance.Open("frmFwkMessageBoard", FormController.Instance.RootNode.Form)
+                           Application.DoEvents()
+                           Return Application.OpenForms.OfType(Of frmFwkMessageBoard).Single()
+                       End Function
+            Dim board As frmFwkMessageBoard = open()
+            Dim size As New Size(board.Width + 120, board.Height + 60)
+            board.Size = size
+            Application.DoEvents()
+            board.Close()
+            Application.DoEvents()
+            board = open()
+            Try
+                Assert.Equal(size, board.Size)
+            Finally
+                board.Close()
+                Application.DoEvents()
+            End Try
+        End Sub
+
     End Class
 
 End Namespace

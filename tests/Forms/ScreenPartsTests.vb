@@ -21,7 +21,7 @@ Namespace Forms
                 AddHandler progress.Cancel, Sub() cancelled = True
                 progress.Show(owner)
                 progress.Value = 5
-                Dim form As JalnorexProgressForm = Application.OpenForms.OfType(Of JalnorexProgressForm).Single()
+                Dim form As JalnorexProgressForm = Application.OpenForms.OfType(Of JalnorexProgressForm).Last(Function(f) f.Text = "処理中")
                 Assert.Equal(5, CInt(form.Invoke(Function() Find(Of Infragistics.Win.UltraWinProgressBar.UltraProgressBar)(form, "prgProgress").Value)))
                 form.Invoke(Sub() Find(Of Button)(form, "btnCancel").PerformClick())
                 Assert.True(cancelled)

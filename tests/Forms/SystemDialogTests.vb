@@ -110,6 +110,16 @@ Namespace Forms
             Assert.Equal("データを選択してください。", asked)
         End Sub
 
+
+        <Fact>
+        Public Sub ThePermissionNoticeClosesOnItsButton()
+            WhenShown(Of frmFwkUserNotPermission)(Sub(f) Click(f, "btnClose"))
+            Using f As New frmFwkUserNotPermission
+                Assert.Equal(DialogResult.Cancel, f.ShowDialog())
+            End Using
+            Assert.True(AllStepsRan())
+        End Sub
+
     End Class
 
 End Namespace
