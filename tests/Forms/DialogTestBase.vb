@@ -15,6 +15,7 @@ Namespace Forms
     ''' After 20 seconds every dialog is closed and the test fails.
     ''' </summary>
     Public MustInherit Class DialogTestBase
+        Implements IDisposable
 
         Private ReadOnly m_Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
         Private ReadOnly m_Again As New List(Of Boolean)
@@ -28,6 +29,11 @@ Namespace Forms
         Private m_Timer As Timer
         Private m_Watch As Stopwatch
         Protected TimedOut As Boolean
+
+        ''' <summary>The driver stops with its test, whether or not all its steps ran.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If m_Timer IsNot Nothing Then m_Timer.Dispose()
+        End Sub
 
         ''' <summary>The seeded office, user u1 and client 00001 (NaibuID 1).</summary>
         Protected Shared Function Context(Optional ByVal userID As String = "u1") As UserContextData

@@ -17,7 +17,7 @@ Namespace Forms
             Dim owner As FormBase = OwnerForm(uc)
             Dim cancelled As Boolean = False
             Try
-                Dim progress As New JalnorexProgressDialog With {.Maximum = 10, .UseCancel = True, .NotClosedSleep = True, .Title = "処理中"}
+                Dim progress As New JalnorexProgressDialog With {.Maximum = 10, .UseCancel = True, .Title = "処理中"}
                 AddHandler progress.Cancel, Sub() cancelled = True
                 progress.Show(owner)
                 progress.Value = 5
