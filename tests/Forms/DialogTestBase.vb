@@ -15,6 +15,7 @@ Namespace Forms
     ''' After 20 seconds every dialog is closed and the test fails.
     ''' </summary>
     Public MustInherit Class DialogTestBase
+        Implements IDisposable
 
         Private ReadOnly m_Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
         Private ReadOnly m_Again As New List(Of Boolean)
@@ -22,9 +23,17 @@ Namespace Forms
         ''' <summary>The form the last step acted on: the next step waits for another one on top.</summary>
         Private m_Last As Form
         Private m_Posted As Boolean
+        Private m_Failure As Exception
+        ''' <summary>The message-loop depth at which each step still running started.</summary>
+        Private ReadOnly m_Running As New Stack(Of Integer)
         Private m_Timer As Timer
         Private m_Watch As Stopwatch
         Protected TimedOut As Boolean
+
+        ''' <summary>The driver stops with its test, whether or not all its steps ran.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If m_Timer IsNot Nothing Then m_Timer.Dispose()
+        End Sub
 
         ''' <summary>The seeded office, user u1 and client 00001 (NaibuID 1).</summary>
         Protected Shared Function Context(Optional ByVal userID As String = "u1") As UserContextData
@@ -63,16 +72,19 @@ Namespace Forms
             m_Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
             m_Again.Add(again)
             If m_Timer Is Nothing Then
-                m_Watch = Stopwatch.StartNew()
                 m_Timer = New Timer With {.Interval = 50}
                 AddHandler m_Timer.Tick, AddressOf Tick
+            End If
+            If Not m_Timer.Enabled Then
+                m_Watch = Stopwatch.StartNew()
                 m_Timer.Start()
             End If
         End Sub
 
-        ''' <summary>True when every step has run; stops the timer.</summary>
+        ''' <summary>True when every step has run; stops the timer and passes on a step's failure.</summary>
         Protected Function AllStepsRan() As Boolean
             If m_Timer IsNot Nothing Then m_Timer.Stop()
+            If m_Failure IsNot Nothing Then Throw New Exception("a step failed", m_Failure)
             Return m_Next = m_Steps.Count
         End Function
 
@@ -87,9 +99,12 @@ Namespace Forms
             End If
             If m_Posted OrElse m_Next >= m_Steps.Count Then Return
             ' Each shown modal dialog runs one message loop; a further loop on the stack belongs to a
-            ' dialog that has closed and is still returning to its caller.
+            ' dialog that has closed and is still returning to its caller. A step still running
+            ' lets the next one act only in a dialog it opened (a loop deeper than its own), not in
+            ' messages it pumps itself (DoEvents).
             Dim loops As Integer = New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop")
             If loops > Application.OpenForms.Cast(Of Form).Count(Function(f) f.Visible AndAlso f.Modal) Then Return
+            If m_Running.Count > 0 AndAlso loops <= m_Running.Peek() Then Return
             Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
             If top Is Nothing OrElse (top Is m_Last AndAlso Not m_Again(m_Next)) OrElse Not m_Steps(m_Next).Key.IsInstanceOfType(top) Then Return
             Dim act As Action(Of Form) = m_Steps(m_Next).Value
@@ -99,7 +114,15 @@ Namespace Forms
             ' Run outside the tick, so the timer goes on ticking in a dialog the step opens.
             top.BeginInvoke(New MethodInvoker(Sub()
                                                   m_Posted = False
-                                                  act(top)
+                                                  m_Running.Push(New StackTrace().GetFrames().Count(Function(fr) fr.GetMethod().Name = "RunLoop"))
+                                                  Try
+                                                      act(top)
+                                                  Catch ex As Exception
+                                                      If m_Failure Is Nothing Then m_Failure = ex
+                                                      top.Close()
+                                                  Finally
+                                                      m_Running.Pop()
+                                                  End Try
                                               End Sub))
         End Sub
 
@@ -116,9 +139,25 @@ Namespace Forms
             Return CType(f.Controls.Find(name, True)(0), T)
         End Function
 
-        ''' <summary>Clicks a button of the form as a user does.</summary>
+        ''' <summary>Clicks a button of the form as a user does (with the mouse where the button takes no focus).</summary>
         Protected Shared Sub Click(ByVal f As Form, ByVal name As String)
-            Find(Of Button)(f, name).PerformClick()
+            Dim b As Button = Find(Of Button)(f, name)
+            If b.CanSelect Then
+                b.PerformClick()
+            Else
+                Dim at As New IntPtr((b.Height \ 2) << 16 Or (b.Width \ 2))
+                WndProc.Invoke(b, {Message.Create(b.Handle, &H201, New IntPtr(1), at)})
+                WndProc.Invoke(b, {Message.Create(b.Handle, &H202, IntPtr.Zero, at)})
+            End If
+        End Sub
+
+        Private Shared ReadOnly WndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+        ''' <summary>A key pressed in a control, as the message loop hands it over (key down).</summary>
+        Protected Shared Sub PressKey(ByVal c As Control, ByVal key As Keys)
+            Dim m As Message = Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+            If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then WndProc.Invoke(c, {m})
+            Application.DoEvents()
         End Sub
 
         ''' <summary>The text the message box shows.</summary>
