@@ -48,9 +48,14 @@ Namespace Forms
                 Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-forms-tests.log")
             End If
             ' The screens opened by name hang under a root screen, as under the top menu.
-            ' At start-up the program also loads the saved guide positions.
-            If FormController.Instance.RootNode Is Nothing Then
-                GuideController.Instance.Load()
+            ' At start-up the program also loads the saved guide positions (once: a start made by
+            ' another test may have loaded them). A root left closed by another test is forgotten.
+            If FormController.Instance.RootNode Is Nothing OrElse FormController.Instance.RootNode.Form.IsDisposed Then
+                Try
+                    GuideController.Instance.Load()
+                Catch ex As DuplicateNameException
+                End Try
+                GetType(FormController).GetField("m_RootNode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(FormController.Instance, Nothing)
                 FormController.Instance.Open("frmFwkMsgOutput", Nothing)
             End If
             Return uc
