@@ -30,6 +30,10 @@ Namespace Forms
         Private m_Watch As Stopwatch
         Protected TimedOut As Boolean
 
+        Protected Sub New()
+            StartLikeTheProgram()
+        End Sub
+
         ''' <summary>The driver stops with its test, whether or not all its steps ran.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             If m_Timer IsNot Nothing Then m_Timer.Dispose()
@@ -48,14 +52,9 @@ Namespace Forms
                 Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-forms-tests.log")
             End If
             ' The screens opened by name hang under a root screen, as under the top menu.
-            ' At start-up the program also loads the saved guide positions (once: a start made by
-            ' another test may have loaded them). A root left closed by another test is forgotten.
-            If FormController.Instance.RootNode Is Nothing OrElse FormController.Instance.RootNode.Form.IsDisposed Then
-                Try
-                    GuideController.Instance.Load()
-                Catch ex As DuplicateNameException
-                End Try
-                GetType(FormController).GetField("m_RootNode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(FormController.Instance, Nothing)
+            ' At start-up the program also loads the saved guide positions.
+            If FormController.Instance.RootNode Is Nothing Then
+                GuideController.Instance.Load()
                 FormController.Instance.Open("frmFwkMsgOutput", Nothing)
             End If
             Return uc

@@ -32,13 +32,21 @@ Public Module ServicesTestUtil
     End Sub
 
     '''<summary>
-    ''' What the program's start does with its .config: the log level and file (Pap05Main), and the application
-    ''' settings of part 004 (the web-service URLs, tests/App.config). Mono's settings provider reads the latter
-    ''' only from the entry program's .config, which the test runner's domain has not, so they are copied in.
+    ''' What the program's start finds and does. It finds no form open, no screen tree and no remembered positions:
+    ''' each test begins so and sees nothing another left. It takes from its .config the log level and file (Pap05Main)
+    ''' and the application settings of part 004 (the web-service URLs, tests/App.config). Mono's settings provider
+    ''' reads the latter only from the entry program's .config, which the test runner's domain has not, so they are
+    ''' copied in.
     '''</summary>
     Private s_Started As Boolean
 
     Public Sub StartLikeTheProgram()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+            f.Dispose()
+        Next
+        For Each t In {GetType(FormController), GetType(GuideController)}
+            t.GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Single(Function(x) x.FieldType Is t).SetValue(Nothing, Activator.CreateInstance(t, True))
+        Next
         Logger.Instance.LogLevel = ClientConfiguration.Instance.LogLevel
         Logger.Instance.LogFileName = ClientConfiguration.Instance.LogFileName
         If s_Started Then Return

@@ -14,20 +14,9 @@ Imports Xunit
 ''' each step once a form of its type is the topmost one shown.
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
 
-    Private Shared ReadOnly RootNode As FieldInfo = GetType(FormController).GetField("m_RootNode", BindingFlags.NonPublic Or BindingFlags.Instance)
-    Private Shared ReadOnly GuideDS As FieldInfo = GetType(GuideController).GetField("GuideDS", BindingFlags.NonPublic Or BindingFlags.Instance)
-    ''' <summary>The screen tree and remembered positions of the process before the test, put back after it.</summary>
-    Private ReadOnly saved As Object() = {RootNode.GetValue(FormController.Instance), GuideDS.GetValue(GuideController.Instance)}
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If saved(0) IsNot Nothing AndAlso CType(saved(0), FormController.FormNode).Form.IsDisposed Then
-            NewStart()   ' the program's exit closed every form of the process: the next start begins anew
-        Else
-            RootNode.SetValue(FormController.Instance, saved(0))
-            GuideDS.SetValue(GuideController.Instance, saved(1))
-        End If
+    Public Sub New()
+        StartLikeTheProgram()
     End Sub
 
     Private Shared ReadOnly MsgBoxText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -132,11 +121,6 @@ Public Class StartTests
         Return New frmLogin With {.UserContext = uc, .TerminalName = terminal, .TerminalGuid = terminal & "-guid", .TimeOut = 15}
     End Function
 
-    ''' <summary>Forgets the screen tree and remembered positions, as a new start of the program has none.</summary>
-    Private Shared Sub NewStart()
-        RootNode.SetValue(FormController.Instance, Nothing)
-        GuideDS.SetValue(GuideController.Instance, New DataSet)
-    End Sub
 
     <Fact>
     Public Sub LoginRefusesAnEmptyIdAWrongPasswordAndAUserInUseElsewhereAndFillsTheGivenContext()
@@ -215,7 +199,7 @@ Public Class StartTests
             other.Join()
             Assert.Equal({"e-PAPが起動中です。"}, refused)
 
-            NewStart()
+            StartLikeTheProgram()
             Dim seen As New List(Of Object)
             Dim messages = Drive(Sub() Pap05Main.Main({}), Login("u1", "pw"),
                                  [On](Of MenuBase)(Sub(f)
@@ -237,7 +221,6 @@ Public Class StartTests
 
     ''' <summary>Opens the top menu through the class info as the program does, for the user given.</summary>
     Private Shared Function TopMenu(userID As String) As MenuBase
-        NewStart()
         Dim uc As New UserContextData With {.JimushoID = "Jalnorex00"}
         uc.User.UserID = userID
         uc.User.IsKomonsakiUser = userID = "k1"

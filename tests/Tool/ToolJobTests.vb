@@ -15,6 +15,10 @@ Imports Xunit
 ''' </summary>
 Public Class ToolJobTests
 
+    Public Sub New()
+        StartLikeTheProgram()
+    End Sub
+
     Private Shared ReadOnly MessageText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
     Private Shared ReadOnly OcrRoot As String = Path.Combine(Environment.GetEnvironmentVariable("EPAP_STATE"), "ePAP", "DataLib", "年末調整AI-OCR読取書類")
 
