@@ -12,8 +12,7 @@ Namespace GrapeCity.Win.Input
         Implements ISupportInitialize
 
         Private m_TipInfo As New TipInfo
-        Private m_Tip As ToolTip
-        Private m_TipShown As Boolean
+        Private ReadOnly m_Balloon As New TipBalloon
         Private m_Shortcuts As New ShortcutCollection
         Private m_UndoText As String
         Private m_TextHAlign As AlignHorizontal
@@ -85,21 +84,11 @@ Namespace GrapeCity.Win.Input
 
         ''' <summary>Shows TipInfo as a balloon below the control.</summary>
         Public Sub ShowTip()
-            If m_TipInfo.Caption = "" AndAlso m_TipInfo.Text = "" Then Return
-            If m_Tip Is Nothing Then m_Tip = New ToolTip With {.IsBalloon = True}
-            m_Tip.ToolTipTitle = m_TipInfo.Caption
-            m_Tip.ToolTipIcon = If(m_TipInfo.Icon = IconType.Error, ToolTipIcon.Error,
-                                If(m_TipInfo.Icon = IconType.Warning, ToolTipIcon.Warning,
-                                If(m_TipInfo.Icon = IconType.Information, ToolTipIcon.Info, ToolTipIcon.None)))
-            m_Tip.Show(If(m_TipInfo.Text = "", m_TipInfo.Caption, m_TipInfo.Text), Me, 0, Math.Max(Height, 1))
-            m_TipShown = True
+            m_Balloon.Show(m_TipInfo, Me)
         End Sub
 
         Public Sub CloseTip()
-            If Not m_TipShown Then Return
-            m_Tip.Hide(Me)
-            m_TipShown = False
-            RaiseEvent TipClosed(Me, New TipClosedEventArgs)
+            If m_Balloon.Close(Me) Then RaiseEvent TipClosed(Me, New TipClosedEventArgs)
         End Sub
 #End Region
 
@@ -296,7 +285,7 @@ Namespace GrapeCity.Win.Input
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing AndAlso m_Tip IsNot Nothing Then m_Tip.Dispose()
+            If disposing Then m_Balloon.Dispose()
             MyBase.Dispose(disposing)
         End Sub
     End Class

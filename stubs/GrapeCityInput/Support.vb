@@ -19,6 +19,35 @@ Namespace GrapeCity.Win.Input
         End Sub
     End Class
 
+    ''' <summary>The balloon in which an input control (Edit, Combo) shows its TipInfo, below the control.</summary>
+    Friend Class TipBalloon
+        Private m_Tip As ToolTip
+        Private m_Shown As Boolean
+
+        Public Sub Show(ByVal info As TipInfo, ByVal owner As Control)
+            If info.Caption = "" AndAlso info.Text = "" Then Return
+            If m_Tip Is Nothing Then m_Tip = New ToolTip With {.IsBalloon = True}
+            m_Tip.ToolTipTitle = info.Caption
+            m_Tip.ToolTipIcon = If(info.Icon = IconType.Error, ToolTipIcon.Error,
+                                If(info.Icon = IconType.Warning, ToolTipIcon.Warning,
+                                If(info.Icon = IconType.Information, ToolTipIcon.Info, ToolTipIcon.None)))
+            m_Tip.Show(If(info.Text = "", info.Caption, info.Text), owner, 0, Math.Max(owner.Height, 1))
+            m_Shown = True
+        End Sub
+
+        ''' <summary>Hides a shown balloon; True when there was one.</summary>
+        Public Function Close(ByVal owner As Control) As Boolean
+            If Not m_Shown Then Return False
+            m_Tip.Hide(owner)
+            m_Shown = False
+            Return True
+        End Function
+
+        Public Sub Dispose()
+            If m_Tip IsNot Nothing Then m_Tip.Dispose()
+        End Sub
+    End Class
+
     ''' <summary>Keys mapped to actions; the input controls run them before their own key handling.</summary>
     Public Class ShortcutCollection
         Private ReadOnly m_Map As New Dictionary(Of Keys, KeyActions)
