@@ -15,13 +15,6 @@ Public MustInherit Class DataAccessTestBase
         Return uc
     End Function
 
-    Protected Shared Function Sql(ByVal db As String, ByVal text As String) As Object
-        Using con As SqlConnection = Connection.Create(db)
-            con.Open()
-            Return New SqlCommand(text, con).ExecuteScalar()
-        End Using
-    End Function
-
 End Class
 
 Public Class LoginPermissionAndLockTests
@@ -51,11 +44,11 @@ Public Class LoginPermissionAndLockTests
         Dim info As New AccessControllerInfoData With {.SubSystemID = "Nen", .UserID = "u1", .FuncID = "", .IsRemoteEnabled = True, .IsCloudEnabled = True, .UseKomonsakiUser = True}
         Assert.False(logic.HasPermission(Context(), info, FwkConst.LocalType.vLocalClient).Valid)
         Assert.Equal("ライセンス切れのためご利用できません。", info.InvalidReason)
-        Sql("Pap05DB", "UPDATE M_FwkSystemControl SET LicenseCount = 1, ToKigen = '2999-12-31' WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen'")
+        RunSql("Pap05DB", "UPDATE M_FwkSystemControl SET LicenseCount = 1, ToKigen = '2999-12-31' WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen'")
         Try
             Assert.True(logic.HasPermission(Context(), info, FwkConst.LocalType.vLocalClient).Valid)
         Finally
-            Sql("Pap05DB", "UPDATE M_FwkSystemControl SET LicenseCount = 0, ToKigen = '1900-01-01' WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen'")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemControl SET LicenseCount = 0, ToKigen = '1900-01-01' WHERE JimushoID = 'Jalnorex00' AND SubSystemID = 'Nen'")
         End Try
     End Sub
 
@@ -113,12 +106,12 @@ Public Class KomonsakiTests
 
     <Fact>
     Public Sub AYearNamingItselfAsItsPriorYearIsReported()
-        Sql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 4 WHERE NaibuID = 4")
+        RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 4 WHERE NaibuID = 4")
         Try
             Dim ex = Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() New FwkKomonsakiUtilLogic().GetValidNaibuID(Context(subSystemID:="Nen"), 4))
             Assert.Equal("有効な顧問先が取得出来ませんでした。", ex.Message)
         Finally
-            Sql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 3 WHERE NaibuID = 4")
+            RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 3 WHERE NaibuID = 4")
         End Try
     End Sub
 
@@ -154,17 +147,17 @@ Public Class MyNumberAndConnectionTests
 
     <Fact>
     Public Sub AccessLogRowsGetConsecutiveNumbersAndTheirRemarksAsText()
-        Dim before As Integer = CInt(Sql("NMLogDB", "SELECT COUNT(*) FROM M_CmmNumberLogInfo"))
+        Dim before As Integer = CInt(RunSql("NMLogDB", "SELECT COUNT(*) FROM M_CmmNumberLogInfo"))
         Dim entries As New CmmNumberLogInfoCollection
         For Each biko As String() In {New String() {"11", "31"}, New String() {"41"}}
             entries.Add(New CmmNumberLogInfoInputData With {.Shoribi = Now, .Shori = "テスト", .Naiyo = "[追加]佐藤", .Biko = biko, .AccountName = "tester",
                                                             .KomonsakiID = "00001", .KomonsakiName = "株式会社サンプル商事"})
         Next
         Call New FwkMyNumberUtilLogic().LogRegist(Context(), entries)
-        Assert.Equal(before + 2, CInt(Sql("NMLogDB", "SELECT COUNT(*) FROM M_CmmNumberLogInfo")))
-        Dim last As Integer = CInt(Sql("NMLogDB", "SELECT MAX(RirekiID) FROM M_CmmNumberLogInfo"))
-        Assert.Equal("処理環境：モバイル/本人確認方法未指定あり", Sql("NMLogDB", "SELECT Biko FROM M_CmmNumberLogInfo WHERE RirekiID = " & (last - 1)))
-        Assert.Equal("00001：株式会社サンプル商事", Sql("NMLogDB", "SELECT KomonsakiName FROM M_CmmNumberLogInfo WHERE RirekiID = " & last))
+        Assert.Equal(before + 2, CInt(RunSql("NMLogDB", "SELECT COUNT(*) FROM M_CmmNumberLogInfo")))
+        Dim last As Integer = CInt(RunSql("NMLogDB", "SELECT MAX(RirekiID) FROM M_CmmNumberLogInfo"))
+        Assert.Equal("処理環境：モバイル/本人確認方法未指定あり", RunSql("NMLogDB", "SELECT Biko FROM M_CmmNumberLogInfo WHERE RirekiID = " & (last - 1)))
+        Assert.Equal("00001：株式会社サンプル商事", RunSql("NMLogDB", "SELECT KomonsakiName FROM M_CmmNumberLogInfo WHERE RirekiID = " & last))
     End Sub
 
     <Fact>
@@ -173,8 +166,8 @@ Public Class MyNumberAndConnectionTests
         ' "P@ssw0rd", the stand-in's password, as the cloud login hands it on
         Call New FwkLoginLogic().SetCloudServerConfiguration(Context(), standIn.DataSource, "Pap05DB", "Pap05LogDB", "NMDB", "NMLogDB", "ShareDB",
                                                         standIn.UserID, "ksOE1/MxXB0zI5fav9YhEg==", 0)
-        Assert.Equal("NMDB", Sql("NMDB", "SELECT DB_NAME()"))
-        Assert.Equal("Pap05LogDB", Sql("PAP05LogDB", "SELECT DB_NAME()"))
+        Assert.Equal("NMDB", RunSql("NMDB", "SELECT DB_NAME()"))
+        Assert.Equal("Pap05LogDB", RunSql("PAP05LogDB", "SELECT DB_NAME()"))
     End Sub
 
 End Class

@@ -43,8 +43,8 @@ Namespace Forms
         Public Sub AClientIsChosenByItsNumberUnlessItIsCheckedOutToMobile()
             Dim uc As UserContextData = Context()
             Dim owner As FormBase = OwnerForm(uc)
-            Sql("DELETE FROM T_FwkMobileControl WHERE JimushoID = 'Jalnorex00'")
-            Sql("INSERT INTO T_FwkMobileControl (JimushoID, KomonsakiID, UserID, CheckOutTime) VALUES ('Jalnorex00', '00001', 'u1', '2030-01-01')")
+            RunSql("Pap05DB", "DELETE FROM T_FwkMobileControl WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "INSERT INTO T_FwkMobileControl (JimushoID, KomonsakiID, UserID, CheckOutTime) VALUES ('Jalnorex00', '00001', 'u1', '2030-01-01')")
             Dim refusal As String = Nothing
             Try
                 Dim typeNumber = Sub(f As TestClientSelect, number As Integer)
@@ -69,7 +69,7 @@ Namespace Forms
                 Assert.Equal(12, chosen.Komonsaki.ShimebiMonth)
             Finally
                 owner.Dispose()
-                Sql("DELETE FROM T_FwkMobileControl WHERE JimushoID = 'Jalnorex00'")
+                RunSql("Pap05DB", "DELETE FROM T_FwkMobileControl WHERE JimushoID = 'Jalnorex00'")
             End Try
         End Sub
 

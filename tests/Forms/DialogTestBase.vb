@@ -60,13 +60,6 @@ Namespace Forms
             Return uc
         End Function
 
-        Protected Shared Function Sql(ByVal text As String) As Object
-            Using con As SqlConnection = Connection.Create("Pap05DB")
-                con.Open()
-                Return New SqlCommand(text, con).ExecuteScalar()
-            End Using
-        End Function
-
         ''' <summary>
         ''' Adds a step acting on the topmost shown form once it is a T; with again, it may be the
         ''' form the step before acted on (the next step on the same dialog, after it has handled

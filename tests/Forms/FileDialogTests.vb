@@ -49,7 +49,7 @@ Namespace Forms
         Public Sub TheFolderDialogMakesANewFolderInTheClientsExportFolder()
             Dim uc As UserContextData = Context()
             Dim export As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), Path.GetRandomFileName())
-            Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & export & "' WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & export & "' WHERE JimushoID = 'Jalnorex00'")
             Try
                 WhenShown(Of JalnorexFolderDialog)(Sub(f) Click(f, "btnNew"))
                 WhenShown(Of Form)(Sub(f)
@@ -64,7 +64,7 @@ Namespace Forms
                 End Using
                 Assert.True(AllStepsRan())
             Finally
-                Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+                RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
                 If Directory.Exists(export) Then Directory.Delete(export, True)
             End Try
         End Sub

@@ -24,7 +24,7 @@ Namespace Forms
         ''' <summary>A save "A" of TestGraphScreen, made by the screen itself.</summary>
         Private Function SeedSave(ByVal uc As UserContextData) As String
             m_Export = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-            Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & m_Export & "' WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & m_Export & "' WHERE JimushoID = 'Jalnorex00'")
             Dim folder As String = Path.Combine(m_Export, "00001", "グラフデータ")
             Using screen As New TestGraphScreen With {.UserContext = uc}
                 screen.SaveChartData(Path.Combine(folder, "A.Zip"), "A")
@@ -33,7 +33,7 @@ Namespace Forms
         End Function
 
         Private Sub ClearSaves()
-            Sql("UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
             If Directory.Exists(m_Export) Then Directory.Delete(m_Export, True)
         End Sub
 

@@ -18,7 +18,7 @@ Namespace Forms
         <Fact>
         Public Sub TheViewGuideOpensOnFocusFollowsTheTypedCodeAndHandsBackThePickedRow()
             Dim uc As UserContextData = Context()
-            Sql("CREATE VIEW V_TestZeimushoGuide AS SELECT N'' AS NarrowName, N'' AS NarrowCode, ZeimushoNumber AS Code, ZeimushoName AS Name FROM M_CmmZeimusho")
+            RunSql("Pap05DB", "CREATE VIEW V_TestZeimushoGuide AS SELECT N'' AS NarrowName, N'' AS NarrowCode, ZeimushoNumber AS Code, ZeimushoName AS Name FROM M_CmmZeimusho")
             Dim owner As FormBase = OwnerForm(uc)
             Dim target As New TextBox With {.Name = "txtZeimusho"}
             owner.Controls.Add(target)
@@ -41,7 +41,7 @@ Namespace Forms
                 Assert.Empty(Application.OpenForms.OfType(Of JalnorexGuideForm))
             Finally
                 owner.Dispose()
-                Sql("DROP VIEW V_TestZeimushoGuide")
+                RunSql("Pap05DB", "DROP VIEW V_TestZeimushoGuide")
             End Try
         End Sub
 

@@ -64,8 +64,8 @@ Namespace Forms
         <Fact>
         Public Sub AMessageWithCustomButtonsAnswersTheButtonPressedAndShowsItsHtmlInASeparateWindow()
             Dim uc As UserContextData = Context()
-            Sql("DELETE FROM M_FwkMessageInfo WHERE MessageID = 'Test_Custom3'")
-            Sql("INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageLevel, CustomBottomText1, CustomBottomText2, CustomBottomText3, MessageIsHTML) " &
+            RunSql("Pap05DB", "DELETE FROM M_FwkMessageInfo WHERE MessageID = 'Test_Custom3'")
+            RunSql("Pap05DB", "INSERT INTO M_FwkMessageInfo (MessageID, MessageTitle, MessageContents, MessageLevel, CustomBottomText1, CustomBottomText2, CustomBottomText3, MessageIsHTML) " &
                 "VALUES ('Test_Custom3', N'選択', N'<p>処理を<b>選んで</b>ください。</p>', 4, N'登録', N'削除', N'中止', 1)")
             Dim body As String = Nothing, separate As String = Nothing
             Try
@@ -83,7 +83,7 @@ Namespace Forms
                 Assert.Equal("処理を選んでください。", body)
                 Assert.Equal(body, separate)
             Finally
-                Sql("DELETE FROM M_FwkMessageInfo WHERE MessageID = 'Test_Custom3'")
+                RunSql("Pap05DB", "DELETE FROM M_FwkMessageInfo WHERE MessageID = 'Test_Custom3'")
             End Try
         End Sub
 

@@ -15,16 +15,16 @@ Namespace Forms
         ''' <summary>Three notices of the office, the second one already read by u1.</summary>
         Private Shared Sub SeedBoard()
             ClearBoard()
-            Sql("INSERT INTO T_FwkMessageBoard (JimushoID, MessageBoardGUID, UserID, Title, JimushoUserContents, KomonsakiUserContents, JimushoNameAddKbn, EntryDate) VALUES " &
+            RunSql("Pap05DB", "INSERT INTO T_FwkMessageBoard (JimushoID, MessageBoardGUID, UserID, Title, JimushoUserContents, KomonsakiUserContents, JimushoNameAddKbn, EntryDate) VALUES " &
                 "('Jalnorex00', 'g1', 'u1', N'会議', N'10時から', N'10時から', 0, '2030-01-01'), " &
                 "('Jalnorex00', 'g2', 'u1', N'既読の伝言', N'済み', N'済み', 0, '2030-01-02'), " &
                 "('Jalnorex00', 'g3', 'u1', N'休業日', N'年末年始', N'年末年始', 0, '2030-01-03')")
-            Sql("INSERT INTO T_FwkMessageBoardUser (JimushoID, MessageBoardGUID, UserID, KidokuKbn) VALUES ('Jalnorex00', 'g2', 'u1', 1)")
+            RunSql("Pap05DB", "INSERT INTO T_FwkMessageBoardUser (JimushoID, MessageBoardGUID, UserID, KidokuKbn) VALUES ('Jalnorex00', 'g2', 'u1', 1)")
         End Sub
 
         Private Shared Sub ClearBoard()
-            Sql("DELETE FROM T_FwkMessageBoardUser WHERE JimushoID = 'Jalnorex00'")
-            Sql("DELETE FROM T_FwkMessageBoard WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoardUser WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoard WHERE JimushoID = 'Jalnorex00'")
         End Sub
 
         Private Shared Function Titles(ByVal f As Form) As String
@@ -64,7 +64,7 @@ Namespace Forms
                 Assert.Equal("休業日,会議", before)
                 Assert.Equal("タイトルを入力してください。", refusal)
                 Assert.Equal("休業日,会議,t1", after)
-                Assert.Equal("本文だけ", Sql("SELECT JimushoUserContents FROM T_FwkMessageBoard WHERE Title = N't1'"))
+                Assert.Equal("本文だけ", RunSql("Pap05DB", "SELECT JimushoUserContents FROM T_FwkMessageBoard WHERE Title = N't1'"))
             Finally
                 owner.Dispose()
                 ClearBoard()
@@ -95,7 +95,7 @@ Namespace Forms
                 Assert.True(AllStepsRan())
                 Assert.Equal("選択した伝言を削除します。よろしいですか？", question)
                 Assert.Equal("休業日", after)
-                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM T_FwkMessageBoard WHERE MessageBoardGUID = 'g1'")))
+                Assert.Equal(0, CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM T_FwkMessageBoard WHERE MessageBoardGUID = 'g1'")))
             Finally
                 owner.Dispose()
                 ClearBoard()

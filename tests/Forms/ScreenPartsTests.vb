@@ -34,8 +34,8 @@ Namespace Forms
         <Fact>
         Public Sub TheFixedGuideShowsTheScreensTextAndThenTheFocusedFieldsText()
             Dim uc As UserContextData = Context()
-            Sql("DELETE FROM M_FwkFixGuide WHERE FormID = 'frmTestGuided'")
-            Sql("INSERT INTO M_FwkFixGuide (SubSystemID, DataVersion, FormID, ControlName, GuideText) VALUES " &
+            RunSql("Pap05DB", "DELETE FROM M_FwkFixGuide WHERE FormID = 'frmTestGuided'")
+            RunSql("Pap05DB", "INSERT INTO M_FwkFixGuide (SubSystemID, DataVersion, FormID, ControlName, GuideText) VALUES " &
                 "('Nen', 0, 'frmTestGuided', 'frmTestGuided', N'社員を登録します。'), ('Nen', 0, 'frmTestGuided', 'txtName', N'氏名を入力してください。')")
             Dim owner As New FormBase With {.UserContext = uc, .Name = "frmTestGuided", .FormID = "frmTestGuided", .HelpID = "frmTestGuided", .IsModalDialog = True}
             Dim other As New JalnorexTextEditor With {.Name = "txtCode"}
@@ -52,7 +52,7 @@ Namespace Forms
                 Assert.Equal("氏名を入力してください。", guide.FixGuideString)
             Finally
                 owner.Dispose()
-                Sql("DELETE FROM M_FwkFixGuide WHERE FormID = 'frmTestGuided'")
+                RunSql("Pap05DB", "DELETE FROM M_FwkFixGuide WHERE FormID = 'frmTestGuided'")
             End Try
         End Sub
 

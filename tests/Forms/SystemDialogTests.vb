@@ -13,8 +13,8 @@ Namespace Forms
         <Fact>
         Public Sub AWrongSubsystemPasswordIsRefusedAndTheDialogStaysUntilTheRightOne()
             Dim uc As UserContextData = Context()
-            Sql("DELETE FROM T_FwkSubSystemPassword WHERE JimushoID = 'Jalnorex00'")
-            Sql("INSERT INTO T_FwkSubSystemPassword (JimushoID, KomonsakiID, SubSystemID, Password, UserID, UserName) VALUES ('Jalnorex00', '00001', 'Nen', 'abc', 'u1', N'事務所 太郎')")
+            RunSql("Pap05DB", "DELETE FROM T_FwkSubSystemPassword WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "INSERT INTO T_FwkSubSystemPassword (JimushoID, KomonsakiID, SubSystemID, Password, UserID, UserName) VALUES ('Jalnorex00', '00001', 'Nen', 'abc', 'u1', N'事務所 太郎')")
             Dim owner As FormBase = OwnerForm(uc)
             Dim refusal As String = Nothing, lastUser As String = Nothing
             Try
@@ -37,7 +37,7 @@ Namespace Forms
                 Assert.Equal("事務所 太郎", lastUser)
             Finally
                 owner.Dispose()
-                Sql("DELETE FROM T_FwkSubSystemPassword WHERE JimushoID = 'Jalnorex00'")
+                RunSql("Pap05DB", "DELETE FROM T_FwkSubSystemPassword WHERE JimushoID = 'Jalnorex00'")
             End Try
         End Sub
 

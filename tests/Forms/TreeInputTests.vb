@@ -93,8 +93,8 @@ Namespace Forms
         <Fact>
         Public Sub NextSkipsAnUncheckedPageAndTheChecksAreKeptForTheNextOpening()
             Dim uc As UserContextData = Context()
-            Sql("DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
-            Sql("INSERT INTO T_FwkTreeBase (JimushoID, NaibuID, UIClassName, NodeKey, CheckState) VALUES ('Jalnorex00', 1, 'frmTestTree', 'B', 0)")
+            RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
+            RunSql("Pap05DB", "INSERT INTO T_FwkTreeBase (JimushoID, NaibuID, UIClassName, NodeKey, CheckState) VALUES ('Jalnorex00', 1, 'frmTestTree', 'B', 0)")
             Dim owner As FormBase = OwnerForm(uc)
             Dim pages As New List(Of String)
             Try
@@ -108,12 +108,12 @@ Namespace Forms
                 FormController.Instance.ShowDialog(New TestTreeInput, owner)
                 Assert.True(AllStepsRan())
                 Assert.Equal({"TestPageA", "TestPageC"}, pages)
-                Assert.Equal(0, CInt(Sql("SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'A'")))
-                Assert.Equal(0, CInt(Sql("SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'B'")))
-                Assert.Equal(1, CInt(Sql("SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'C'")))
+                Assert.Equal(0, CInt(RunSql("Pap05DB", "SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'A'")))
+                Assert.Equal(0, CInt(RunSql("Pap05DB", "SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'B'")))
+                Assert.Equal(1, CInt(RunSql("Pap05DB", "SELECT CheckState FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree' AND NodeKey = 'C'")))
             Finally
                 owner.Dispose()
-                Sql("DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
+                RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
             End Try
         End Sub
 
@@ -121,7 +121,7 @@ Namespace Forms
         <Fact>
         Public Sub ThePagesOfTheLazyTreeAreMadeOnFirstShowing()
             Dim uc As UserContextData = Context()
-            Sql("DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree2'")
+            RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree2'")
             Try
                 Using f As New TestTreeInput2 With {.UserContext = uc, .FormID = "frmTestTree2", .HelpID = "frmTestTree2", .IsModalDialog = True}
                     f.Show()
@@ -133,7 +133,7 @@ Namespace Forms
                     Assert.Equal("TestPage2A,TestPage2B+", f.Pages)
                 End Using
             Finally
-                Sql("DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree2'")
+                RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree2'")
             End Try
         End Sub
 

@@ -8,13 +8,7 @@ Imports Xunit
 ' Jobs of part 002, through the gateways where the UI calls them, on the seed of 006_JalnorexPap05FrameworkDataAccess/sql.
 ' The registry is the test run's own (scripts/test.sh gives it a private HOME), so each test seeds what it reads.
 Public MustInherit Class LogicTestBase
-
-    Protected Shared Function Context(Optional ByVal userID As String = "u1", Optional ByVal subSystemID As String = "") As UserContextData
-        Dim uc As New UserContextData With {.JimushoID = "Jalnorex00", .SubSystemID = subSystemID}
-        uc.User.UserID = userID
-        uc.User.Password = "pw"
-        Return uc
-    End Function
+    Inherits DataAccessTestBase
 
     Protected Shared Function Clients(ByVal uc As UserContextData, ByVal naibuID As Integer) As UserContextData
         uc.Komonsaki.NaibuID = naibuID
@@ -24,18 +18,6 @@ Public MustInherit Class LogicTestBase
     Protected Shared Sub SetLocalType(ByVal value As FwkConst.LocalType)
         RegUtil.SaveSettingString("LocalType", CInt(value).ToString(), "SystemInfo")
     End Sub
-
-    ''' <summary>Runs text on db with the values as @p0, @p1 ...; gives the first column of the first row.</summary>
-    Protected Shared Function SqlP(ByVal db As String, ByVal text As String, ByVal ParamArray values() As Object) As Object
-        Using con As SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create(db)
-            con.Open()
-            Dim cmd As New SqlCommand(text, con)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
 
     ''' <summary>The log file the program names at its start (Pap05Main); Assert and the logic's Catch blocks write to it.</summary>
     Protected Shared Sub UseLogFile()
@@ -52,9 +34,9 @@ Public Class SessionAndPermissionTests
         Dim logic As New FwkLoginLogic, gw As New FwkLoginLogicGW, uc As UserContextData = Context()
         Try
             Assert.Equal(1, logic.Login(uc, "g1", "pc1", 30, FwkConst.LocalType.vLocalClient, 0).Code)
-            SqlP("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = @p0 WHERE TerminalGuid = @p1", Now.AddHours(-1), "g1")
+            RunSql("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = @p0 WHERE TerminalGuid = @p1", Now.AddHours(-1), "g1")
             Assert.Equal(1, logic.Login(uc, "g2", "pc2", 30, FwkConst.LocalType.vLocalClient, 0).Code)
-            SqlP("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = @p0 WHERE TerminalGuid = @p1", Now.AddHours(-1), "g2")
+            RunSql("Pap05DB", "UPDATE T_FwkLoginUser SET PollingTime = @p0 WHERE TerminalGuid = @p1", Now.AddHours(-1), "g2")
             gw.PollingUser(uc, "g2")
             Assert.Equal(0, logic.Login(uc, "g3", "pc3", 30, FwkConst.LocalType.vLocalClient, 0).Code)
             gw.DeleteLoginUser(uc, "g2")
@@ -101,7 +83,7 @@ Public Class LicenceTests
 
     <Fact>
     Public Sub AnExpiredTrialIsRefusedBeforeTheLicenceDates()
-        SqlP("Pap05DB", "UPDATE M_FwkSystemControl SET TrialFlg = 1, ToKigen = @p0 WHERE JimushoID = @p1 AND SubSystemID = @p2", Today.AddDays(-1), "Jalnorex00", "Nen")
+        RunSql("Pap05DB", "UPDATE M_FwkSystemControl SET TrialFlg = 1, ToKigen = @p0 WHERE JimushoID = @p1 AND SubSystemID = @p2", Today.AddDays(-1), "Jalnorex00", "Nen")
         Try
             Dim gw As New FwkAccessControllerLogicGW
             SetLocalType(FwkConst.LocalType.vLocalClient)
@@ -109,7 +91,7 @@ Public Class LicenceTests
             Dim info As New AccessControllerInfoData With {.SubSystemID = "Nen", .UserID = "u1", .FuncID = "", .IsRemoteEnabled = True, .IsCloudEnabled = True, .UseKomonsakiUser = True}
             Assert.Equal("お試し版の使用期限が切れており、ご利用できません。", gw.HasPermission(Context(), info).InvalidReason)
         Finally
-            SqlP("Pap05DB", "UPDATE M_FwkSystemControl SET TrialFlg = 0, ToKigen = @p0 WHERE JimushoID = @p1 AND SubSystemID = @p2", #1/1/1900#, "Jalnorex00", "Nen")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemControl SET TrialFlg = 0, ToKigen = @p0 WHERE JimushoID = @p1 AND SubSystemID = @p2", #1/1/1900#, "Jalnorex00", "Nen")
         End Try
     End Sub
 
@@ -118,14 +100,14 @@ Public Class LicenceTests
         Dim gw As New FwkAccessControllerLogicGW
         Try
             Assert.False(gw.CheckRestriction(Context()).LowCostFlg)
-            SqlP("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostFlg = @p0, LowCostKomonsakiCount = @p1 WHERE JimushoID = @p2", True, 1, "Jalnorex00")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostFlg = @p0, LowCostKomonsakiCount = @p1 WHERE JimushoID = @p2", True, 1, "Jalnorex00")
             Assert.True(gw.CheckRestriction(Context()).isOver)
-            SqlP("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostKomonsakiCount = @p0 WHERE JimushoID = @p1", 2, "Jalnorex00")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostKomonsakiCount = @p0 WHERE JimushoID = @p1", 2, "Jalnorex00")
             Dim atCap As RestrictionResultData = gw.CheckRestriction(Context())
             Assert.True(atCap.isMax)
             Assert.False(atCap.isOver)
         Finally
-            SqlP("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostFlg = @p0, LowCostKomonsakiCount = @p1 WHERE JimushoID = @p2", False, 0, "Jalnorex00")
+            RunSql("Pap05DB", "UPDATE M_FwkSystemInfo SET LowCostFlg = @p0, LowCostKomonsakiCount = @p1 WHERE JimushoID = @p2", False, 0, "Jalnorex00")
         End Try
     End Sub
 
@@ -187,17 +169,17 @@ Public Class MyNumberTests
         Dim first As Integer = saiban.GetNumber(uc, Nothing, Nothing)
         Assert.Equal(first + 1, saiban.GetNumber(uc, Nothing, Nothing))
         saiban.UpdateCurrentNumber(uc)
-        Assert.Equal(CInt(SqlP("NMDB", "SELECT ISNULL(MAX(NumberID), 0) FROM M_CmmNumberInfo WHERE JimushoID = @p0", "Jalnorex00")) + 1, saiban.GetNumber(uc, Nothing, Nothing))
+        Assert.Equal(CInt(RunSql("NMDB", "SELECT ISNULL(MAX(NumberID), 0) FROM M_CmmNumberInfo WHERE JimushoID = @p0", "Jalnorex00")) + 1, saiban.GetNumber(uc, Nothing, Nothing))
         saiban.UpdateCurrentNumber(uc)
     End Sub
 
     <Fact>
     Public Sub AnUnknownLockValueIsRefused()
-        SqlP("NMDB", "UPDATE M_CmmMyNumberSetting SET LockStatus = @p0 WHERE JimushoID = @p1", "9", "Jalnorex00")
+        RunSql("NMDB", "UPDATE M_CmmMyNumberSetting SET LockStatus = @p0 WHERE JimushoID = @p1", "9", "Jalnorex00")
         Try
             Assert.Throws(Of NotImplementedException)(Function() New FwkMyNumberUtilLogic().GetMyNumberLockStatus(Context()))
         Finally
-            SqlP("NMDB", "UPDATE M_CmmMyNumberSetting SET LockStatus = @p0 WHERE JimushoID = @p1", "0", "Jalnorex00")
+            RunSql("NMDB", "UPDATE M_CmmMyNumberSetting SET LockStatus = @p0 WHERE JimushoID = @p1", "0", "Jalnorex00")
         End Try
     End Sub
 
@@ -216,24 +198,24 @@ Public Class LoggingTests
         Assert.Equal(caller.LogNumber, nested.CallLogNumber)
         gw.EntryLog(uc, nested, "frmTest")
         gw.DeleteOldLog(uc, 365)
-        Assert.Equal(caller.LogNumber, CInt(SqlP("Pap05LogDB", "SELECT CallLogNumber FROM T_FwkProcessLog WHERE ClassName = @p0 AND LogNumber = @p1", "frmTest", nested.LogNumber)))
+        Assert.Equal(caller.LogNumber, CInt(RunSql("Pap05LogDB", "SELECT CallLogNumber FROM T_FwkProcessLog WHERE ClassName = @p0 AND LogNumber = @p1", "frmTest", nested.LogNumber)))
     End Sub
 
     <Fact>
     Public Sub PersonalInfoLogRowsAreNumberedInTurnWithTheEraYear()
         Dim uc As UserContextData = Context(subSystemID:="Nen")
-        Dim before As Integer = CInt(SqlP("Pap05DB", "SELECT COUNT(*) FROM M_CmmPersonalInfoLogInfo"))
+        Dim before As Integer = CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM M_CmmPersonalInfoLogInfo"))
         Dim entries As New CmmPersonalInfoLogInfoCollection
         For Each naiyo As String In {"[追加]佐藤", "[削除]鈴木"}
             entries.Add(New CmmPersonalInfoLogInfoInputData With {.Shoribi = Now, .ShoriNendo = #4/1/2024#, .KomonsakiID = "00001",
                                                                   .KomonsakiName = "株式会社サンプル商事", .Shori = "社員登録", .Naiyo = naiyo, .AccountName = "tester"})
         Next
         Call New FwkPersonalInfoUtilLogicGW().LogRegist(uc, entries)
-        Assert.Equal(before + 2, CInt(SqlP("Pap05DB", "SELECT COUNT(*) FROM M_CmmPersonalInfoLogInfo")))
-        Dim last As Integer = CInt(SqlP("Pap05DB", "SELECT MAX(RirekiID) FROM M_CmmPersonalInfoLogInfo"))
-        Assert.Equal("[追加]佐藤", SqlP("Pap05DB", "SELECT Naiyo FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last - 1))
-        Assert.Equal("年末調整：社員登録", SqlP("Pap05DB", "SELECT Shori FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last))
-        Assert.Equal("R6", SqlP("Pap05DB", "SELECT ShoriNendo FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last))
+        Assert.Equal(before + 2, CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM M_CmmPersonalInfoLogInfo")))
+        Dim last As Integer = CInt(RunSql("Pap05DB", "SELECT MAX(RirekiID) FROM M_CmmPersonalInfoLogInfo"))
+        Assert.Equal("[追加]佐藤", RunSql("Pap05DB", "SELECT Naiyo FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last - 1))
+        Assert.Equal("年末調整：社員登録", RunSql("Pap05DB", "SELECT Shori FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last))
+        Assert.Equal("R6", RunSql("Pap05DB", "SELECT ShoriNendo FROM M_CmmPersonalInfoLogInfo WHERE RirekiID = @p0", last))
     End Sub
 
 End Class
@@ -279,7 +261,7 @@ Public Class MessageBoardTests
         Finally
             gw.DeleteData(author, New ArrayList From {guid})
         End Try
-        Assert.Equal(0, CInt(SqlP("Pap05DB", "SELECT COUNT(*) FROM T_FwkMessageBoardUser WHERE MessageBoardGUID = @p0", guid)))
+        Assert.Equal(0, CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM T_FwkMessageBoardUser WHERE MessageBoardGUID = @p0", guid)))
     End Sub
 
 End Class
@@ -303,7 +285,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub CopyCountsAreKeptPerClientYear()
-        SqlP("Pap05DB", "INSERT INTO M_FwkReportList (GroupCode, DataVersion, ClassName1, FormName, Teishutsu, Hikae) VALUES (@p0, 0, @p1, @p2, 1, 1)", "TestG", "rptTest", "源泉徴収票")
+        RunSql("Pap05DB", "INSERT INTO M_FwkReportList (GroupCode, DataVersion, ClassName1, FormName, Teishutsu, Hikae) VALUES (@p0, 0, @p1, @p2, 1, 1)", "TestG", "rptTest", "源泉徴収票")
         Try
             Dim logic As New FwkPrintShijiLogic, uc As UserContextData = Clients(Context(subSystemID:="Fwk"), 2)
             Dim list As DataSet = logic.GetReportList(uc, New ArrayList From {"TestG"}).ReportList
@@ -312,8 +294,8 @@ Public Class ReportTests
             Assert.Equal(3, logic.GetReportListBusuRead(uc, New ArrayList From {"TestG"}).ReportList.Tables("ReportList").Rows(0)("Teishutsu"))
             Assert.Equal(1, logic.GetReportListBusuRead(Clients(uc, 4), New ArrayList From {"TestG"}).ReportList.Tables("ReportList").Rows(0)("Teishutsu"))
         Finally
-            SqlP("Pap05DB", "DELETE FROM M_FwkReportList WHERE GroupCode = @p0", "TestG")
-            SqlP("Pap05DB", "DELETE FROM M_FwkPrintBusu WHERE ClassName = @p0", "rptTest")
+            RunSql("Pap05DB", "DELETE FROM M_FwkReportList WHERE GroupCode = @p0", "TestG")
+            RunSql("Pap05DB", "DELETE FROM M_FwkPrintBusu WHERE ClassName = @p0", "rptTest")
         End Try
     End Sub
 
@@ -351,7 +333,7 @@ Public Class FolderNoticeAndVersionTests
             gw.SetFolderPath(Context(), "ExportFolderPath", "/tmp/jalnorex-export")
             Assert.Equal("/tmp/jalnorex-export", gw.GetFolderPath(Context("k1"), "ExportFolderPath"))
         Finally
-            SqlP("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = @p0", "Jalnorex00")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = @p0", "Jalnorex00")
         End Try
     End Sub
 
@@ -366,7 +348,7 @@ Public Class FolderNoticeAndVersionTests
             Assert.False(splash.IsDisplaySplash(uc, 2025))
             Assert.True(splash.IsDisplaySplash(Context("k1", "Nen"), 2025))
         Finally
-            SqlP("Pap05DB", "DELETE FROM T_FwkKaiseiSplash WHERE JimushoID = @p0", "Jalnorex00")
+            RunSql("Pap05DB", "DELETE FROM T_FwkKaiseiSplash WHERE JimushoID = @p0", "Jalnorex00")
         End Try
     End Sub
 
@@ -398,7 +380,7 @@ Public Class TreeAndCatalogueTests
             Assert.True(state.Single().NodeChecked)
             Assert.Empty(gw.GetCheckState(Clients(Context(), 4), "frmTest"))
         Finally
-            SqlP("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = @p0", "frmTest")
+            RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = @p0", "frmTest")
         End Try
     End Sub
 

@@ -58,11 +58,14 @@ Public Module ServicesTestUtil
         Next
     End Sub
 
-    '''<summary>Runs a statement on a database of the SQL Server stand-in; the first column of the first row.</summary>
-    Public Function RunSql(ByVal db As String, ByVal text As String) As Object
-        Using con As SqlClient.SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create(db)
+    '''<summary>Runs a statement on a database of the SQL Server stand-in, with the values as @p0, @p1 ...; the first column of the first row.</summary>
+    Public Function RunSql(ByVal db As String, ByVal text As String, ByVal ParamArray values() As Object) As Object
+        Using con As SqlClient.SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create(db), cmd As New SqlClient.SqlCommand(text, con)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
             con.Open()
-            Return New SqlClient.SqlCommand(text, con).ExecuteScalar()
+            Return cmd.ExecuteScalar()
         End Using
     End Function
 

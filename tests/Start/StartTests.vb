@@ -94,18 +94,8 @@ Public Class StartTests
         Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
-    Private Shared Function Scalar(sql As String, ParamArray args() As Object) As Object
-        Using con As SqlConnection = Connection.Create("Pap05DB"), cmd As New SqlCommand(sql, con)
-            For i = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            con.Open()
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
     Private Shared Function LoginRows(userID As String) As Integer
-        Return CInt(Scalar("SELECT COUNT(*) FROM T_FwkLoginUser WHERE JimushoID = 'Jalnorex00' AND UserID = @p0", userID))
+        Return CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM T_FwkLoginUser WHERE JimushoID = 'Jalnorex00' AND UserID = @p0", userID))
     End Function
 
     ''' <summary>Types a user ID and password into the login screen and presses its login button.</summary>
@@ -141,7 +131,7 @@ Public Class StartTests
             Assert.Equal(DialogResult.Cancel, second)
             Assert.True(uc.User.IsAdminiPermission)
             Assert.False(uc.User.IsKomonsakiUser)
-            Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM T_FwkLoginUser WHERE UserID = 'u1' AND TerminalGuid = 'TERM-A-guid'")))
+            Assert.Equal(1, CInt(RunSql("Pap05DB", "SELECT COUNT(*) FROM T_FwkLoginUser WHERE UserID = 'u1' AND TerminalGuid = 'TERM-A-guid'")))
         Finally
             Call New ServiceGateway.FwkLoginLogicGW().DeleteLoginUser(uc, "TERM-A-guid")
         End Try
