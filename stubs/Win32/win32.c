@@ -11,6 +11,8 @@
  *   kernel32 WritePrivateProfileString          003 ScanSnapControl.CreateScanSnapIniFile (J7 profile, J9 scan)
  *   user32 FindWindow, SendMessage              003 ScanSnapControl Reserve/Release/GetInfo/Scan (J7, J9)
  *   user32 GetKeyState                          004 JalnorexFunctionControl: Shift labels, right Ctrl key
+ *   user32 SendInput, MapVirtualKeyA,           004 SendKey.SendShiftTab: Shift+Tab to the focused window
+ *          GetMessageExtraInfo
  *   user32 FlashWindowEx                        004 Pap05Main: cloud notice window
  *   shlwapi IsOS (#437)                         004 Pap05Main.IsWindowsServer: cloud start-up
  *   winmm PlaySound                             004 UIUtil.JalnorexBeep: every message dialog
@@ -19,8 +21,7 @@
  *   mpr WNetGetConnection                       004 ProcessUtil.IsWebDAVSmartStorage (opening files)
  *   shell32 SHFileOperation                     004 JalnorexFileDialog, JalnorexFolderDialog: copy, move, rename, delete
  *   wintrust WinVerifyTrust, ole32 CLSIDFromString  001 JohmonUtil.VerifyFileSignature (refused: nothing is signed)
- * Not here: user32 SetForegroundWindow (004 YurikagoUtil) and SendInput, MapVirtualKeyA,
- * GetMessageExtraInfo (004 SendKey), which nothing calls; GetWindow (004 JalnorexBrowser.WndProc),
+ * Not here: user32 SetForegroundWindow (004 YurikagoUtil), which nothing calls; GetWindow (004 JalnorexBrowser.WndProc),
  * asked only when a child window of the browser closes, a window Mono's WebBrowser does not give.
  */
 #define _GNU_SOURCE
@@ -38,6 +39,7 @@
 #include <sys/stat.h>
 #include <X11/Xlib.h>
 #include <X11/keysym.h>
+#include <X11/extensions/XTest.h>
 
 /* ---- kernel32: performance counter, in nanoseconds of the monotonic clock ---- */
 
@@ -278,17 +280,25 @@ intptr_t SendMessage(void *hwnd, int msg, intptr_t wp, const COPYDATA *cd)
     }
 }
 
+/* ---- user32: the X display, opened on first use; NULL where there is none ---- */
+
+static Display *display(void)
+{
+    static Display *dpy;
+    static int opened;
+    if (!opened) { opened = 1; dpy = XOpenDisplay(NULL); }
+    return dpy;
+}
+
 /* ---- user32 GetKeyState: the key as the X server holds it (0xFF80 while down) ---- */
 
 int GetKeyState(int vk)
 {
-    static Display *dpy;
-    static int opened;
     KeySym sym[2] = { 0, 0 };
     if (vk == 0x10) { sym[0] = XK_Shift_L; sym[1] = XK_Shift_R; }  /* Keys.ShiftKey */
     else if (vk == 0xA3) sym[0] = XK_Control_R;                    /* Keys.RControlKey */
     else return 0;
-    if (!opened) { opened = 1; dpy = XOpenDisplay(NULL); }
+    Display *dpy = display();
     if (!dpy) return 0;
     char keys[32];
     XQueryKeymap(dpy, keys);
@@ -297,6 +307,39 @@ int GetKeyState(int vk)
         if (kc && (keys[kc / 8] & (1 << (kc % 8)))) return (short)0xFF80;
     }
     return 0;
+}
+
+/* ---- user32 SendInput: keys typed on the display through the X server's XTEST extension ---- */
+
+/* The virtual keys SendKey sends (VK_SHIFT, VK_TAB): their keysym and their scan code. */
+static KeySym vk_keysym(int vk) { return vk == 0x10 ? XK_Shift_L : vk == 0x09 ? XK_Tab : NoSymbol; }
+
+/* MAPVK_VK_TO_VSC (0) gives the scan code; 0 for another key or map type. */
+int MapVirtualKeyA(int code, int type) { return type ? 0 : code == 0x10 ? 0x2A : code == 0x09 ? 0x0F : 0; }
+
+intptr_t GetMessageExtraInfo(void) { return 0; }
+
+/* The records as SendKey declares INPUT: type (Int32) at 0, the KEYBDINPUT at 4 (wVk, wScan,
+ * dwFlags), size cbSize each (all Int32 fields, so 28 bytes with 4- or 8-byte pointers).
+ * Returns the number of keys sent; none without a display or its XTEST extension. */
+unsigned SendInput(unsigned n, const unsigned char *inputs, int cbSize)
+{
+    Display *dpy = display();
+    int ev, err, major, minor;
+    unsigned sent = 0;
+    if (!dpy || cbSize < 12 || !XTestQueryExtension(dpy, &ev, &err, &major, &minor)) return 0;
+    for (unsigned i = 0; i < n; i++) {
+        const unsigned char *r = inputs + (size_t)i * cbSize;
+        int32_t type, flags;
+        uint16_t vk;
+        memcpy(&type, r, 4);
+        memcpy(&vk, r + 4, 2);
+        memcpy(&flags, r + 8, 4);
+        KeyCode kc = type == 1 ? XKeysymToKeycode(dpy, vk_keysym(vk)) : 0;
+        if (kc && XTestFakeKeyEvent(dpy, kc, !(flags & 2), CurrentTime)) sent++;  /* KEYEVENTF_KEYUP */
+    }
+    XFlush(dpy);
+    return sent;
 }
 
 /* ---- hosts and devices this machine lacks ---- */
