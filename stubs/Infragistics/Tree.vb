@@ -1,6 +1,8 @@
 ' Stand-in for Infragistics.Win.UltraWinTree: UltraTree on the WinForms TreeView and UltraTreeNode on
 ' TreeNode. The node Key is the TreeNode name; the active node is kept apart from the selection,
 ' and selecting a node (Selected = True or a click) raises BeforeSelect, which can cancel it.
+' NodeStyle.CheckBox, on the tree's or a node's Override, shows check boxes; the WinForms tree
+' shows them on all its nodes or none, so once one node has the style, every node has a box.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinTree
@@ -26,14 +28,42 @@ Namespace Infragistics.Win.UltraWinTree
     End Enum
 
     Public Class Override
+        Private m_NodeStyle As NodeStyle
+
+        Friend Event Changed As EventHandler
+
         Public Property SelectionType As SelectType
+
         Public Property NodeStyle As NodeStyle
+            Get
+                Return m_NodeStyle
+            End Get
+            Set(ByVal value As NodeStyle)
+                m_NodeStyle = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
     End Class
 
     Public Class UltraTreeNode
         Inherits TreeNode
 
-        Public Property Override As New Override
+        Private WithEvents m_Override As New Override
+
+        Public Property Override As Override
+            Get
+                Return m_Override
+            End Get
+            Set(ByVal value As Override)
+                m_Override = value
+                OverrideChanged(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Private Sub OverrideChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Override.Changed
+            Dim tree As UltraTree = TryCast(TreeView, UltraTree)
+            If tree IsNot Nothing Then tree.ShowCheckBoxes()
+        End Sub
 
         Public Property Key As String
             Get
@@ -150,11 +180,15 @@ Namespace Infragistics.Win.UltraWinTree
 
         Public Function Add(ByVal node As UltraTreeNode) As UltraTreeNode
             m_Nodes.Add(node)
+            Dim tree As UltraTree = TryCast(node.TreeView, UltraTree)
+            If tree IsNot Nothing Then tree.ShowCheckBoxes()
             Return node
         End Function
 
         Public Sub Insert(ByVal index As Integer, ByVal node As UltraTreeNode)
             m_Nodes.Insert(index, node)
+            Dim tree As UltraTree = TryCast(node.TreeView, UltraTree)
+            If tree IsNot Nothing Then tree.ShowCheckBoxes()
         End Sub
 
         Public Sub Remove(ByVal node As UltraTreeNode)
@@ -280,7 +314,33 @@ Namespace Infragistics.Win.UltraWinTree
         Public Shadows Event BeforeExpand(ByVal sender As Object, ByVal e As CancelableNodeEventArgs)
 
         Public Property ViewStyle As ViewStyle
-        Public Property Override As New Override
+        Private WithEvents m_Override As New Override
+
+        Public Property Override As Override
+            Get
+                Return m_Override
+            End Get
+            Set(ByVal value As Override)
+                m_Override = value
+                ShowCheckBoxes()
+            End Set
+        End Property
+
+        Private Sub OverrideChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Override.Changed
+            ShowCheckBoxes()
+        End Sub
+
+        ''' <summary>Turns the check boxes on once the tree or one of its nodes has the CheckBox style.</summary>
+        Friend Sub ShowCheckBoxes()
+            If Not CheckBoxes AndAlso (m_Override.NodeStyle = NodeStyle.CheckBox OrElse HasCheckBoxNode(Nodes)) Then CheckBoxes = True
+        End Sub
+
+        Private Shared Function HasCheckBoxNode(ByVal nodes As TreeNodesCollection) As Boolean
+            For Each node As UltraTreeNode In nodes
+                If node.Override.NodeStyle = NodeStyle.CheckBox OrElse HasCheckBoxNode(node.Nodes) Then Return True
+            Next
+            Return False
+        End Function
         Public ReadOnly Property KeyActionMappings As New KeyActionMappingsCollection
 
         Private m_Nodes As TreeNodesCollection

@@ -26,7 +26,7 @@ Namespace Forms
         End Sub
     End Class
 
-    ''' <summary>A tree-navigated input screen of three pages, each node checked to take part.</summary>
+    ''' <summary>A tree-navigated input screen of three pages, each node a check box, checked to take part.</summary>
     Public Class TestTreeInput
         Inherits TreeInputBase
         Public Sub New()
@@ -38,6 +38,7 @@ Namespace Forms
                 node.Key = page
                 node.Text = "ページ" & page
                 node.Tag = "TestPage" & page
+                node.Override.NodeStyle = NodeStyle.CheckBox
                 node.CheckedState = CheckState.Checked
             Next
         End Sub
@@ -117,6 +118,33 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>On page A the user unticks page B's box in the tree: Next goes on to C.</summary>
+        <Fact>
+        Public Sub APageUntickedInTheTreeIsSkippedByNext()
+            Dim uc As UserContextData = Context()
+            RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim pages As New List(Of String)
+            Try
+                WhenShown(Of TestTreeInput)(Sub(f)
+                                                Dim tree As UltraTree = Find(Of UltraTree)(f, "treBase")
+                                                Dim b As Rectangle = tree.GetNodeByKey("B").Bounds
+                                                Dim y As Integer = b.Top + b.Height \ 2
+                                                Dim box As Integer = Enumerable.Range(0, b.Left).First(Function(x) tree.HitTest(x, y).Location = TreeViewHitTestLocations.StateImage)
+                                                Controls.UiDriver.Click(tree, New Point(box, y))
+                                                pages.Add(f.ShownPage)
+                                                Click(f, "btnBaseMoveNext")
+                                                pages.Add(f.ShownPage)
+                                                f.Close()
+                                            End Sub)
+                FormController.Instance.ShowDialog(New TestTreeInput, owner)
+                Assert.True(AllStepsRan())
+                Assert.Equal({"TestPageA", "TestPageC"}, pages)
+            Finally
+                owner.Dispose()
+                RunSql("Pap05DB", "DELETE FROM T_FwkTreeBase WHERE UIClassName = 'frmTestTree'")
+            End Try
+        End Sub
 
         <Fact>
         Public Sub ThePagesOfTheLazyTreeAreMadeOnFirstShowing()
