@@ -63,7 +63,7 @@ Partial Class frmFwkMessageBoard
         '
         Me.shtMessageBoard.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.shtMessageBoard.CustomToolTipInfo = SheetToolTipData1
-        Me.shtMessageBoard.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"既読", "新着", "日付", "タイトル", "内容", ""}, New Integer() {25, 40, 45, 160, 250, 0})
+        Me.shtMessageBoard.Data = New GrapeCity.Win.ElTabelle.SheetData(New String() {"既読", "新着", "日付", "タイトル", "内容", ""}, New Integer() {25, 40, 45, 160, 250, 0}, New GrapeCity.Win.ElTabelle.Editors.GridEditor() {New GrapeCity.Win.ElTabelle.Editors.CheckBoxEditor})
         Me.shtMessageBoard.HoldBackColor = System.Drawing.Color.Empty
         Me.shtMessageBoard.HoldForeColor = System.Drawing.Color.Empty
         Me.shtMessageBoard.IsUseCustomToolTipInfo = True

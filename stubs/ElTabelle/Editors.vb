@@ -54,6 +54,11 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Friend Overridable Sub PrepareHost(ByVal box As Control)
         End Sub
 
+        ''' <summary>False for a typed character the editor does not take.</summary>
+        Friend Overridable Function Accepts(ByVal ch As Char) As Boolean
+            Return True
+        End Function
+
         Private ReadOnly Property Box As TextBoxBase
             Get
                 Return TryCast(Host, TextBoxBase)
@@ -254,6 +259,16 @@ Namespace GrapeCity.Win.ElTabelle.Editors
             value = Math.Max(MinValue, Math.Min(MaxValue, d))
             Return True
         End Function
+
+        ''' <summary>Only the keys that can make its number: digits, the minus sign when MinValue is
+        ''' below 0, the decimal point when Format allows decimals.</summary>
+        Friend Overrides Function Accepts(ByVal ch As Char) As Boolean
+            Dim nf As NumberFormatInfo = CultureInfo.CurrentCulture.NumberFormat
+            If ch >= "0"c AndAlso ch <= "9"c Then Return True
+            If ch.ToString() = nf.NegativeSign Then Return MinValue < 0
+            If ch.ToString() = nf.NumberDecimalSeparator Then Return Format.Digit = "" OrElse Format.Digit.Contains(".")
+            Return False
+        End Function
     End Class
 
     Public Class DateEditor
@@ -369,6 +384,23 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Friend Overrides Function Parse(ByVal text As String, ByRef value As Object) As Boolean
             If Not Editable AndAlso text <> "" AndAlso Not Items.Exists(Function(i) Convert.ToString(i.Content) = text) Then Return False
             Return MyBase.Parse(text, value)
+        End Function
+    End Class
+
+    ''' <summary>A check box: the cell holds True or False (any value reads as checked when it is
+    ''' True or a non-zero number); a click or the space key on the active cell toggles it.</summary>
+    Public Class CheckBoxEditor
+        Inherits GridEditor
+        Friend Overrides ReadOnly Property HostKind As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Friend Shared Function IsChecked(ByVal value As Object) As Boolean
+            Dim b As Boolean, d As Decimal
+            Dim s As String = Convert.ToString(value, CultureInfo.InvariantCulture)
+            Return If(Boolean.TryParse(s, b), b, Decimal.TryParse(s, NumberStyles.Any, CultureInfo.InvariantCulture, d) AndAlso d <> 0)
         End Function
     End Class
 

@@ -363,6 +363,7 @@ Namespace GrapeCity.Win.ElTabelle
             Dim cell As Cell = CellAt(ActC, ActR)
             Dim ed As GridEditor = cell.Editor
             If Not cell.Enabled OrElse cell.Lock OrElse ed.HostKind = 0 OrElse (ed.HostKind = 2 AndAlso ed.ReadOnly) Then Return
+            If firstKey IsNot Nothing AndAlso Not ed.Accepts(firstKey(0)) Then Return
             Dim host As Control
             If ed.HostKind = 2 Then
                 If m_Combo Is Nothing Then m_Combo = New EditCombo(Me) : Controls.Add(m_Combo)
@@ -582,6 +583,9 @@ Namespace GrapeCity.Win.ElTabelle
                 Case Keys.F2, Keys.F4, Keys.F5
                     If Not ShortCuts.Contains(e.KeyCode) OrElse Not InRange(ActC, ActR) Then Return
                     RunShortcut(e.KeyCode)
+                Case Keys.Space
+                    If editing OrElse Not InRange(ActC, ActR) OrElse Not TypeOf CellAt(ActC, ActR).Editor Is CheckBoxEditor Then Return
+                    ToggleCheck(ActC, ActR)
                 Case Keys.Delete
                     If editing OrElse Not InRange(ActC, ActR) Then Return
                     Dim cell As Cell = CellAt(ActC, ActR)
@@ -605,6 +609,16 @@ Namespace GrapeCity.Win.ElTabelle
                 Case Keys.F5
                     If TypeOf cell.Editor Is DateEditor Then EndEdit(True) : cell.Value = Date.Today
             End Select
+        End Sub
+
+        ''' <summary>A user's tick or untick of a check-box cell, notified as a typed change.</summary>
+        Private Sub ToggleCheck(ByVal c As Integer, ByVal r As Integer)
+            Dim cell As Cell = CellAt(c, r)
+            If Not cell.Enabled OrElse cell.Lock OrElse cell.Editor.ReadOnly OrElse EditType = EditType.ReadOnly Then Return
+            cell.SetValue(Not CheckBoxEditor.IsChecked(cell.StoredValue))
+            If Not m_Suspend Then DoCellNotify(CellNotifyEvents.ValueChanged, c, r)
+            DoValueChanged(c, r)
+            Changed()
         End Sub
 
         ''' <summary>One step of the default navigation; at the sheet's edge the focus leaves when leaveAtEdge.</summary>
@@ -673,6 +687,7 @@ Namespace GrapeCity.Win.ElTabelle
                         If menu IsNot Nothing Then menu.Show(Me, e.Location)
                     ElseIf e.Button = MouseButtons.Left Then
                         DoCellClick(c, r, False)
+                        If c = ActC AndAlso r = ActR AndAlso TypeOf CellAt(c, r).Editor Is CheckBoxEditor Then ToggleCheck(c, r)
                     End If
             End Select
             MyBase.OnMouseDown(e)
@@ -953,6 +968,9 @@ Namespace GrapeCity.Win.ElTabelle
                 TextRenderer.DrawText(g, text, New Font(cell.Font, FontStyle.Underline), Rectangle.Inflate(rect, -2, 0), Color.Blue, flags)
             ElseIf TypeOf cell.Editor Is ImageEditor AndAlso TypeOf cell.Value Is Image Then
                 g.DrawImage(DirectCast(cell.Value, Image), rect)
+            ElseIf TypeOf cell.Editor Is CheckBoxEditor Then
+                ControlPaint.DrawCheckBox(g, rect.X + (rect.Width - 13) \ 2, rect.Y + (rect.Height - 13) \ 2, 13, 13,
+                                          If(CheckBoxEditor.IsChecked(cell.Value), ButtonState.Checked, ButtonState.Normal) Or If(cell.Enabled, ButtonState.Normal, ButtonState.Inactive))
             ElseIf TypeOf cell.Editor Is ProgressBarEditor Then
                 Dim pct As Decimal
                 Decimal.TryParse(text, pct)
@@ -1031,6 +1049,7 @@ Namespace GrapeCity.Win.ElTabelle
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If m_Taken Then m_Taken = False : e.Handled = True : Return
             If e.KeyChar = ControlChars.Cr OrElse e.KeyChar = ControlChars.Tab OrElse e.KeyChar = ChrW(27) Then e.Handled = True : Return
+            If Not Char.IsControl(e.KeyChar) AndAlso m_Grid.EditingCell IsNot Nothing AndAlso Not m_Grid.EditingCell.Editor.Accepts(e.KeyChar) Then e.Handled = True : Return
             If Not Char.IsControl(e.KeyChar) Then m_Grid.EditorKeyPress()
             MyBase.OnKeyPress(e)
         End Sub

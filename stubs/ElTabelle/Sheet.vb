@@ -336,14 +336,16 @@ Namespace GrapeCity.Win.ElTabelle
     <Serializable()> Public Class SheetData
         Private ReadOnly m_Rows As Integer
         Private ReadOnly m_Captions As String(), m_Widths As Integer()
+        Private ReadOnly m_Editors As Editors.GridEditor()
 
         Public Sub New()
             m_Captions = New String() {} : m_Widths = New Integer() {}
         End Sub
 
-        ''' <summary>A layout written out in a designer: the column captions and widths, no rows.</summary>
-        Public Sub New(ByVal captions As String(), ByVal widths As Integer())
-            m_Captions = captions : m_Widths = widths
+        ''' <summary>A layout written out in a designer: the column captions and widths, and the
+        ''' editors of the first columns that are not text cells; no rows.</summary>
+        Public Sub New(ByVal captions As String(), ByVal widths As Integer(), Optional ByVal editors As Editors.GridEditor() = Nothing)
+            m_Captions = captions : m_Widths = widths : m_Editors = editors
         End Sub
 
         Friend Sub New(ByVal sheet As Sheet)
@@ -359,6 +361,7 @@ Namespace GrapeCity.Win.ElTabelle
             sheet.MaxRows = m_Rows
             For c As Integer = 0 To m_Captions.Length - 1
                 sheet.ColumnHeaders(c).Caption = m_Captions(c) : sheet.Columns(c).Width = m_Widths(c)
+                If m_Editors IsNot Nothing AndAlso c < m_Editors.Length AndAlso m_Editors(c) IsNot Nothing Then sheet.Columns(c).Editor = m_Editors(c)
             Next
         End Sub
     End Class

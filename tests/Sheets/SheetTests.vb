@@ -179,6 +179,20 @@ Public Class SheetTests
     End Sub
 
     <Fact>
+    Public Sub ANumberCellTakesOnlyTheKeysOfItsNumberSoADeclinedKeypadKeyKeepsWhatWasTyped()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 1, .MaxRows = 2})
+        Dim editor As New NumberEditor With {.MaxValue = 99999D}
+        editor.Format.Digit = "#,##0"
+        sheet.Columns(0).Editor = editor
+        sheet.Controller.InitSheet()
+        ' 500 x 1000 is over the maximum: the sheet declines the key and "/" is no digit
+        TypeInto(sheet, "500{DIVIDE}{ENTER}")
+        ' nor is a letter, nor a decimal point where the format has no decimals
+        TypeKeys("a12b{DECIMAL}5{ENTER}")
+        Assert.Equal({500D, 125D}, {sheet(0, 0).Value, sheet(0, 1).Value})
+    End Sub
+
+    <Fact>
     Public Sub CellMenuAlignsTheTextAndOverwriteUnlocksAResultCell()
         Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 2, .MaxRows = 1})
         sheet.Controller.InitCell()
@@ -295,6 +309,36 @@ Public Class SheetTests
         Assert.True(sheet.Controller.IsCellError(New MPosition(1, 0, 0)))
         sheet.Controller.SetDBValue(New MPosition(1, 0, 0), "a")
         Assert.False(sheet.Controller.IsCellError(New MPosition(1, 0, 0)))
+    End Sub
+
+End Class
+
+''' <summary>The message board's sheet as its screen fills it from the database.</summary>
+Public Class MessageBoardSheetTests
+    Inherits Forms.DialogTestBase
+
+    <Fact>
+    Public Sub AClickOnTheReadColumnTicksANoticeAndClosingTheBoardStoresIt()
+        Dim uc As Jalnorex.Pap05.Framework.Data.UserContextData = Context()
+        RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoardUser WHERE JimushoID = 'Jalnorex00'")
+        RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoard WHERE JimushoID = 'Jalnorex00'")
+        RunSql("Pap05DB", "INSERT INTO T_FwkMessageBoard (JimushoID, MessageBoardGUID, UserID, Title, JimushoUserContents, KomonsakiUserContents, JimushoNameAddKbn, EntryDate) VALUES ('Jalnorex00', 'g1', 'u1', N'会議', N'10時から', N'10時から', 0, '2030-01-01')")
+        Dim owner As FormBase = OwnerForm(uc)
+        Try
+            WhenShown(Of frmFwkMessageBoard)(Sub(f)
+                                                 Dim sheet As Sheet = Find(Of Sheet)(f, "shtMessageBoard")
+                                                 Dim box As Rectangle = sheet.PositionToRectangle(New Position(0, 0))
+                                                 GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(sheet, {New MouseEventArgs(MouseButtons.Left, 1, box.X + box.Width \ 2, box.Y + box.Height \ 2, 0)})
+                                                 Click(f, "btnClose")
+                                             End Sub)
+            FormController.Instance.ShowDialog(New frmFwkMessageBoard, owner)
+            Assert.True(AllStepsRan())
+            Assert.True(CBool(RunSql("Pap05DB", "SELECT KidokuKbn FROM T_FwkMessageBoardUser WHERE MessageBoardGUID = 'g1' AND UserID = 'u1'")))
+        Finally
+            owner.Dispose()
+            RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoardUser WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "DELETE FROM T_FwkMessageBoard WHERE JimushoID = 'Jalnorex00'")
+        End Try
     End Sub
 
 End Class
