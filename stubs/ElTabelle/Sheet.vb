@@ -342,8 +342,8 @@ Namespace GrapeCity.Win.ElTabelle
             m_Captions = New String() {} : m_Widths = New Integer() {}
         End Sub
 
-        ''' <summary>A layout written out in a designer: the column captions and widths, and the
-        ''' editors of the first columns that are not text cells; no rows.</summary>
+        ''' <summary>A layout written out in a designer: the column captions and widths, no rows; editors,
+        ''' when given, are the cell types of the first columns (Nothing keeps a text column).</summary>
         Public Sub New(ByVal captions As String(), ByVal widths As Integer(), Optional ByVal editors As Editors.GridEditor() = Nothing)
             m_Captions = captions : m_Widths = widths : m_Editors = editors
         End Sub
