@@ -76,10 +76,11 @@ Public Class Strings
     End Function
 
     ''' <summary>
-    ''' width バイトになるまで空白で埋めます。align は FwkConst.TextHAlign の値 (0 左、1 右、2 中央) です。
+    ''' width バイトになるまで空白で埋めます (空の文字列は空のまま)。align は FwkConst.TextHAlign の値 (0 左、1 右、2 中央) です。
     ''' </summary>
     Public Shared Function SpaceAlign(ByVal str As String, ByVal width As Integer, ByVal align As Integer) As String
         Dim text As String = If(str, String.Empty).Trim(" "c)
+        If text = String.Empty Then Return text
         Dim pad As Integer = System.Math.Max(0, width - SJis.GetByteCount(text))
         Select Case align
             Case 1

@@ -18,6 +18,7 @@ End Class
 ''' 接続先の設定。オンプレミスではレジストリ HKLM\SOFTWARE\WOW6432Node\JalnorexSoftware\ePap\DataBase\&lt;dbKey&gt;
 ''' (Server, DataBase, UserID, 暗号化した Password) から、クラウドでは SetCloudServerConfiguration で受けた値から接続文字列を作る。
 ''' SetServerConfiguration で接続文字列を受けたときは、そのサーバと資格情報を使う。
+''' Server は HKCU の DataBase\&lt;dbKey&gt; (RegUtil。モバイル切替が書き換える) にあればそちらを使う。
 ''' </summary>
 Public Class ServerConfiguration
 
@@ -63,7 +64,8 @@ Public Class ServerConfiguration
                 builder = New SqlConnectionStringBuilder(m_Server.ConnectionString)
             Else
                 If key Is Nothing Then Throw New Library.Pap05DBException("データベースの接続情報がありません。(" & dbKey & ")", Nothing)
-                builder = New SqlConnectionStringBuilder With {.DataSource = NStr(key.GetValue("Server")), .UserID = NStr(key.GetValue("UserID"))}
+                Dim server As String = Library.RegUtil.GetSettingString("Server", "DataBase\" & dbKey)
+                builder = New SqlConnectionStringBuilder With {.DataSource = If(server <> "", server, NStr(key.GetValue("Server"))), .UserID = NStr(key.GetValue("UserID"))}
                 Dim password As Byte() = TryCast(key.GetValue("Password"), Byte())
                 If password IsNot Nothing Then builder.Password = DecodePassword(password)
                 builder.IntegratedSecurity = builder.UserID = ""

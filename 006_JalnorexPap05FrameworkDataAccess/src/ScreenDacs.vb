@@ -1,16 +1,12 @@
-''' <summary>画面のヘルプ (M_FwkHelpInfo)。コントロールの行がなければ画面 (ControlID "") の行を使う。</summary>
+''' <summary>画面のヘルプ (M_FwkHelpInfo)。コントロールの行がなければ画面 (ControlID "") の行を使い、どちらもなければ Nothing。</summary>
 Public Class HelpDac
 
     Public Function GetHelpData(ByVal uc As UserContextData, ByVal helpID As String, ByVal controlID As String) As HelpData
         Dim table As DataTable = Fill("Pap05DB", "HelpInfo", "SELECT IsSystem, HelpNamespace, HelpContext FROM M_FwkHelpInfo WHERE HelpID = @H AND ControlID IN (@C, '') ORDER BY ControlID DESC",
                                       Nothing, Nothing, "@H", helpID, "@C", If(controlID, "")).Tables(0)
-        Dim result As New HelpData With {.IsSystem = True, .HelpNamespace = "", .Helpcontext = ""}
-        If table.Rows.Count > 0 Then
-            result.IsSystem = NBool(table.Rows(0)("IsSystem"))
-            result.HelpNamespace = NStr(table.Rows(0)("HelpNamespace"))
-            result.Helpcontext = NStr(table.Rows(0)("HelpContext"))
-        End If
-        Return result
+        If table.Rows.Count = 0 Then Return Nothing
+        Return New HelpData With {.IsSystem = NBool(table.Rows(0)("IsSystem")), .HelpNamespace = NStr(table.Rows(0)("HelpNamespace")),
+                                  .Helpcontext = NStr(table.Rows(0)("HelpContext"))}
     End Function
 
 End Class

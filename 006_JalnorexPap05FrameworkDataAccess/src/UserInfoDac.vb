@@ -211,12 +211,12 @@ Public Class UserInfoDac
         SetUserValue("KomonsakiBoxMember", value, jimushoID, userID, con, tran)
     End Sub
 
-    ''' <summary>ゆりかごのログイン設定 (未設定なら Nothing)</summary>
+    ''' <summary>ゆりかごのログイン設定 (未設定なら空のデータ)</summary>
     Public Function GetYurikagoLoginInfo(ByVal jimushoID As String, ByVal userID As String, ByVal con As SqlConnection, ByVal tran As SqlTransaction,
                                          Optional ByVal timeout As Integer = 0) As YurikagoLoginData
         Dim ds As DataSet = Fill(Db, "Yurikago", "SELECT YurikagoMemberSetting, YurikagoUserID, YurikagoPassword" & WhereUser & " AND YurikagoMemberSetting IS NOT NULL",
                                  con, tran, "@J", jimushoID, "@U", userID)
-        If ds.Tables(0).Rows.Count = 0 Then Return Nothing
+        If ds.Tables(0).Rows.Count = 0 Then Return New YurikagoLoginData
         Dim row As DataRow = ds.Tables(0).Rows(0)
         Return New YurikagoLoginData With {.YurikagoMemberSetting = CType(NInt(row("YurikagoMemberSetting")), FwkConst.YurikagoMember),
                                            .YurikagoUserID = NStr(row("YurikagoUserID")), .YurikagoPassword = NStr(row("YurikagoPassword"))}
