@@ -113,8 +113,9 @@ Namespace Controls
             Dim editor As New JalnorexTextEditor With {.MaxLength = 10, .IsSpaceAlign = True, .MenuRightEnabled = True}
             Dim other As New TextBox
             Using f As Form = Show(editor, other)
-                TypeInto(editor, "ABC")
+                ' chosen while empty, the alignment adds no padding that would fill the box
                 ChooseMenuItem(editor.ContextMenu, "右寄せ")
+                TypeInto(editor, "ABC")
                 other.Focus()
                 Application.DoEvents()
                 Assert.Equal("       ABC", editor.Text)

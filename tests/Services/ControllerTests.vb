@@ -119,6 +119,27 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub AScreenWithoutAHelpRowLooksForNoHelpFile()
+        FormController.Instance.UserContext = OfficeUser()
+        FormController.Instance.Open("frmFwkMessageBoardEdit", Nothing, CType(Nothing, DataHolder))
+        Dim form As FormBase = FormController.Instance.RootNode.Form
+        ' in the cloud a help file is looked up on the server before it is shown; the web stand-in holds none
+        CloudUtil.ForceCloud = True
+        Try
+            RunSql("Pap05DB", "INSERT INTO M_FwkHelpInfo (HelpID, ControlID, HelpNamespace) VALUES ('frmFwkMessageBoardEdit', '', 'MessageBoard.chm')")
+            Try
+                Assert.Equal("ヘルプファイルが見つかりませんでした。", Assert.Throws(Of Pap05InvalidOperationException)(Sub() HelpController.Instance.ShowFormHelp(form)).Message)
+            Finally
+                RunSql("Pap05DB", "DELETE FROM M_FwkHelpInfo WHERE HelpID = 'frmFwkMessageBoardEdit'")
+            End Try
+            HelpController.Instance.ShowFormHelp(form)
+        Finally
+            CloudUtil.ForceCloud = False
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GuideAndFormPositionsAreRememberedPerScreenAndControl()
         GuideController.Instance.Load()
         GuideController.Instance.SetGuideInfo(New GuideInfoData With {.FormID = "frmA", .HelpID = "frmA", .Control = "txtCode", .Left = 10, .Top = 20, .Width = 300, .Height = 200,

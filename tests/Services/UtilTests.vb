@@ -75,6 +75,27 @@ Public Class UtilTests
     End Sub
 
     <Fact>
+    Public Sub PortalTopPageOfAUserWithoutAPortalSettingIsTheGuestPage()
+        ' the browser: a script on PATH that keeps the address it is opened with
+        Dim bin = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()), path = Environment.GetEnvironmentVariable("PATH")
+        IO.Directory.CreateDirectory(bin)
+        IO.File.WriteAllText(IO.Path.Combine(bin, "msedge.exe"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & bin & "/url.tmp"" && mv """ & bin & "/url.tmp"" """ & bin & "/url""" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(bin, "msedge.exe")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & path)
+        Try
+            Call New YurikagoUtil().ShowTopPage(OfficeUser(), "u1")
+            Dim waited = Stopwatch.StartNew()
+            While Not IO.File.Exists(IO.Path.Combine(bin, "url")) AndAlso waited.ElapsedMilliseconds < 10000
+                Threading.Thread.Sleep(100)
+            End While
+            Assert.Equal("http://127.0.0.1:18080/yurikago/top/guest", IO.File.ReadAllText(IO.Path.Combine(bin, "url")).Trim())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+            IO.Directory.Delete(bin, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MobileUseMovesTheDatabasesToThisMachineAndServerUseBringsThemBack()
         Dim dbs = {"Pap05DB", "Pap05LogDB", "NMDB", "NMLogDB", "ShareDB"}
         Dim values As New List(Of String()) From {
@@ -85,17 +106,19 @@ Public Class UtilTests
             values.Add(New String() {"DataBase\" & db, "Server", "srv01\Pap05"})
             values.Add(New String() {"MobileInfo\DataBase\" & db, "Server", Nothing})
         Next
+        ' the server the program connects to
+        Dim connected = Function(db As String) New SqlClient.SqlConnectionStringBuilder(Jalnorex.Pap05.Framework.DataAccess.ServerConfiguration.Instance.ConnectionString(db)).DataSource
         WithRegistry(values.ToArray(),
             Sub()
                 MobileUtil.SetLocalType(FwkConst.LocalType.Mobile, OfficeUser())
                 Assert.Equal("3", Reg("SystemInfo", "LocalType"))
                 Assert.Equal("u1", Reg("MobileInfo", "UserID"))
                 Assert.Equal("/opt/mobile/", Reg("SystemInfo", "ePAPFolder"))
-                Assert.All(dbs, Sub(db) Assert.Equal("(local)\Pap05", Reg("DataBase\" & db, "Server")))
+                Assert.All(dbs, Sub(db) Assert.Equal({"(local)\Pap05", "(local)\Pap05"}, {Reg("DataBase\" & db, "Server"), connected(db)}))
                 MobileUtil.SetLocalType(FwkConst.LocalType.Server, OfficeUser())
                 Assert.Equal("1", Reg("SystemInfo", "LocalType"))
                 Assert.Equal("/srv/epap/", Reg("SystemInfo", "ePAPFolder"))
-                Assert.All(dbs, Sub(db) Assert.Equal("srv01\Pap05", Reg("DataBase\" & db, "Server")))
+                Assert.All(dbs, Sub(db) Assert.Equal({"srv01\Pap05", "srv01\Pap05"}, {Reg("DataBase\" & db, "Server"), connected(db)}))
             End Sub)
     End Sub
 
