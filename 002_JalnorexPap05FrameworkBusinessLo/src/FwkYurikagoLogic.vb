@@ -17,7 +17,7 @@ Public Class FwkYurikagoLogic
     ''' <param name="UserContext">ユーザーコンテキスト</param>
     ''' <param name="UserID">ユーザーID</param>
     ''' <returns>ゆりかご情報クラス</returns>
-    ''' <remarks>該当ユーザーにゆりかご情報が設定されていない場合はゆりかご情報クラスをNothingで返します。</remarks>
+    ''' <remarks>該当ユーザーにゆりかご情報が設定されていない場合は空のゆりかご情報クラスを返します。</remarks>
     ''' <UpdateInfo date="2005/11/15">Create by Base Programming Support Tool</UpdateInfo>
     Public Function GetLoginSetting(ByVal UserContext As UserContextData, ByVal UserID As String) As YurikagoLoginData
         Dim UserInfoDac As New UserInfoDac
