@@ -81,7 +81,7 @@ Public Class frmScanSnapDataStorage
 
 
             If chkCreateFolOpen.Checked = True Then
-                System.Diagnostics.Process.Start("explorer.exe", rootFolPath)
+                System.Diagnostics.Process.Start("explorer.exe", """" & rootFolPath.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
             End If
 
             ' Only cleared on success; after an exception the last progress text stays visible.
@@ -222,7 +222,7 @@ Public Class frmScanSnapDataStorage
 
             ' Reached only when the scan succeeded.
             If chkScanDataFolOpen.Checked = True Then
-                System.Diagnostics.Process.Start("explorer.exe", txtScanDataPath.Text)
+                System.Diagnostics.Process.Start("explorer.exe", """" & txtScanDataPath.Text.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
             End If
 
             lblProgress.Text = ""

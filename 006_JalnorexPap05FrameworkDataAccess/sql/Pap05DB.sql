@@ -626,6 +626,9 @@ INSERT INTO M_FwkUser (JimushoID, UserID, UserName, UserNameRyakusyo, Password, 
   ('Jalnorex00', 'k1', N'顧問先 花子', N'花子', 'pw', 0, 1, 0, 0, 'I0002', '0', 0),
   -- the e-PAP cloud user of stubs/WebServices/data/cloud.xml (group G0001 on this database): the cloud checks the password
   ('Jalnorex00', 'cloud01', N'山田 太郎', N'山田', '', 1, 0, 1, 1, '100001', '0', 0);
+-- cloud02 of cloud.xml, a client user (KomonsakiUserKbn 1, as k1): the tool refuses it
+INSERT INTO M_FwkUser (JimushoID, UserID, UserName, UserNameRyakusyo, Password, AdminiPermission, KomonsakiUserKbn, FuncPermissionFlg, KomonsakiPermissionFlg, InternalID, PrintItemSettingKbn, SupplyOrderFlg) VALUES
+  ('Jalnorex00', 'cloud02', N'佐藤 花子', N'佐藤', '', 0, 1, 1, 0, '100002', '0', 0);
 INSERT INTO T_FwkSubSystemPermission (JimushoID, UserID, SubSystemID, UpdateUserID) VALUES
   ('Jalnorex00', 'u1', 'Nen', 'u1');
 INSERT INTO T_FwkKomonsakiPermission (JimushoID, UserID, KomonsakiID) VALUES
