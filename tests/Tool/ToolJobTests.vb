@@ -86,6 +86,18 @@ Public Class ToolJobTests
         Return Drive(Sub() Call New frmScanSnapDataStorage().ShowDialog(), steps)
     End Function
 
+    ''' <summary>Where the Explorer stand-in (stubs/Explorer) notes each folder it is handed.</summary>
+    Private Shared ReadOnly ExplorerLog As String = Path.Combine(Path.GetTempPath(), "explorer.log")
+
+    ''' <summary>The folders the Explorer stand-in was handed since ExplorerLog was deleted, once it has started.</summary>
+    Private Shared Function Explored() As String()
+        For i = 1 To 50
+            If File.Exists(ExplorerLog) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return If(File.Exists(ExplorerLog), File.ReadAllLines(ExplorerLog), New String() {})
+    End Function
+
     Private Shared Function Tree(root As String) As String()
         Return Directory.GetDirectories(root, "*", SearchOption.AllDirectories).Select(Function(d) d.Substring(root.Length + 1)).OrderBy(Function(d) d, StringComparer.Ordinal).ToArray()
     End Function
@@ -160,6 +172,27 @@ Public Class ToolJobTests
     End Sub
 
     <Fact>
+    Public Sub MainEndsAfterTheCloudLoginRefusesAClientUser()
+        Try
+            Dim messages = Drive(AddressOf NenAIOCRSupportTool.Main.Main,
+                [On](Of frmNenAIOCROperationSelect)(Sub(f)
+                                                       f.rdbePAPCloud.Checked = True
+                                                       f.btnNext.PerformClick()
+                                                   End Sub),
+                [On](Of frmePAPCloudLogin)(Sub(f)
+                                              f.txtUserID.Text = "cloud02"
+                                              f.txtPassWord.Text = "cloud-pass2"
+                                              f.btnLogin.PerformClick()
+                                          End Sub))
+            Assert.Equal({"顧問先ユーザは本ツールを使用することはできません。"}, messages)
+        Finally
+            RegUtil.ForceCloud = False
+            CloudUtil.ForceCloud = False
+            ScanSnapCommonUtil.strcCloudInfo.isCloud = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CloudLoginTellsOnceThatTheServerCannotBeReached()
         Dim key = Registry.CurrentUser.CreateSubKey("Software\JalnorexSoftware\ePAPCloud\SystemInfo")
         Dim api = key.GetValue("CommonApiUrl")
@@ -179,9 +212,10 @@ Public Class ToolJobTests
     End Sub
 
     <Fact>
-    Public Sub FoldersAreMadePerClientAndEmployeeForTheClientsChosen()
+    Public Sub FoldersAreMadePerClientAndEmployeeForTheClientsChosenAndTheRootIsOpenedWhenAsked()
         Dim chooserRow As String = Nothing, trees As New List(Of String())
         If Directory.Exists(OcrRoot) Then Directory.Delete(OcrRoot, True)
+        File.Delete(ExplorerLog)
         Try
             Dim messages = Storage(
                 [On](Of frmScanSnapDataStorage)(Sub(f)
@@ -199,6 +233,7 @@ Public Class ToolJobTests
                                            End Sub),
                 [On](Of frmScanSnapDataStorage)(Sub(f)
                                                    f.chkKomonsakiSelect.Checked = False
+                                                   f.chkCreateFolOpen.Checked = True
                                                    f.btnCreateDataStorage.PerformClick()
                                                    trees.Add(Tree(OcrRoot))
                                                    f.btnEnd.PerformClick()
@@ -208,6 +243,7 @@ Public Class ToolJobTests
             Dim second = {"00002_有限会社テスト工業", "00002_有限会社テスト工業/0001_田中 三郎", "00002_有限会社テスト工業/0002_伊藤 四郎"}
             Assert.Equal(second, trees(0))
             Assert.Equal({"00001_株式会社サンプル商事", "00001_株式会社サンプル商事/0001_佐藤 一郎", "00001_株式会社サンプル商事/0002_鈴木 二郎"}.Concat(second), trees(1))
+            Assert.Equal({OcrRoot}, Explored())
         Finally
             If Directory.Exists(OcrRoot) Then Directory.Delete(OcrRoot, True)
         End Try
@@ -244,9 +280,10 @@ Public Class ToolJobTests
     End Sub
 
     <Fact>
-    Public Sub ScanRefusesAnEmptyOrMissingFolderAndLeavesAPageInTheFolderChosen()
-        Dim chosen As String = Nothing
-        Directory.CreateDirectory(OcrRoot)
+    Public Sub ScanRefusesAnEmptyOrMissingFolderAndLeavesAPageInTheFolderChosenAndOpensItWhenAsked()
+        Dim chosen As String = Nothing, employee = Path.Combine(OcrRoot, "0001_佐藤 一郎")
+        Directory.CreateDirectory(employee)
+        File.Delete(ExplorerLog)
         Try
             Dim messages = Storage(
                 [On](Of frmScanSnapDataStorage)(Sub(f)
@@ -259,11 +296,18 @@ Public Class ToolJobTests
                 [On](Of frmScanSnapDataStorage)(Sub(f)
                                                    chosen = f.txtScanDataPath.Text.Replace("\", "/")
                                                    f.btnScanExcecution.PerformClick()
+                                               End Sub),
+                [On](Of frmScanSnapDataStorage)(Sub(f)
+                                                   f.chkScanDataFolOpen.Checked = True
+                                                   f.txtScanDataPath.Text = OcrRoot & "\0001_佐藤 一郎"
+                                                   f.btnScanExcecution.PerformClick()
                                                    f.btnEnd.PerformClick()
                                                End Sub))
-            Assert.Equal({"パスが指定されていません。", "存在しないフォルダ、あるいは不正なパスが指定されています。", "スキャン処理が終了しました。"}, messages)
+            Assert.Equal({"パスが指定されていません。", "存在しないフォルダ、あるいは不正なパスが指定されています。", "スキャン処理が終了しました。", "スキャン処理が終了しました。"}, messages)
             Assert.Equal(OcrRoot, chosen)
             Assert.Single(Directory.GetFiles(OcrRoot, "*.pdf"))
+            Assert.Single(Directory.GetFiles(employee, "*.pdf"))
+            Assert.Equal({employee}, Explored())
         Finally
             Directory.Delete(OcrRoot, True)
         End Try
