@@ -52,10 +52,11 @@ Namespace Forms
                 Jalnorex.Pap05.Framework.Library.Logger.Instance.LogFileName = IO.Path.Combine(IO.Path.GetTempPath(), "jalnorex-forms-tests.log")
             End If
             ' The screens opened by name hang under a root screen, as under the top menu.
-            ' At start-up the program also loads the saved guide positions.
+            ' At start-up the program also loads the saved guide positions. (A root holding a browser
+            ' would not do: Mono's WebBrowser throws when a dialog disables it.)
             If FormController.Instance.RootNode Is Nothing Then
                 GuideController.Instance.Load()
-                FormController.Instance.Open("frmFwkMsgOutput", Nothing)
+                FormController.Instance.Open("frmCmmTopMenu", Nothing)
             End If
             Return uc
         End Function
