@@ -741,6 +741,11 @@ Partial Public Class JalnorexGuide2
         ' layout that LoadGuideInfo reads.
         Me.m_GuideForm = GuideForm
         Me.LoadGuideInfo()
+        ' Windows gives the focus back to the screen's field when the guide window that took it
+        ' goes, before the close is reported; Mono leaves that to a window manager, later.
+        AddHandler GuideForm.Disposed, Sub()
+                                           If Not Me.ParentForm.ContainsFocus AndAlso Me.ParentForm.ActiveControl IsNot Nothing Then Me.ParentForm.ActiveControl.Focus()
+                                       End Sub
         GuideForm.Show()
     End Sub
 

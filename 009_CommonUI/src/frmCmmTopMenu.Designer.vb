@@ -35,7 +35,12 @@ Partial Class frmCmmTopMenu
         Me.btnGraph = New Jalnorex.Pap05.Framework.UI.JalnorexMenuButton()
         Me.lblResult = New Jalnorex.Pap05.Framework.UI.JalnorexLabel()
         Me.txtResult = New Jalnorex.Pap05.Framework.UI.JalnorexTextEditor()
+        Me.lblBank = New Jalnorex.Pap05.Framework.UI.JalnorexLabel()
+        Me.txtBankCode = New Jalnorex.Pap05.Framework.UI.JalnorexTextEditor()
+        Me.txtBankName = New Jalnorex.Pap05.Framework.UI.JalnorexTextEditor()
         CType(Me.txtResult, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.txtBankCode, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.txtBankName, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'btnMessageBoard
@@ -170,10 +175,40 @@ Partial Class frmCmmTopMenu
         Me.txtResult.Size = New System.Drawing.Size(820, 24)
         Me.txtResult.TabIndex = 21
         '
+        'lblBank
+        '
+        Me.lblBank.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.lblBank.Location = New System.Drawing.Point(40, 490)
+        Me.lblBank.Name = "lblBank"
+        Me.lblBank.Size = New System.Drawing.Size(100, 24)
+        Me.lblBank.TabIndex = 22
+        Me.lblBank.Text = "銀行"
+        '
+        'txtBankCode
+        '
+        Me.txtBankCode.Font = New System.Drawing.Font("ＭＳ ゴシック", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.txtBankCode.Location = New System.Drawing.Point(140, 488)
+        Me.txtBankCode.MaxLength = 4
+        Me.txtBankCode.Name = "txtBankCode"
+        Me.txtBankCode.Size = New System.Drawing.Size(60, 24)
+        Me.txtBankCode.TabIndex = 23
+        '
+        'txtBankName
+        '
+        Me.txtBankName.Font = New System.Drawing.Font("ＭＳ ゴシック", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.txtBankName.Location = New System.Drawing.Point(210, 488)
+        Me.txtBankName.MaxLength = 50
+        Me.txtBankName.Name = "txtBankName"
+        Me.txtBankName.Size = New System.Drawing.Size(400, 24)
+        Me.txtBankName.TabIndex = 24
+        '
         'frmCmmTopMenu
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 12)
         Me.ClientSize = New System.Drawing.Size(1016, 696)
+        Me.Controls.Add(Me.txtBankName)
+        Me.Controls.Add(Me.txtBankCode)
+        Me.Controls.Add(Me.lblBank)
         Me.Controls.Add(Me.txtResult)
         Me.Controls.Add(Me.lblResult)
         Me.Controls.Add(Me.btnMessageBoard)
@@ -190,6 +225,8 @@ Partial Class frmCmmTopMenu
         Me.Name = "frmCmmTopMenu"
         Me.Text = "e-PAP トップメニュー"
         CType(Me.txtResult, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.txtBankCode, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.txtBankName, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
@@ -206,4 +243,7 @@ Partial Class frmCmmTopMenu
     Friend WithEvents btnGraph As Jalnorex.Pap05.Framework.UI.JalnorexMenuButton
     Friend WithEvents lblResult As Jalnorex.Pap05.Framework.UI.JalnorexLabel
     Friend WithEvents txtResult As Jalnorex.Pap05.Framework.UI.JalnorexTextEditor
+    Friend WithEvents lblBank As Jalnorex.Pap05.Framework.UI.JalnorexLabel
+    Friend WithEvents txtBankCode As Jalnorex.Pap05.Framework.UI.JalnorexTextEditor
+    Friend WithEvents txtBankName As Jalnorex.Pap05.Framework.UI.JalnorexTextEditor
 End Class

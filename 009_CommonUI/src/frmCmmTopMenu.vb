@@ -2,7 +2,8 @@ Imports Jalnorex.Pap05.Framework.UI.ServiceGateway
 
 ''' <summary>
 ''' e-PAPのトップメニュー。ログイン後に最初に開く画面で、各ボタンはフレームワークの画面とダイアログを開きます。
-''' 検索やダイアログで選んだ値は txtResult に表示します。この画面を閉じると e-PAP が終了します。
+''' 検索やダイアログで選んだ値は txtResult に、銀行検索で選んだ銀行はコードを txtBankCode、名称をその次の txtBankName に表示します。
+''' この画面を閉じると e-PAP が終了します。
 ''' </summary>
 Public Class frmCmmTopMenu
 
@@ -14,7 +15,7 @@ Public Class frmCmmTopMenu
     Private Sub frmCmmTopMenu_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.DesignMode Then Return
         ' どちらのガイドもボタンで開き、データはビューでなくここで渡します。
-        bankSearch = New FwkJalnorexBankSearch(Me) With {.IsViewConnect = False}
+        bankSearch = New FwkJalnorexBankSearch(Me) With {.IsViewConnect = False, .IsCodeInput = True}
         todofukenGuide = New JalnorexGuide2 With {.ParentForm = Me, .TargetControl = txtResult, .IsViewConnect = False, .GuideTitle = "都道府県",
                                                   .DataIndexTargetCode = 0, .DataIndexTargetName = 1,
                                                   .ColumnFormats = {New JalnorexGuide2.GuideColumnFormat With {.Name = "コード", .ColumnWidth = 60, .Visible = True},
@@ -40,8 +41,8 @@ Public Class frmCmmTopMenu
 
     Private Sub btnBank_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBank.Click
         ' 銀行検索は閉じるたびに対象を外すので、開くたびに指定します。
-        bankSearch.TargetControl = txtResult
-        txtResult.Focus()
+        bankSearch.TargetControl = txtBankCode
+        txtBankCode.Focus()
         bankSearch.ShowGuide()
     End Sub
 
