@@ -663,6 +663,8 @@ INSERT INTO M_CmmKomonsakiKanyoZeirishiInfo (JimushoID, NaibuID) VALUES
   ('Jalnorex00', 2),
   ('Jalnorex00', 3),
   ('Jalnorex00', 4);
+INSERT INTO M_CmmKomonsakiValue (JimushoID, KomonsakiID, CorporateID) VALUES
+  ('Jalnorex00', '00002', 'SB00002');
 
 INSERT INTO M_NenBasicInfo2024 (JimushoID, NaibuID, KaishaName) VALUES
   ('Jalnorex00', 1, N'株式会社サンプル商事'),

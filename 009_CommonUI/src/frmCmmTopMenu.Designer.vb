@@ -33,6 +33,7 @@ Partial Class frmCmmTopMenu
         Me.btnSaveFile = New Jalnorex.Pap05.Framework.UI.JalnorexMenuButton()
         Me.btnInvitationList = New Jalnorex.Pap05.Framework.UI.JalnorexMenuButton()
         Me.btnGraph = New Jalnorex.Pap05.Framework.UI.JalnorexMenuButton()
+        Me.btnKomonsakiSelect = New Jalnorex.Pap05.Framework.UI.JalnorexMenuButton()
         Me.lblResult = New Jalnorex.Pap05.Framework.UI.JalnorexLabel()
         Me.txtResult = New Jalnorex.Pap05.Framework.UI.JalnorexTextEditor()
         Me.lblBank = New Jalnorex.Pap05.Framework.UI.JalnorexLabel()
@@ -157,6 +158,16 @@ Partial Class frmCmmTopMenu
         Me.btnGraph.TabIndex = 11
         Me.btnGraph.Text = "11  グラフ"
         '
+        'btnKomonsakiSelect
+        '
+        Me.btnKomonsakiSelect.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.btnKomonsakiSelect.Location = New System.Drawing.Point(520, 376)
+        Me.btnKomonsakiSelect.MenuNumber = "12"
+        Me.btnKomonsakiSelect.Name = "btnKomonsakiSelect"
+        Me.btnKomonsakiSelect.Size = New System.Drawing.Size(440, 48)
+        Me.btnKomonsakiSelect.TabIndex = 12
+        Me.btnKomonsakiSelect.Text = "12  顧問先選択"
+        '
         'lblResult
         '
         Me.lblResult.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -222,6 +233,7 @@ Partial Class frmCmmTopMenu
         Me.Controls.Add(Me.btnSaveFile)
         Me.Controls.Add(Me.btnInvitationList)
         Me.Controls.Add(Me.btnGraph)
+        Me.Controls.Add(Me.btnKomonsakiSelect)
         Me.Name = "frmCmmTopMenu"
         Me.Text = "e-PAP トップメニュー"
         CType(Me.txtResult, System.ComponentModel.ISupportInitialize).EndInit()
@@ -241,6 +253,7 @@ Partial Class frmCmmTopMenu
     Friend WithEvents btnSaveFile As Jalnorex.Pap05.Framework.UI.JalnorexMenuButton
     Friend WithEvents btnInvitationList As Jalnorex.Pap05.Framework.UI.JalnorexMenuButton
     Friend WithEvents btnGraph As Jalnorex.Pap05.Framework.UI.JalnorexMenuButton
+    Friend WithEvents btnKomonsakiSelect As Jalnorex.Pap05.Framework.UI.JalnorexMenuButton
     Friend WithEvents lblResult As Jalnorex.Pap05.Framework.UI.JalnorexLabel
     Friend WithEvents txtResult As Jalnorex.Pap05.Framework.UI.JalnorexTextEditor
     Friend WithEvents lblBank As Jalnorex.Pap05.Framework.UI.JalnorexLabel

@@ -105,6 +105,14 @@ Public Class frmCmmTopMenu
         Me.NextFormOpen(btnInvitationList.FormID)
     End Sub
 
+    Private Sub btnKomonsakiSelect_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnKomonsakiSelect.Click
+        ' ヘッダーの顧問先切替と同じ顧問先選択を開きます。選んだ顧問先はこの画面の UserContext に入り、ヘッダーに表示します。
+        Using dialog As New frmCmmKomonsakiSelect(Me)
+            FormController.Instance.ShowDialog(dialog, Me)
+        End Using
+        uclBaseHeader.RedrawByContextData()
+    End Sub
+
     Private Sub btnGraph_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnGraph.Click
         Me.NextFormOpen(btnGraph.FormID)
     End Sub
