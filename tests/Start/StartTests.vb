@@ -298,19 +298,45 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub ClientSelectWritesTheChosenClientToTheScreenThatOpenedIt()
+    Public Sub BankSearchFillsTheCodeBoxAndTheNameBoxAfterItFromAPickedRowAndFromATypedCode()
+        Dim menu = TopMenu("u1")
+        Dim code = Find(Of Control)(menu, "txtBankCode"), name = Find(Of Control)(menu, "txtBankName")
+        Try
+            Dim messages = Press(menu, "btnBank", [On](Of JalnorexBankSearchForm)(Sub(f)
+                                                                                  Find(Of ComboBox)(f, "cmbNarrow").SelectedIndex = 1
+                                                                                  Dim sheet = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "dgdGuide")
+                                                                                  Dim cell = sheet.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(3, 1))
+                                                                                  Controls.UiDriver.Click(sheet, New Point(cell.X + 5, cell.Y + 5))
+                                                                                  Find(Of Button)(f, "btnOK").PerformClick()
+                                                                              End Sub))
+            Assert.Empty(messages)
+            Assert.Equal({"2", "三菱ＵＦＪ銀行"}, {code.Text, name.Text})
+            code.Text = ""
+            messages = Press(menu, "btnBank", [On](Of JalnorexBankSearchForm)(Sub(f)
+                                                                              Find(Of ComboBox)(f, "cmbNarrow").SelectedIndex = 1
+                                                                              Controls.UiDriver.TypeInto(code, "1{ENTER}")
+                                                                          End Sub))
+            Assert.Empty(messages)
+            Assert.Equal({"1", "みずほ銀行"}, {code.Text, name.Text})
+        Finally
+            menu.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheClientChosenFromTheTopMenuIsItsContextShownInItsHeaderAndUsedByTheClientBox()
         Dim menu = TopMenu("u1")
         Try
-            ' as the header's client change creates it: by name from Common.UI.dll, with the screen it changes
-            Dim dialog = CType(InstanceUtil.CreateInstance2("Common.UI.dll", "frmCmmKomonsakiSelect", InstanceUtil.PathType.Default, False, False, New Object() {menu}), FormBase)
-            Drive(Sub() FormController.Instance.ShowDialog(dialog, menu), [On](Of KomonsakiSelectBase)(Sub(f)
-                                                                                                    Dim list = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtKomonsakiList")
-                                                                                                    Dim cell = list.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(1, 0))
-                                                                                                    Controls.UiDriver.Click(list, New Point(cell.X + 5, cell.Y + 5), twice:=True)
-                                                                                                End Sub))
-            Assert.Equal("00001", menu.UserContext.Komonsaki.KomonsakiID)
-            Assert.Equal(1, menu.UserContext.Komonsaki.NaibuID)
+            Press(menu, "btnKomonsakiSelect", [On](Of KomonsakiSelectBase)(Sub(f)
+                                                                            Dim list = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtKomonsakiList")
+                                                                            Dim cell = list.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(1, 3))
+                                                                            Controls.UiDriver.Click(list, New Point(cell.X + 5, cell.Y + 5), twice:=True)
+                                                                        End Sub))
+            Assert.Equal(4, menu.UserContext.Komonsaki.NaibuID)
             Assert.Equal(12, menu.UserContext.Komonsaki.ShimebiMonth)
+            Assert.Equal({"00002", "有限会社テスト工業", "法人"}, {"lblKomonNo", "lblKomonName", "lblKomonKubun"}.Select(Function(n) Find(Of Control)(menu, n).Text).ToArray())
+            Assert.Empty(Press(menu, "btnLibSelect", [On](Of frmFwkLibSelect)(Sub(f) Find(Of Button)(f, "btnKomonsakiBox").PerformClick())))
+            Assert.Equal("SB00002", Find(Of Control)(menu, "txtResult").Text)
         Finally
             menu.Dispose()
         End Try
