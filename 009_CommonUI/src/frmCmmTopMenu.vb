@@ -2,7 +2,8 @@ Imports Jalnorex.Pap05.Framework.UI.ServiceGateway
 
 ''' <summary>
 ''' e-PAPのトップメニュー。ログイン後に最初に開く画面で、各ボタンはフレームワークの画面とダイアログを開きます。
-''' 検索やダイアログで選んだ値は txtResult に表示します。この画面を閉じると e-PAP が終了します。
+''' 検索やダイアログで選んだ値は txtResult に、銀行検索で選んだ銀行はコードを txtBankCode、名称をその次の txtBankName に表示します。
+''' この画面を閉じると e-PAP が終了します。
 ''' </summary>
 Public Class frmCmmTopMenu
 
@@ -14,7 +15,7 @@ Public Class frmCmmTopMenu
     Private Sub frmCmmTopMenu_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.DesignMode Then Return
         ' どちらのガイドもボタンで開き、データはビューでなくここで渡します。
-        bankSearch = New FwkJalnorexBankSearch(Me) With {.IsViewConnect = False}
+        bankSearch = New FwkJalnorexBankSearch(Me) With {.IsViewConnect = False, .IsCodeInput = True}
         todofukenGuide = New JalnorexGuide2 With {.ParentForm = Me, .TargetControl = txtResult, .IsViewConnect = False, .GuideTitle = "都道府県",
                                                   .DataIndexTargetCode = 0, .DataIndexTargetName = 1,
                                                   .ColumnFormats = {New JalnorexGuide2.GuideColumnFormat With {.Name = "コード", .ColumnWidth = 60, .Visible = True},
@@ -40,8 +41,8 @@ Public Class frmCmmTopMenu
 
     Private Sub btnBank_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBank.Click
         ' 銀行検索は閉じるたびに対象を外すので、開くたびに指定します。
-        bankSearch.TargetControl = txtResult
-        txtResult.Focus()
+        bankSearch.TargetControl = txtBankCode
+        txtBankCode.Focus()
         bankSearch.ShowGuide()
     End Sub
 
@@ -102,6 +103,14 @@ Public Class frmCmmTopMenu
 
     Private Sub btnInvitationList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnInvitationList.Click
         Me.NextFormOpen(btnInvitationList.FormID)
+    End Sub
+
+    Private Sub btnKomonsakiSelect_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnKomonsakiSelect.Click
+        ' ヘッダーの顧問先切替と同じ顧問先選択を開きます。選んだ顧問先はこの画面の UserContext に入り、ヘッダーに表示します。
+        Using dialog As New frmCmmKomonsakiSelect(Me)
+            FormController.Instance.ShowDialog(dialog, Me)
+        End Using
+        uclBaseHeader.RedrawByContextData()
     End Sub
 
     Private Sub btnGraph_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnGraph.Click
