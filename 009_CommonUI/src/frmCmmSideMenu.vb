@@ -18,4 +18,27 @@ Public Class frmCmmSideMenu
         Call New YurikagoUtil().ShowHirobaLounge(userContext, userContext.User.UserID)
     End Sub
 
+    ''' <summary>作られている間 (Load を含む) か</summary>
+    Private m_Creating As Boolean
+
+    Protected Overrides Sub OnCreateControl()
+        m_Creating = True
+        Try
+            MyBase.OnCreateControl()
+        Finally
+            m_Creating = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Mono は作り終わり (Load の後) に、まだ既定のままの位置をもう一度 Move で知らせます。FormBase がそれを前回の位置として
+    ''' 覚えると、SideMenuController.OpenSideMenu はこの画面をトップメニューの横へ置きません。Windows と同じく、作られている間の
+    ''' 移動は覚える位置に数えません。
+    ''' </summary>
+    Protected Overrides Sub OnMove(ByVal e As EventArgs)
+        If Not m_Creating Then
+            MyBase.OnMove(e)
+        End If
+    End Sub
+
 End Class
