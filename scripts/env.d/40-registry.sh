@@ -2,7 +2,8 @@
 # machine, read by the tool (003) and the framework (001, 004): install flags, last user IDs, the e-PAP folder with its
 # DataLib, the program folder, the cloud Web API on the web stand-in, the cloud export folder, and ScanSnap Home's
 # version and App Paths keys with its PfuSsMonVL.ini, the SOAP services' addresses (DownloadManager, Yurikago) on the web
-# stand-in, and the ShareBox tool's system.ini. The folders live under $EPAP_STATE and are created here.
+# stand-in, the ShareBox tool's system.ini, and the Remote Assistance starter's stand-in (stubs/RemoteAssistance) in the
+# program folder's ePAP\System. The folders live under $EPAP_STATE and are created here.
 # Mono's registry is a tree of values.xml files (HKLM under MONO_REGISTRY_PATH or /etc/mono/registry, HKCU under
 # $HOME/.mono/registry, key folders in lower case, no 32/64-bit views: WOW6432Node is a plain subkey, so the HKLM
 # e-PAP keys are written both with and without it). Other values of the same keys are kept; safe to source twice.
@@ -11,6 +12,7 @@ _epapreg() {
   local s="$EPAP_STATE" api="http://127.0.0.1:18080/api" lm="${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine" cu="$HOME/.mono/registry/CurrentUser"
   mkdir -p "$s/ePAP/DataLib" "$s/Program/ePAP" "$s/Program/ePAPCloud" "$s/ePAPCloud" "$s/ScanSnap Home" || return 1
   printf '[COMMON]\r\nVERSION=10.0.0.0\r\n' >"$s/ScanSnap Home/PfuSsMonVL.ini"
+  mkdir -p "$s/Program/ePAP/System" && ln -sf "$ROOT/stubs/RemoteAssistance/startInvitation.exe" "$s/Program/ePAP/System/startInvitation.exe"
   mkdir -p "$s/Program/ePAP/Tools/JalnorexShareBox" && printf '[FTP]\r\nProtocol=ftp://\r\n' >"$s/Program/ePAP/Tools/JalnorexShareBox/system.ini"
   python3 - "$lm" "$cu" "$s" "$api" <<'PY'
 import os, sys, xml.etree.ElementTree as ET
@@ -32,7 +34,8 @@ for w in ("software/wow6432node/", "software/"):
     put(lm, w + epap + "SystemInfo", "ePAPFolder", "string", s + "/ePAP\\")
     put(lm, w + epap + "SystemInfo", "LocalType", "int", "1")
 for b in (epap, cloud):
-    put(cu, "software/" + b + "InstallInfo", "InstallPosition", "string", s + "/Program\\")
+    # ends with this machine's separator: Mono reads a backslash in a started program's arguments as an escape
+    put(cu, "software/" + b + "InstallInfo", "InstallPosition", "string", s + "/Program/")
     put(cu, "software/" + b + "SystemInfo", "CommonApiUrl", "string", api + "/")
     put(cu, "software/" + b + "SystemInfo", "IconInfoApiUrl", "string", api + "/icon/geticonlist")
     put(cu, "software/" + b + "SystemInfo", "CloudApiRequestTimeout", "int", "100")
