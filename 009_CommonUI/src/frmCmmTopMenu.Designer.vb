@@ -146,7 +146,7 @@ Partial Class frmCmmTopMenu
         Me.btnGraph.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnGraph.Location = New System.Drawing.Point(520, 312)
         Me.btnGraph.MenuNumber = "11"
-        Me.btnGraph.FormID = "frmFwkGraphBase"
+        Me.btnGraph.FormID = "frmCmmShainGraph"
         Me.btnGraph.Name = "btnGraph"
         Me.btnGraph.Size = New System.Drawing.Size(440, 48)
         Me.btnGraph.TabIndex = 11

@@ -178,7 +178,10 @@ Namespace C1.Win.C1Chart
                 Using g As Graphics = Graphics.FromImage(bmp)
                     Draw(g, New Rectangle(Point.Empty, size))
                 End Using
-                bmp.Save(path, If(format.Guid = Imaging.ImageFormat.Emf.Guid OrElse format.Guid = Imaging.ImageFormat.Wmf.Guid, Imaging.ImageFormat.Png, format))
+                ' through a FileStream, so the file lands where the runtime maps the path (MONO_IOMAP)
+                Using file As New IO.FileStream(path, IO.FileMode.Create)
+                    bmp.Save(file, If(format.Guid = Imaging.ImageFormat.Emf.Guid OrElse format.Guid = Imaging.ImageFormat.Wmf.Guid, Imaging.ImageFormat.Png, format))
+                End Using
             End Using
             ' the control's own layout is the one hit tests use
             Layout(ClientRectangle)
@@ -435,6 +438,7 @@ Namespace C1.Win.C1Chart
         Private Function ToText(ByVal v As Object) As String
             If TypeOf v Is Color Then Return CType(v, Color).ToArgb.ToString
             If TypeOf v Is Font Then Return New FontConverter().ConvertToInvariantString(v)
+            If TypeOf v Is Rectangle Then Return New RectangleConverter().ConvertToInvariantString(v)
             If TypeOf v Is PointF() Then Return String.Join(";", CType(v, PointF()).Select(Function(p) p.X.ToString("R", Globalization.CultureInfo.InvariantCulture) & "," & p.Y.ToString("R", Globalization.CultureInfo.InvariantCulture)))
             Return Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)
         End Function
@@ -442,6 +446,7 @@ Namespace C1.Win.C1Chart
         Private Function FromText(ByVal t As Type, ByVal s As String) As Object
             If t Is GetType(Color) Then Return Color.FromArgb(Integer.Parse(s))
             If t Is GetType(Font) Then Return New FontConverter().ConvertFromInvariantString(s)
+            If t Is GetType(Rectangle) Then Return New RectangleConverter().ConvertFromInvariantString(s)
             If t Is GetType(PointF()) Then
                 Return s.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(p) New PointF(Single.Parse(p.Split(","c)(0), Globalization.CultureInfo.InvariantCulture), Single.Parse(p.Split(","c)(1), Globalization.CultureInfo.InvariantCulture))).ToArray
             End If

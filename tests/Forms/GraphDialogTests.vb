@@ -20,6 +20,8 @@ Namespace Forms
         Inherits DialogTestBase
 
         Private m_Export As String
+        ''' <summary>The office's export folder as seeded.</summary>
+        Private ReadOnly m_Seeded As Object = RunSql("Pap05DB", "SELECT ExportFolderPath FROM M_CmmJimushoInfo WHERE JimushoID = 'Jalnorex00'")
 
         ''' <summary>A save "A" of TestGraphScreen, made by the screen itself.</summary>
         Private Function SeedSave(ByVal uc As UserContextData) As String
@@ -33,7 +35,7 @@ Namespace Forms
         End Function
 
         Private Sub ClearSaves()
-            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = @p0 WHERE JimushoID = 'Jalnorex00'", m_Seeded)
             If Directory.Exists(m_Export) Then Directory.Delete(m_Export, True)
         End Sub
 
@@ -96,6 +98,70 @@ Namespace Forms
             Finally
                 owner.Dispose()
                 ClearSaves()
+            End Try
+        End Sub
+
+        ''' <summary>The X labels and values of the chart on a graph screen.</summary>
+        Private Shared Function Drawn(ByVal f As Form) As String
+            Dim cht As C1.Win.C1Chart.C1Chart = f.Controls.Find("chtShain", True).OfType(Of JalnorexChart).Single.chtControl
+            Return String.Join(",", cht.ChartArea.AxisX.ValueLabels.Select(Function(v) v.Text)) & " " &
+                   String.Join(",", cht.ChartGroups(0).ChartData.SeriesList(0).PointData.Select(Function(p) p.Y))
+        End Function
+
+        <Fact>
+        Public Sub TheGraphEntryChartsTheClientsEmployeesAndSavesAndLoadsThemInTheSeededExportFolder()
+            Dim uc As New UserContextData With {.JimushoID = "Jalnorex00"}
+            uc.User.UserID = "u1"
+            FormController.Instance.UserContext = uc
+            GuideController.Instance.Load()
+            FormController.Instance.Open("frmCmmTopMenu", Nothing)
+            Dim menu As FormBase = FormController.Instance.RootNode.Form
+            ' the client chosen in the client select
+            With menu.UserContext.Komonsaki
+                .KomonsakiID = "00001"
+                .NaibuID = 1
+                .Name = "株式会社サンプル商事"
+            End With
+            Dim folder As String = Path.Combine(Convert.ToString(m_Seeded), "00001", "グラフデータ")
+            Try
+                Find(Of Button)(menu, "btnGraph").PerformClick()
+                Application.DoEvents()
+                Dim graph As FormBase = Application.OpenForms.OfType(Of frmFwkGraphBase).Single
+                Assert.Equal("frmCmmShainGraph", graph.FormID)
+                Assert.Equal("2024年分,2025年分 1,2", Drawn(graph))
+
+                WhenShown(Of frmFwkGraphSaveDialog)(Sub(f)
+                                                        Find(Of Control)(f, "txtFileName").Text = "A"
+                                                        Click(f, "btnSave")
+                                                    End Sub)
+                PressKey(graph, Keys.F10)
+                Assert.True(AllStepsRan())
+                Assert.True(File.Exists(Path.Combine(folder, "A.Zip")))
+
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f) Click(f, "btnLoad"))
+                PressKey(graph, Keys.F11)
+                Assert.True(AllStepsRan())
+                Dim loaded As FormBase = Application.OpenForms.OfType(Of frmFwkGraphBase).Single
+                Assert.NotSame(graph, loaded)
+                Assert.Equal("2024年分,2025年分 1,2", Drawn(loaded))
+            Finally
+                menu.Dispose()
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub TheChartImagesAreWrittenWhereTheChartSaysTheyAre()
+            Dim chart As New JalnorexChart
+            chart.chtControl.ChartGroups(0).ChartData.SeriesList.AddNewSeries().PointData = {New PointF(1, 3)}
+            chart.GraphImageCreate()
+            Try
+                Assert.True(File.Exists(chart.GraphImagePath))
+                Assert.True(File.Exists(chart.GraphImagePath_Monochrome))
+            Finally
+                File.Delete(chart.GraphImagePath)
+                File.Delete(chart.GraphImagePath_Monochrome)
+                chart.Dispose()
             End Try
         End Sub
 
