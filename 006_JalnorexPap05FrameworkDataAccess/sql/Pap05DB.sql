@@ -644,7 +644,7 @@ INSERT INTO T_FwkVersionControl (JimushoID, SubSystemID, DataVersion, Revision, 
   ('Jalnorex00', 'Nen', 2025, '25.1.0', N'令和7年版', '2025-01-01', N'令和7年分の年末調整に対応しました。');
 
 INSERT INTO M_CmmJimushoInfo (JimushoID, JimushoName, ZeirishiName, ZeirishiHoujinKbn, TodofukenName, ZipCode, Address1, Tel, ExportFolderPath) VALUES
-  ('Jalnorex00', N'ジャルノレックス会計事務所', N'事務所 太郎', 0, N'東京都', '1000001', N'東京都千代田区千代田1-1', '03-0000-0000', N'/tmp/jalnorex-epap/ePAP/Export');
+  ('Jalnorex00', N'ジャルノレックス会計事務所', N'事務所 太郎', 0, N'東京都', '1000001', N'東京都千代田区千代田1-1', '03-0000-0000', N'/tmp/jalnorex-epap/ePAP/DataLib');
 INSERT INTO M_CmmZeirishiInfo (JimushoID, Renban, ZeirishiName, Furigana, ShikibetsuNumber) VALUES
   ('Jalnorex00', 1, N'事務所 太郎', N'ジムショ タロウ', '012345');
 

@@ -2,15 +2,14 @@
 # machine, read by the tool (003) and the framework (001, 004): install flags, last user IDs, the e-PAP folder with its
 # DataLib, the program folder, the cloud Web API on the web stand-in, the cloud export folder, and ScanSnap Home's
 # version and App Paths keys with its PfuSsMonVL.ini, the SOAP services' addresses (DownloadManager, Yurikago) on the web
-# stand-in, and the ShareBox tool's system.ini. The folders live under $EPAP_STATE and are created here, with the
-# office's export folder that the seed names (M_CmmJimushoInfo.ExportFolderPath: ePAP/Export under the default state).
+# stand-in, and the ShareBox tool's system.ini. The folders live under $EPAP_STATE and are created here.
 # Mono's registry is a tree of values.xml files (HKLM under MONO_REGISTRY_PATH or /etc/mono/registry, HKCU under
 # $HOME/.mono/registry, key folders in lower case, no 32/64-bit views: WOW6432Node is a plain subkey, so the HKLM
 # e-PAP keys are written both with and without it). Other values of the same keys are kept; safe to source twice.
 export EPAP_STATE="${EPAP_STATE:-/tmp/jalnorex-epap}"
 _epapreg() {
   local s="$EPAP_STATE" api="http://127.0.0.1:18080/api" lm="${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine" cu="$HOME/.mono/registry/CurrentUser"
-  mkdir -p "$s/ePAP/DataLib" "$s/ePAP/Export" "$s/Program/ePAP" "$s/Program/ePAPCloud" "$s/ePAPCloud" "$s/ScanSnap Home" || return 1
+  mkdir -p "$s/ePAP/DataLib" "$s/Program/ePAP" "$s/Program/ePAPCloud" "$s/ePAPCloud" "$s/ScanSnap Home" || return 1
   printf '[COMMON]\r\nVERSION=10.0.0.0\r\n' >"$s/ScanSnap Home/PfuSsMonVL.ini"
   mkdir -p "$s/Program/ePAP/Tools/JalnorexShareBox" && printf '[FTP]\r\nProtocol=ftp://\r\n' >"$s/Program/ePAP/Tools/JalnorexShareBox/system.ini"
   python3 - "$lm" "$cu" "$s" "$api" <<'PY'

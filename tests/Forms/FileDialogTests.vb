@@ -49,6 +49,7 @@ Namespace Forms
         Public Sub TheFolderDialogMakesANewFolderInTheClientsExportFolder()
             Dim uc As UserContextData = Context()
             Dim export As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), Path.GetRandomFileName())
+            Dim seeded As Object = RunSql("Pap05DB", "SELECT ExportFolderPath FROM M_CmmJimushoInfo WHERE JimushoID = 'Jalnorex00'")
             RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = N'" & export & "' WHERE JimushoID = 'Jalnorex00'")
             Try
                 WhenShown(Of JalnorexFolderDialog)(Sub(f) Click(f, "btnNew"))
@@ -64,7 +65,7 @@ Namespace Forms
                 End Using
                 Assert.True(AllStepsRan())
             Finally
-                RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+                RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = @p0 WHERE JimushoID = 'Jalnorex00'", seeded)
                 If Directory.Exists(export) Then Directory.Delete(export, True)
             End Try
         End Sub

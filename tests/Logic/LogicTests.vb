@@ -329,11 +329,12 @@ Public Class FolderNoticeAndVersionTests
     <Fact>
     Public Sub TheExportFolderIsKeptForTheOffice()
         Dim gw As New FwkFolderSettingLogicGW
+        Dim seeded As Object = RunSql("Pap05DB", "SELECT ExportFolderPath FROM M_CmmJimushoInfo WHERE JimushoID = @p0", "Jalnorex00")
         Try
             gw.SetFolderPath(Context(), "ExportFolderPath", "/tmp/jalnorex-export")
             Assert.Equal("/tmp/jalnorex-export", gw.GetFolderPath(Context("k1"), "ExportFolderPath"))
         Finally
-            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = @p0", "Jalnorex00")
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = @p0 WHERE JimushoID = @p1", seeded, "Jalnorex00")
         End Try
     End Sub
 
