@@ -626,6 +626,9 @@ INSERT INTO M_FwkUser (JimushoID, UserID, UserName, UserNameRyakusyo, Password, 
   ('Jalnorex00', 'k1', N'顧問先 花子', N'花子', 'pw', 0, 1, 0, 0, 'I0002', '0', 0),
   -- the e-PAP cloud user of stubs/WebServices/data/cloud.xml (group G0001 on this database): the cloud checks the password
   ('Jalnorex00', 'cloud01', N'山田 太郎', N'山田', '', 1, 0, 1, 1, '100001', '0', 0);
+-- cloud02 of cloud.xml, a client user (KomonsakiUserKbn 1, as k1): the tool refuses it
+INSERT INTO M_FwkUser (JimushoID, UserID, UserName, UserNameRyakusyo, Password, AdminiPermission, KomonsakiUserKbn, FuncPermissionFlg, KomonsakiPermissionFlg, InternalID, PrintItemSettingKbn, SupplyOrderFlg) VALUES
+  ('Jalnorex00', 'cloud02', N'佐藤 花子', N'佐藤', '', 0, 1, 1, 0, '100002', '0', 0);
 INSERT INTO T_FwkSubSystemPermission (JimushoID, UserID, SubSystemID, UpdateUserID) VALUES
   ('Jalnorex00', 'u1', 'Nen', 'u1');
 INSERT INTO T_FwkKomonsakiPermission (JimushoID, UserID, KomonsakiID) VALUES
@@ -649,10 +652,10 @@ INSERT INTO M_CmmZeirishiInfo (JimushoID, Renban, ZeirishiName, Furigana, Shikib
   ('Jalnorex00', 1, N'事務所 太郎', N'ジムショ タロウ', '012345');
 
 INSERT INTO M_CmmKomonsakiInfo (JimushoID, NaibuID, KomonsakiID, KomonsakiName, KomonsakiNameFurigana, ZennenNaibuID, FromJigyoNendo, ToJigyoNendo, FromBasicJigyoNendo, ToBasicJigyoNendo, HojinKojinKbn, ShimebiMonth, ShimebiDay, ZipCode, Address1, Tel1, KanyoZeirishi, TeishutsusakiZeimushoCode, TeishutsusakiZeimushoName) VALUES
-  ('Jalnorex00', 1, '00001', N'株式会社サンプル商事', N'サンプルショウジ', NULL, '2024-01-01', '2024-12-31', '2024-01-01', '2024-12-31', 1, 12, 31, '1050001', N'東京都港区虎ノ門1-1', '03-1111-1111', N'事務所 太郎', '01101', N'麹町'),
-  ('Jalnorex00', 2, '00001', N'株式会社サンプル商事', N'サンプルショウジ', 1, '2025-01-01', '2025-12-31', '2025-01-01', '2025-12-31', 1, 12, 31, '1050001', N'東京都港区虎ノ門1-1', '03-1111-1111', N'事務所 太郎', '01101', N'麹町'),
-  ('Jalnorex00', 3, '00002', N'有限会社テスト工業', N'テストコウギョウ', NULL, '2024-01-01', '2024-12-31', '2024-01-01', '2024-12-31', 1, 12, 31, '5300001', N'大阪府大阪市北区梅田1-1', '06-2222-2222', N'事務所 太郎', '21101', N'北'),
-  ('Jalnorex00', 4, '00002', N'有限会社テスト工業', N'テストコウギョウ', 3, '2025-01-01', '2025-12-31', '2025-01-01', '2025-12-31', 1, 12, 31, '5300001', N'大阪府大阪市北区梅田1-1', '06-2222-2222', N'事務所 太郎', '21101', N'北');
+  ('Jalnorex00', 1, '00001', N'株式会社サンプル商事', N'サンプルショウジ', NULL, '2024-01-01', '2024-12-31', '2024-01-01', '2024-12-31', 0, 12, 31, '1050001', N'東京都港区虎ノ門1-1', '03-1111-1111', N'事務所 太郎', '01101', N'麹町'),
+  ('Jalnorex00', 2, '00001', N'株式会社サンプル商事', N'サンプルショウジ', 1, '2025-01-01', '2025-12-31', '2025-01-01', '2025-12-31', 0, 12, 31, '1050001', N'東京都港区虎ノ門1-1', '03-1111-1111', N'事務所 太郎', '01101', N'麹町'),
+  ('Jalnorex00', 3, '00002', N'有限会社テスト工業', N'テストコウギョウ', NULL, '2024-01-01', '2024-12-31', '2024-01-01', '2024-12-31', 0, 12, 31, '5300001', N'大阪府大阪市北区梅田1-1', '06-2222-2222', N'事務所 太郎', '21101', N'北'),
+  ('Jalnorex00', 4, '00002', N'有限会社テスト工業', N'テストコウギョウ', 3, '2025-01-01', '2025-12-31', '2025-01-01', '2025-12-31', 0, 12, 31, '5300001', N'大阪府大阪市北区梅田1-1', '06-2222-2222', N'事務所 太郎', '21101', N'北');
 INSERT INTO M_CmmKomonsakiShoriKbn (JimushoID, NaibuID, SubSystemID, SubSystemUseFlg, DataVersion, FromJigyoNendo, ToJigyoNendo) VALUES
   ('Jalnorex00', 1, 'Nen', 1, 2024, '2024-01-01', '2024-12-31'),
   ('Jalnorex00', 2, 'Nen', 1, 2025, '2025-01-01', '2025-12-31'),
@@ -663,6 +666,8 @@ INSERT INTO M_CmmKomonsakiKanyoZeirishiInfo (JimushoID, NaibuID) VALUES
   ('Jalnorex00', 2),
   ('Jalnorex00', 3),
   ('Jalnorex00', 4);
+INSERT INTO M_CmmKomonsakiValue (JimushoID, KomonsakiID, CorporateID) VALUES
+  ('Jalnorex00', '00002', 'SB00002');
 
 INSERT INTO M_NenBasicInfo2024 (JimushoID, NaibuID, KaishaName) VALUES
   ('Jalnorex00', 1, N'株式会社サンプル商事'),
