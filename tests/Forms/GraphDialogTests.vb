@@ -110,6 +110,7 @@ Namespace Forms
 
         <Fact>
         Public Sub TheGraphEntryChartsTheClientsEmployeesAndSavesAndLoadsThemInTheSeededExportFolder()
+            ' the top menu after u1's login, as the program opens it
             Dim uc As New UserContextData With {.JimushoID = "Jalnorex00"}
             uc.User.UserID = "u1"
             FormController.Instance.UserContext = uc
