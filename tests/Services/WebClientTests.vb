@@ -47,7 +47,8 @@ Public Class WebClientTests
                     Dim clientNo = linked.Single().YurikagoClientNo
                     Assert.Equal(clientNo, CStr(RunSql("Pap05DB", "SELECT YurikagoClientNo FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")))
                     Dim sent = yurikago.GetYurikagoKomonsakiList(OfficeUser()).Tables("T_CAF_CLIENT_M").Select("CLIENT_ID = '" & clientNo & "'").Single()
-                    Assert.Equal({"00001", "株式会社サンプル商事", "1"}, {sent("EXTERNAL_ID"), sent("CLIENT_NAME"), sent("CORPORATE")})
+                    ' CORPORATE is the client's HojinKojinKbn as YurikagoUtil sends it (the seed's 0 for this company)
+                    Assert.Equal({"00001", "株式会社サンプル商事", "0"}, {sent("EXTERNAL_ID"), sent("CLIENT_NAME"), sent("CORPORATE")})
                 End Sub)
         Finally
             RunSql("Pap05DB", "DELETE FROM M_CmmKomonsakiRenkei WHERE JimushoID = 'Jalnorex00' AND KomonsakiID = '00001'")
