@@ -26,9 +26,10 @@ Public Class frmCmmKomonsakiSelect
                 .Columns("KomonsakiName").SetOrdinal(1)
                 KomonsakiDataview = .DefaultView
             End With
-            shtKomonsakiList.DataSource = KomonsakiDataview
         End If
         MyBase.OnLoad(e)
+        ' 基底の Load（DataShowHeadings = False）の後に結び付け、設計時の列見出しを残します。
+        If Not Me.DesignMode Then shtKomonsakiList.DataSource = KomonsakiDataview
     End Sub
 
     Private Sub frmCmmKomonsakiSelect_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
