@@ -54,8 +54,8 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         Friend Overridable Sub PrepareHost(ByVal box As Control)
         End Sub
 
-        ''' <summary>False for a typed character the editor does not take.</summary>
-        Friend Overridable Function Accepts(ByVal ch As Char) As Boolean
+        ''' <summary>False for a typed character the editor does not take; made is the text it would make.</summary>
+        Friend Overridable Function Accepts(ByVal ch As Char, ByVal made As String) As Boolean
             Return True
         End Function
 
@@ -261,12 +261,12 @@ Namespace GrapeCity.Win.ElTabelle.Editors
         End Function
 
         ''' <summary>Only the keys that can make its number: digits, the minus sign when MinValue is
-        ''' below 0, the decimal point when Format allows decimals.</summary>
-        Friend Overrides Function Accepts(ByVal ch As Char) As Boolean
+        ''' below 0 (once, in front), the decimal point when Format allows decimals (once).</summary>
+        Friend Overrides Function Accepts(ByVal ch As Char, ByVal made As String) As Boolean
             Dim nf As NumberFormatInfo = CultureInfo.CurrentCulture.NumberFormat
             If ch >= "0"c AndAlso ch <= "9"c Then Return True
-            If ch.ToString() = nf.NegativeSign Then Return MinValue < 0
-            If ch.ToString() = nf.NumberDecimalSeparator Then Return Format.Digit = "" OrElse Format.Digit.Contains(".")
+            If ch.ToString() = nf.NegativeSign Then Return MinValue < 0 AndAlso made.LastIndexOf(ch) = 0
+            If ch.ToString() = nf.NumberDecimalSeparator Then Return (Format.Digit = "" OrElse Format.Digit.Contains(".")) AndAlso made.IndexOf(ch) = made.LastIndexOf(ch)
             Return False
         End Function
     End Class

@@ -102,6 +102,8 @@ Namespace GrapeCity.Win.ElTabelle
 #Region "Data binding"
         Private m_DataSource As Object, m_DataMember As String = ""
         Private m_List As IList
+        ''' <summary>True while the rows are reloaded for a new list or new fields (not for a change of one row).</summary>
+        Friend m_NewFields As Boolean
 
         ''' <summary>A DataView, DataTable, DataSet (with DataMember, else its first table) or list; rows follow it.</summary>
         Public Property DataSource As Object
@@ -137,6 +139,7 @@ Namespace GrapeCity.Win.ElTabelle
         Private Sub ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
             If m_List Is Nothing Then Return
             EndEdit(True)
+            m_NewFields = e Is Nothing OrElse e.ListChangedType = ListChangedType.Reset OrElse e.ListChangedType >= ListChangedType.PropertyDescriptorAdded
             FillFrom(m_List, ListBindingHelper.GetListItemProperties(m_List))
             Changed()
         End Sub
@@ -363,7 +366,7 @@ Namespace GrapeCity.Win.ElTabelle
             Dim cell As Cell = CellAt(ActC, ActR)
             Dim ed As GridEditor = cell.Editor
             If Not cell.Enabled OrElse cell.Lock OrElse ed.HostKind = 0 OrElse (ed.HostKind = 2 AndAlso ed.ReadOnly) Then Return
-            If firstKey IsNot Nothing AndAlso Not ed.Accepts(firstKey(0)) Then Return
+            If firstKey IsNot Nothing AndAlso Not ed.Accepts(firstKey(0), If(EditType = EditType.OverWrite, "", ed.EditText(cell.StoredValue)) & firstKey) Then Return
             Dim host As Control
             If ed.HostKind = 2 Then
                 If m_Combo Is Nothing Then m_Combo = New EditCombo(Me) : Controls.Add(m_Combo)
@@ -1049,7 +1052,7 @@ Namespace GrapeCity.Win.ElTabelle
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If m_Taken Then m_Taken = False : e.Handled = True : Return
             If e.KeyChar = ControlChars.Cr OrElse e.KeyChar = ControlChars.Tab OrElse e.KeyChar = ChrW(27) Then e.Handled = True : Return
-            If Not Char.IsControl(e.KeyChar) AndAlso m_Grid.EditingCell IsNot Nothing AndAlso Not m_Grid.EditingCell.Editor.Accepts(e.KeyChar) Then e.Handled = True : Return
+            If Not Char.IsControl(e.KeyChar) AndAlso m_Grid.EditingCell IsNot Nothing AndAlso Not m_Grid.EditingCell.Editor.Accepts(e.KeyChar, Text.Remove(SelectionStart, SelectionLength).Insert(SelectionStart, e.KeyChar)) Then e.Handled = True : Return
             If Not Char.IsControl(e.KeyChar) Then m_Grid.EditorKeyPress()
             MyBase.OnKeyPress(e)
         End Sub

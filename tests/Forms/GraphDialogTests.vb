@@ -101,6 +101,29 @@ Namespace Forms
             End Try
         End Sub
 
+        <Fact>
+        Public Sub ADeleteRemovesTheSaveAndTheListKeepsItsHeadings()
+            Dim uc As UserContextData = Context()
+            SeedSave(uc)
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim shown As String = Nothing
+            Try
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f) Click(f, "btnDelete"))
+                WhenShown(Of frmFwkMessageInfo)(Sub(f) Click(f, "btnYes"))
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f)
+                                                        Dim sheet As GrapeCity.Win.ElTabelle.Sheet = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtMain")
+                                                        shown = Names(f) & "|" & String.Join(",", Enumerable.Range(0, 4).Select(Function(c) sheet.ColumnHeaders(c).Caption))
+                                                        Click(f, "btnCancel")
+                                                    End Sub)
+                FormController.Instance.ShowDialog(New frmFwkGraphLoadDialog, owner)
+                Assert.True(AllStepsRan())
+                Assert.Equal("|名称,バージョン,保存日,ステータス", shown)
+            Finally
+                owner.Dispose()
+                ClearSaves()
+            End Try
+        End Sub
+
         ''' <summary>The X labels and values of the chart on a graph screen.</summary>
         Private Shared Function Drawn(ByVal f As Form) As String
             Dim cht As C1.Win.C1Chart.C1Chart = f.Controls.Find("chtShain", True).OfType(Of JalnorexChart).Single.chtControl

@@ -193,6 +193,16 @@ Public Class SheetTests
     End Sub
 
     <Fact>
+    Public Sub ANumberCellTakesTheMinusOnlyInFrontAndOnePointSoTheNumberTypedIsStored()
+        Dim sheet As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 1, .MaxRows = 2})
+        sheet.Columns(0).Editor = New NumberEditor
+        sheet.Controller.InitSheet()
+        TypeInto(sheet, "12-3{ENTER}")
+        TypeKeys("4{DECIMAL}2{DECIMAL}5{ENTER}")
+        Assert.Equal({123D, 4.25D}, {sheet(0, 0).Value, sheet(0, 1).Value})
+    End Sub
+
+    <Fact>
     Public Sub CellMenuAlignsTheTextAndOverwriteUnlocksAResultCell()
         Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 2, .MaxRows = 1})
         sheet.Controller.InitCell()
