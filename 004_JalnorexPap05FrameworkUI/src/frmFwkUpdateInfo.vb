@@ -10,7 +10,7 @@ Imports Jalnorex.Pap05.Framework.Library
 ''' <remarks>
 ''' e-PAPアップデート通知画面に、ダウンロードお知らせ情報（DwldUtil.CheckDwldInfo の DwldInfo）と
 ''' 重要なお知らせ（JuyoInfo）の一覧を加えたものです。
-''' 「このままe-PAPにログインする」は OK を返し、「お知らせを見る」は IsNewsOpen を立てて OK を返します。
+''' 「このままe-PAPにログインする」は OK を返し、「お知らせを見る」は IsNewsOpen を立てて OK を返します（ダイアログでない、クラウドのログイン時は、お知らせ画面 frmCmmInfo を開いて閉じます）。
 ''' </remarks>
 Public Class frmFwkUpdateInfo
     Inherits frmUpdateInfo
@@ -81,5 +81,9 @@ Public Class frmFwkUpdateInfo
 
     Private Sub btnNews_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNews.Click
         IsNewsOpen = True
+        If Not Modal Then
+            If AccessController.Instance.isCloud Then FormController.Instance.OpenAppend("frmCmmInfo", Nothing, Nothing)
+            Close()
+        End If
     End Sub
 End Class

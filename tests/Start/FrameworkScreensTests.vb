@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The framework's screens that the top menu reaches beyond its own buttons: the side menu the start opens beside it,
-''' the news screen of the status bar's urgent notice (cloud), and the Remote Assistance starter of the invitation list.
+''' the news screen of the status bar's urgent notice and of the login notice (cloud), and the Remote Assistance starter of the invitation list.
 ''' Part of StartTests, whose start and drive helpers they use.
 ''' </summary>
 Partial Public Class StartTests
@@ -31,8 +31,8 @@ Partial Public Class StartTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub InTheCloudTheUrgentNoticesSeeTheNewsOpensTheNewsScreenListingTheWatchersNotices()
+    ''' <summary>Puts the watcher in the cloud with one urgent notice and one download notice.</summary>
+    Private Shared Function CloudNotices() As JuyoInfoWatcher
         CloudUtil.ForceCloud = True
         Dim watcher = JuyoInfoWatcher.Instance
         watcher.IsCloud = True
@@ -43,6 +43,21 @@ Partial Public Class StartTests
         news.Columns.Add("Contents")
         news.Rows.Add("2024/11/15", "新しいお知らせ情報があります。" & vbCrLf & "『年末調整の手引き』")
         watcher.DwldNewsInfo = New NewsInfoResultData With {.NewInfo = True, .DwldInfo = news}
+        Return watcher
+    End Function
+
+    ''' <summary>Checks the news screen is open listing the CloudNotices, and closes it.</summary>
+    Private Shared Sub AssertTheNewsScreenListsTheCloudNotices()
+        Dim info = Application.OpenForms("frmCmmInfo")
+        Assert.NotNull(info)
+        Assert.Equal({Today.ToString("yyyy/MM/dd") & " システム障害のお知らせ", "2024/11/15 新しいお知らせ情報があります。 『年末調整の手引き』"},
+                     Find(Of ListView)(info, "lvwInfo").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(1).Text))
+        info.Close()
+    End Sub
+
+    <Fact>
+    Public Sub InTheCloudTheUrgentNoticesSeeTheNewsOpensTheNewsScreenListingTheWatchersNotices()
+        Dim watcher = CloudNotices()
         Dim menu = TopMenu("u1")
         Try
             Dim all As Func(Of Control, IEnumerable(Of Control)) = Nothing
@@ -53,11 +68,27 @@ Partial Public Class StartTests
             Dim messages = Drive(Sub() Controls.UiDriver.Click(bar, New Point(button.X + button.Width \ 2, button.Height \ 2)),
                                  [On](Of frmFwkUpdateInfo)(Sub(f) Find(Of Button)(f, "btnNews").PerformClick()))
             Assert.Empty(messages)
-            Dim info = Application.OpenForms("frmCmmInfo")
-            Assert.NotNull(info)
-            Assert.Equal({Today.ToString("yyyy/MM/dd") & " システム障害のお知らせ", "2024/11/15 新しいお知らせ情報があります。 『年末調整の手引き』"},
-                         Find(Of ListView)(info, "lvwInfo").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(1).Text))
+            AssertTheNewsScreenListsTheCloudNotices()
         Finally
+            menu.Dispose()
+            watcher.Dispose()
+            CloudUtil.ForceCloud = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheCloudLoginNoticeShownWithoutADialogSeeTheNewsOpensTheNewsScreenAndCloses()
+        Dim watcher = CloudNotices()
+        Dim menu = TopMenu("u1")
+        ' shown as Pap05Main's backGWk_timer_Tick shows it after a cloud login
+        Dim notice As New frmFwkUpdateInfo With {.JuyoInfo = watcher.JuyoInfo, .DwldInfo = watcher.DwldNewsInfo.DwldInfo, .UserID = "u1", .TopMost = True}
+        Try
+            notice.Show()
+            Assert.Empty(Drive(Sub() Find(Of Button)(notice, "btnNews").PerformClick()))
+            Assert.True(notice.IsDisposed)
+            AssertTheNewsScreenListsTheCloudNotices()
+        Finally
+            notice.Dispose()
             menu.Dispose()
             watcher.Dispose()
             CloudUtil.ForceCloud = False
