@@ -75,21 +75,30 @@ Public Class UtilTests
     End Sub
 
     <Fact>
-    Public Sub PortalTopPageOfAUserWithoutAPortalSettingIsTheGuestPage()
+    Public Sub PortalTopPageIsTheGuestPageWithoutAPortalSettingAndTheMemberPageWithOne()
         ' the browser: a script on PATH that keeps the address it is opened with
         Dim bin = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()), path = Environment.GetEnvironmentVariable("PATH")
         IO.Directory.CreateDirectory(bin)
         IO.File.WriteAllText(IO.Path.Combine(bin, "msedge.exe"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & bin & "/url.tmp"" && mv """ & bin & "/url.tmp"" """ & bin & "/url""" & vbLf)
         Process.Start("chmod", "+x " & IO.Path.Combine(bin, "msedge.exe")).WaitForExit()
         Environment.SetEnvironmentVariable("PATH", bin & ":" & path)
+        Dim opened = Function() As String
+                         IO.File.Delete(IO.Path.Combine(bin, "url"))
+                         Call New YurikagoUtil().ShowTopPage(OfficeUser(), "u1")
+                         Dim waited = Stopwatch.StartNew()
+                         While Not IO.File.Exists(IO.Path.Combine(bin, "url")) AndAlso waited.ElapsedMilliseconds < 10000
+                             Threading.Thread.Sleep(100)
+                         End While
+                         Return IO.File.ReadAllText(IO.Path.Combine(bin, "url")).Trim()
+                     End Function
         Try
-            Call New YurikagoUtil().ShowTopPage(OfficeUser(), "u1")
-            Dim waited = Stopwatch.StartNew()
-            While Not IO.File.Exists(IO.Path.Combine(bin, "url")) AndAlso waited.ElapsedMilliseconds < 10000
-                Threading.Thread.Sleep(100)
-            End While
-            Assert.Equal("http://127.0.0.1:18080/yurikago/top/guest", IO.File.ReadAllText(IO.Path.Combine(bin, "url")).Trim())
+            Assert.Equal("http://127.0.0.1:18080/yurikago/top/guest", opened())
+            RunSql("Pap05DB", "UPDATE M_FwkUser SET YurikagoMemberSetting = 1, YurikagoUserID = '' WHERE JimushoID = 'Jalnorex00' AND UserID = 'u1'")
+            Assert.Equal("http://127.0.0.1:18080/yurikago/top", opened())
+            RunSql("Pap05DB", "UPDATE M_FwkUser SET YurikagoUserID = 'yk01', YurikagoPassword = 'yk-pass' WHERE JimushoID = 'Jalnorex00' AND UserID = 'u1'")
+            Assert.Equal("http://127.0.0.1:18080/yurikago/login?site=pap&target=http://127.0.0.1:18080/yurikago/top?cbi=yk01&cba=yk-pass", opened())
         Finally
+            RunSql("Pap05DB", "UPDATE M_FwkUser SET YurikagoMemberSetting = NULL, YurikagoUserID = NULL, YurikagoPassword = NULL WHERE JimushoID = 'Jalnorex00' AND UserID = 'u1'")
             Environment.SetEnvironmentVariable("PATH", path)
             IO.Directory.Delete(bin, True)
         End Try
