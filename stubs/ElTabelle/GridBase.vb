@@ -102,8 +102,6 @@ Namespace GrapeCity.Win.ElTabelle
 #Region "Data binding"
         Private m_DataSource As Object, m_DataMember As String = ""
         Private m_List As IList
-        ''' <summary>True while the rows are reloaded for a new list or new fields (not for a change of one row).</summary>
-        Friend m_NewFields As Boolean
 
         ''' <summary>A DataView, DataTable, DataSet (with DataMember, else its first table) or list; rows follow it.</summary>
         Public Property DataSource As Object
@@ -139,12 +137,12 @@ Namespace GrapeCity.Win.ElTabelle
         Private Sub ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
             If m_List Is Nothing Then Return
             EndEdit(True)
-            m_NewFields = e Is Nothing OrElse e.ListChangedType = ListChangedType.Reset OrElse e.ListChangedType >= ListChangedType.PropertyDescriptorAdded
-            FillFrom(m_List, ListBindingHelper.GetListItemProperties(m_List))
+            FillFrom(m_List, ListBindingHelper.GetListItemProperties(m_List),
+                     e Is Nothing OrElse e.ListChangedType = ListChangedType.Reset OrElse e.ListChangedType >= ListChangedType.PropertyDescriptorAdded)
             Changed()
         End Sub
 
-        Friend MustOverride Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection)
+        Friend MustOverride Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection, ByVal newFields As Boolean)
 #End Region
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

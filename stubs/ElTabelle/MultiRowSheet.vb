@@ -398,7 +398,7 @@ Namespace GrapeCity.Win.ElTabelle
         End Sub
 
         ''' <summary>One record per item; each template cell with a DataField shows that field.</summary>
-        Friend Overrides Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection)
+        Friend Overrides Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection, ByVal newFields As Boolean)
             MaxMRows = list.Count
             For r As Integer = 0 To TRows - 1
                 For c As Integer = 0 To Cols.Count - 1

@@ -288,12 +288,12 @@ Namespace GrapeCity.Win.ElTabelle
 #Region "Data binding"
         Public Property DataShowHeadings As Boolean = True
 
-        ''' <summary>Rows = records; columns are made from the fields when the sheet has none; headings are the fields' names when the list or its fields are new.</summary>
-        Friend Overrides Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection)
+        ''' <summary>Rows = records; columns are made from the fields when the sheet has none; headings are the fields' names when newFields (bound, or the list or its fields reset).</summary>
+        Friend Overrides Sub FillFrom(ByVal list As IList, ByVal props As PropertyDescriptorCollection, ByVal newFields As Boolean)
             If Cols.Count = 0 Then SetColumnCount(props.Count)
             SetRowCount(list.Count)
             For c As Integer = 0 To Math.Min(Cols.Count, props.Count) - 1
-                If DataShowHeadings AndAlso m_NewFields Then m_ColumnHeaders(c).Caption = props(c).DisplayName
+                If DataShowHeadings AndAlso newFields Then m_ColumnHeaders(c).Caption = props(c).DisplayName
                 For r As Integer = 0 To list.Count - 1
                     Dim v As Object = props(c).GetValue(list(r))
                     CellAt(c, r).SetValue(If(IsDBNull(v), Nothing, v))

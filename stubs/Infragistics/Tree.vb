@@ -60,7 +60,8 @@ Namespace Infragistics.Win.UltraWinTree
             End Set
         End Property
 
-        Private Sub OverrideChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Override.Changed
+        ''' <summary>Shows the tree's check boxes when this node, now in it, has the CheckBox style.</summary>
+        Friend Sub OverrideChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Override.Changed
             Dim tree As UltraTree = TryCast(TreeView, UltraTree)
             If tree IsNot Nothing Then tree.ShowCheckBoxes()
         End Sub
@@ -180,15 +181,13 @@ Namespace Infragistics.Win.UltraWinTree
 
         Public Function Add(ByVal node As UltraTreeNode) As UltraTreeNode
             m_Nodes.Add(node)
-            Dim tree As UltraTree = TryCast(node.TreeView, UltraTree)
-            If tree IsNot Nothing Then tree.ShowCheckBoxes()
+            node.OverrideChanged(node, EventArgs.Empty)
             Return node
         End Function
 
         Public Sub Insert(ByVal index As Integer, ByVal node As UltraTreeNode)
             m_Nodes.Insert(index, node)
-            Dim tree As UltraTree = TryCast(node.TreeView, UltraTree)
-            If tree IsNot Nothing Then tree.ShowCheckBoxes()
+            node.OverrideChanged(node, EventArgs.Empty)
         End Sub
 
         Public Sub Remove(ByVal node As UltraTreeNode)
