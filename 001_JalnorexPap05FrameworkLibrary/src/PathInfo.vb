@@ -5,7 +5,7 @@
 ''' </summary>
 Public Class PathInfo
 
-    Private Shared Function IsCloud() As Boolean
+    Friend Shared Function IsCloud() As Boolean
         Return IO.Path.GetFileName(Environment.GetCommandLineArgs(0)).ToUpper() = "EPAPCLOUD.EXE" OrElse CloudUtil.ForceCloud
     End Function
 

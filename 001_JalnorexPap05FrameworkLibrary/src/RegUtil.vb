@@ -2,7 +2,7 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' e-PAP のレジストリ設定 (HKCU/HKLM の SOFTWARE\JalnorexSoftware\ePap\&lt;section&gt;) を読み書きします。
-''' ForceCloud のときは ePAPCloud の枝を使います。section は "SystemInfo" と "\SystemInfo" のどちらの形でも、
+''' クラウド (EPAPCLOUD.EXE として起動したとき、または ForceCloud) では ePAPCloud の枝を使います。section は "SystemInfo" と "\SystemInfo" のどちらの形でも、
 ''' Nothing (ルート) でも渡せます。
 ''' </summary>
 Public Class RegUtil
@@ -14,7 +14,7 @@ Public Class RegUtil
 
     ''' <summary>section からキーのパスを作ります。</summary>
     Private Shared Function KeyPath(ByVal section As String) As String
-        Dim path As String = RootKey & If(ForceCloud, "ePAPCloud", "ePap")
+        Dim path As String = RootKey & If(ForceCloud OrElse PathInfo.IsCloud(), "ePAPCloud", "ePap")
         If section IsNot Nothing AndAlso section.Trim("\"c) <> "" Then
             path &= "\" & section.Trim("\"c)
         End If

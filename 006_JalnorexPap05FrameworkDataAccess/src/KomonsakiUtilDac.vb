@@ -181,7 +181,8 @@ Public Class KomonsakiUtilDac
 #Region "顧問先"
 
     Public Function GetKomonsakiList(ByVal jimushoID As String, ByVal con As SqlConnection, ByVal tran As SqlTransaction, Optional ByVal timeout As Integer = 0) As DataSet
-        Return Fill(Db, "KomonsakiList", "SELECT * FROM M_CmmKomonsakiInfo WHERE JimushoID = @J ORDER BY KomonsakiID, FromJigyoNendo", con, tran, "@J", jimushoID)
+        Return Fill(Db, "KomonsakiList", "SELECT * FROM M_CmmKomonsakiInfo AS K WHERE JimushoID = @J AND FromJigyoNendo = " &
+            "(SELECT MAX(FromJigyoNendo) FROM M_CmmKomonsakiInfo WHERE JimushoID = @J AND KomonsakiID = K.KomonsakiID) ORDER BY KomonsakiID", con, tran, "@J", jimushoID)
     End Function
 
     ''' <summary>内部IDの顧問先番号 (なければ "")</summary>

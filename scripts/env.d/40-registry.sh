@@ -3,7 +3,8 @@
 # DataLib, the program folder, the cloud Web API on the web stand-in, the cloud export folder, and ScanSnap Home's
 # version and App Paths keys with its PfuSsMonVL.ini, the SOAP services' addresses (DownloadManager, Yurikago) on the web
 # stand-in, the ShareBox tool's system.ini, and the Remote Assistance starter's stand-in (stubs/RemoteAssistance) in the
-# program folder's ePAP\System. The folders live under $EPAP_STATE and are created here.
+# program folder's ePAP\System. The folders live under $EPAP_STATE and are created here. The cloud program (EPAPCLOUD.exe)
+# and the tool's cloud mode read the ePAPCloud branch, so it holds the e-PAP folder and LocalType too.
 # Mono's registry is a tree of values.xml files (HKLM under MONO_REGISTRY_PATH or /etc/mono/registry, HKCU under
 # $HOME/.mono/registry, key folders in lower case, no 32/64-bit views: WOW6432Node is a plain subkey, so the HKLM
 # e-PAP keys are written both with and without it). Other values of the same keys are kept; safe to source twice.
@@ -41,8 +42,8 @@ for b in (epap, cloud):
     put(cu, "software/" + b + "SystemInfo", "CloudApiRequestTimeout", "int", "100")
     put(cu, "software/" + b + "SystemInfo", "DownloadWebServiceURL", "string", api[:-len("api")])
     put(cu, "software/" + b + "SystemInfo", "YurikagoWebServiceUrl", "string", api[:-len("api")] + "webservice/")
-put(cu, "software/" + epap + "SystemInfo", "ePAPFolder", "string", s + "/ePAP\\")
-put(cu, "software/" + epap + "SystemInfo", "LocalType", "int", "1")
+    put(cu, "software/" + b + "SystemInfo", "ePAPFolder", "string", s + "/ePAP\\")
+    put(cu, "software/" + b + "SystemInfo", "LocalType", "int", "1")
 put(cu, "software/" + cloud + "SystemInfo", "ExportPath", "string", s + "/ePAPCloud")
 put(cu, "software/" + cloud + "LoginInfo", "UserID", "string", "cloud01")
 put(lm, "software/PFU/ScanSnap Software/ScanSnap Home", "Version", "string", "2.6.0")

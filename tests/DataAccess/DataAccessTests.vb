@@ -116,6 +116,12 @@ Public Class KomonsakiTests
     End Sub
 
     <Fact>
+    Public Sub TheOfficesClientListHoldsEachClientOnceInItsLatestYear()
+        Dim list As DataTable = New FwkKomonsakiUtilLogic().GetKomonsakiList(Context()).Tables("KomonsakiList")
+        Assert.Equal({"00001:2", "00002:4"}, list.Rows.Cast(Of DataRow).Select(Function(r) r("KomonsakiID") & ":" & r("NaibuID")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub DataVersionOfAClientYearIsRead()
         Dim uc As UserContextData = Context()
         uc.Komonsaki.NaibuID = 2

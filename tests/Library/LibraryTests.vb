@@ -78,6 +78,17 @@ End Class
 Public Class RegUtilTests
 
     <Fact>
+    Public Sub TheCloudProgramReadsTheCloudBranchWithoutTheToolsFlag()
+        ' CloudUtil.ForceCloud stands for the start as EPAPCLOUD.EXE, as in the other cloud tests
+        CloudUtil.ForceCloud = True
+        Try
+            Assert.Equal(Path.Combine(Environment.GetEnvironmentVariable("EPAP_STATE"), "ePAPCloud"), RegUtil.GetSettingString("ExportPath", "SystemInfo"))
+        Finally
+            CloudUtil.ForceCloud = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SectionFormsNameOneKeyAndForceCloudUsesTheCloudBranch()
         Dim name As String = "LibTest" & Guid.NewGuid().ToString("N")
         Try

@@ -330,7 +330,7 @@ Public Class StartTests
             Press(menu, "btnKomonsakiSelect", [On](Of KomonsakiSelectBase)(Sub(f)
                                                                             Dim list = Find(Of GrapeCity.Win.ElTabelle.Sheet)(f, "shtKomonsakiList")
                                                                             Assert.Equal({"コード", "顧問先名"}, {list.ColumnHeaders(0).Caption, list.ColumnHeaders(1).Caption})
-                                                                            Dim cell = list.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(1, 3))
+                                                                            Dim cell = list.PositionToRectangle(New GrapeCity.Win.ElTabelle.Position(1, 1))
                                                                             Controls.UiDriver.Click(list, New Point(cell.X + 5, cell.Y + 5), twice:=True)
                                                                         End Sub))
             Assert.Equal(4, menu.UserContext.Komonsaki.NaibuID)
