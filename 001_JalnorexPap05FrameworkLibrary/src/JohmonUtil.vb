@@ -116,6 +116,7 @@ Public Class JohmonUtil
         ' 使用したメモリを開放
         System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptr)
         ' 使用したメモリを開放
+        System.Runtime.InteropServices.Marshal.DestroyStructure(ptrFile, GetType(WINTRUST_FILE_INFO))
         System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptrFile)
 
         ' 戻り値の判定
