@@ -174,8 +174,9 @@ Public Class Logger
                 ' No date suffix is added because the date is already in BaseFileName, giving one
                 ' file per day.
                 .LogFileCreationSchedule = Microsoft.VisualBasic.Logging.LogFileCreationScheduleOption.None
-                .Location = Microsoft.VisualBasic.Logging.LogFileLocation.LocalUserApplicationDirectory
+                .Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
                 .CustomLocation = (RegUtil.GetSettingString("ePAPFolder", "SystemInfo") & ("Backup/AutoBackupLog"))
+                Directory.CreateDirectory(.CustomLocation)
                 .BaseFileName = ("AutoBackup" + Date.Now.ToString("yyyyMMdd"))
                 ' Flushの設定　念のため
                 .AutoFlush = True
