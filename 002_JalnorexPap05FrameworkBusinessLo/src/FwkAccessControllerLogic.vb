@@ -43,6 +43,9 @@ Public Class FwkAccessControllerLogic
         ByRef entriesread As Integer, _
         ByRef totalentries As Integer) As Integer
 
+    Declare Function NetApiBufferFree Lib "Netapi32.dll" ( _
+        ByVal Buffer As System.IntPtr) As Integer
+
 #End Region
 
 #Region "アクセス制御"
@@ -50,7 +53,7 @@ Public Class FwkAccessControllerLogic
     ''' <summary>管理者機能のアクセス権限があるかどうか（顧問先未確定）</summary>
     Public Function HasManagementPermission(ByVal UserContext As UserContextData, ByVal UserID As String) As Boolean
         Dim UserInfoDac As New UserInfoDac
-        Return UserInfoDac.HasManagementPermission(UserContext.JimushoID, UserContext.User.UserID)
+        Return UserInfoDac.HasManagementPermission(UserContext.JimushoID, UserID)
     End Function
 
     ''' <summary>システムへのアクセス権限を持っているかどうか（顧問先未確定）</summary>
@@ -1313,6 +1316,7 @@ Public Class FwkAccessControllerLogic
         ' the application user in userContext. Level 0 returns only group names, and a
         ' prefmaxlen of -1 asks for all entries in one buffer.
         Dim pbuf As System.IntPtr
+        Dim bufStart As System.IntPtr = IntPtr.Zero
         Dim count As Integer
         Dim total As Integer
         Dim index As Integer
@@ -1324,6 +1328,7 @@ Public Class FwkAccessControllerLogic
 
             'ユーザーが属するローカルグループを取得
             NetUserGetLocalGroups(Nothing, System.Environment.UserName, 0, 0, pbuf, -1, count, total)
+            bufStart = pbuf
 
             'Pointerにて格納された文字列を配列にコピー
             'strアレイにコピー
@@ -1341,7 +1346,7 @@ Public Class FwkAccessControllerLogic
                     Garr(index) = CType(temp, LOCALGROUP_USERS_INFO_0)
                 End If
 
-                pbuf = New System.IntPtr(pbuf.ToInt32 + Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0)))
+                pbuf = New System.IntPtr(pbuf.ToInt64 + Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0)))
 
                 ' Adminsitartorsグループに所属していたらTrueを返す
                 If Garr(index).strGroupname = "Administrators" Then
@@ -1355,6 +1360,10 @@ Public Class FwkAccessControllerLogic
 
         Catch ex As Exception
             Return False
+        Finally
+            If Not bufStart.Equals(IntPtr.Zero) Then
+                NetApiBufferFree(bufStart)
+            End If
         End Try
     End Function
     '2010/04/19 管理者しか実行できない顧問先選択画面の為 追加 end----------------------------------------------
