@@ -158,8 +158,8 @@ Public Class FwkMobileControlLogic
 
         If IsClientTable = False Then
             ' The mobile flag is cleared only when the user has no checked-out clients left.
-            ' The count is read without con or trans.
-            If MobileDac.MobileCount(UserContext.JimushoID, CheckOutUserID, Nothing, Nothing, 0) = 0 Then
+            ' The count is read on con and trans, so it sees the delete above.
+            If MobileDac.MobileCount(UserContext.JimushoID, CheckOutUserID, con, trans, 0) = 0 Then
                 Dim uidac As New UserInfoDac
                 uidac.SetMobileState(UserContext.JimushoID, CheckOutUserID, False, con, trans, 0)
             End If
