@@ -749,11 +749,12 @@ Public Class FwkMyNumberUtilLogic
                     Next sContainerIdx
 
                     'データバージョンが設定されていない場合もあるため、顧問先ごとにループ処理を行う
-                    If replaceData(0) Is Nothing = False Then
+                    If Array.Exists(replaceData, Function(x) x IsNot Nothing) Then
                         maxDataVer = Integer.MinValue
                         minDataVer = Integer.MaxValue
                         '最大データバージョン、最小データバージョンの取得
                         For iCntComKmsk = 0 To targetKomonsakiID.Count - 1
+                            If replaceData(iCntComKmsk) Is Nothing Then Continue For
                             For iCntDtVer = 0 To replaceData(iCntComKmsk).Length - 1
                                 If maxDataVer < replaceData(iCntComKmsk)(iCntDtVer).DataVersion Then
                                     maxDataVer = replaceData(iCntComKmsk)(iCntDtVer).DataVersion
@@ -785,6 +786,7 @@ Public Class FwkMyNumberUtilLogic
                             exeNaibuID = Nothing
                             iCntExeNaibuId = 0
                             For iCntComKmsk = 0 To targetKomonsakiID.Count - 1
+                                If replaceData(iCntComKmsk) Is Nothing Then Continue For
                                 For iCntDtVer = 0 To replaceData(iCntComKmsk).Length - 1
                                     If iDataVer = replaceData(iCntComKmsk)(iCntDtVer).DataVersion Then
                                         ReDim Preserve exeNaibuID(iCntExeNaibuId)
@@ -847,8 +849,8 @@ Public Class FwkMyNumberUtilLogic
                     'サブシステム単位に処理を行う
                     dr = dsUpdateKomonsakiSsGrp.Tables(0).Select("SubSystemID = '" & NullReplace.NStr(subsystemID(iGrpCnt)) & "'")
                     ' Rows for this subsystem are copied into ikkatsuNaibuId. The version scan
-                    ' below indexes it by position up to targetNaibuID.Count, so it expects
-                    ' one row per given internal ID.
+                    ' below indexes it by position up to the number of rows for this
+                    ' subsystem.
                     For iCitCnt = 0 To dr.Length - 1
                         ReDim Preserve ikkatsuNaibuId(iCitCnt)
                         ikkatsuNaibuId(iCitCnt).NaibuID = NullReplace.NInt(dr(iCitCnt).Item("NaibuID"))
@@ -857,7 +859,7 @@ Public Class FwkMyNumberUtilLogic
                     '最大データバージョン、最小データバージョンの取得
                     iDvcMaxCnt = Integer.MinValue
                     iDvcMinCnt = Integer.MaxValue
-                    For iDvcCnt = 0 To targetNaibuID.Count - 1
+                    For iDvcCnt = 0 To dr.Length - 1
                         If iDvcMaxCnt < ikkatsuNaibuId(iDvcCnt).DataVersion Then
                             iDvcMaxCnt = ikkatsuNaibuId(iDvcCnt).DataVersion
                         End If
@@ -880,7 +882,7 @@ Public Class FwkMyNumberUtilLogic
                         '一括計算呼出し用処理対象内部ID取得
                         exeNaibuID = Nothing
                         iExeCnt = 0
-                        For iExeId = 0 To targetNaibuID.Count - 1
+                        For iExeId = 0 To dr.Length - 1
                             If iDvcSelectCnt = ikkatsuNaibuId(iExeId).DataVersion Then
                                 ReDim Preserve exeNaibuID(iExeCnt)
                                 exeNaibuID(iExeCnt) = ikkatsuNaibuId(iExeId).NaibuID
