@@ -78,7 +78,7 @@ Public Class FwkUserInfoLogic
 
            Dim UserInfoDac As New UserInfoDac
            Return UserInfoDac.GetSupplyOrderInfo _
-             (UserContext.JimushoID, UserContext.User.UserID, Nothing, Nothing, 0)
+             (UserContext.JimushoID, UserID, Nothing, Nothing, 0)
 
        End Function
 
@@ -97,7 +97,7 @@ Public Class FwkUserInfoLogic
 
            Dim UserInfoDac As New UserInfoDac
            Return UserInfoDac.SetSupplyOrderInfo _
-             (UserContext.JimushoID, UserContext.User.UserID, SupplyOrderFlg, SupplyOrderID, SupplyOrderPassword, Nothing, Nothing, 0)
+             (UserContext.JimushoID, UserID, SupplyOrderFlg, SupplyOrderID, SupplyOrderPassword, Nothing, Nothing, 0)
 
        End Function
 
