@@ -725,11 +725,11 @@ Public Class ScanSnapControl
         Dim notify As SS_GETINFO
         notify.Mode = 0
 
-        'FileNameの設定（ASCIIコードにする）
+        'FileNameの設定（ANSIコードにする）
         notify.FileName = New Byte(255) {}
-        ' Characters outside ASCII become '?'. A path longer than the array makes Array.Copy
-        ' throw, and GetInfo reports that as an exception message.
-        Dim app As Byte() = System.Text.Encoding.ASCII.GetBytes(iniPath.TrimEnd(ChrW(0)))
+        ' The path is encoded in the system ANSI code page. A path longer than the array makes
+        ' Array.Copy throw, and GetInfo reports that as an exception message.
+        Dim app As Byte() = System.Text.Encoding.Default.GetBytes(iniPath.TrimEnd(ChrW(0)))
         Array.Copy(app, notify.FileName, app.Length)
 
         'SS_GETINFO構造体のデータサイズ分メモリを確保する
