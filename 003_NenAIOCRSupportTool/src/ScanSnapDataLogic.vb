@@ -125,7 +125,7 @@ Public Class ScanSnapDataLogic
     Private Function CreateSqlCon(ByVal cloudInfo As ScanSnapCommonUtil.strcCloudInfo, Optional ByVal dataBase As String = "Pap05DB") As SqlConnection
         ' Reads the 32-bit registry view. If the key is absent, key is Nothing and the local
         ' branch throws.
-        Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\WOW6432Node\JalnorexSoftware\ePap\DataBase\Pap05DB", False)
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\WOW6432Node\JalnorexSoftware\ePap\DataBase\Pap05DB", False)
         Dim sb As New StringBuilder
         If Not ScanSnapCommonUtil.strcCloudInfo.isCloud Then
             sb.Append("Server=")
@@ -148,6 +148,7 @@ Public Class ScanSnapDataLogic
         End If
         ' The connection is returned unopened, so the caller has to open it.
         Return New SqlClient.SqlConnection(sb.ToString)
+        End Using
     End Function
 
     Private Function DecodeString(ByVal sourceBinary() As Byte, ByVal key As String) As String
