@@ -108,7 +108,9 @@ Public Class frmNenAIOCROperationSelect
         '「レジストリ「HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\ePAP (またはePAPCloud)\InstallInfo」
         Dim regInstallInfoKey As RegistryKey = ScanSnapCommonUtil.GetRegistryKeyLocalMachine(isCloud, 0, "\InstallInfo")
         If regInstallInfoKey IsNot Nothing Then
-            value = CStr(regInstallInfoKey.GetValue("Install", ""))
+            Using regInstallInfoKey
+                value = CStr(regInstallInfoKey.GetValue("Install", ""))
+            End Using
         End If
 
         ' インストール情報がある場合
