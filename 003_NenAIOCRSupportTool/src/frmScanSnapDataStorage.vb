@@ -507,7 +507,7 @@ Public Class frmScanSnapDataStorage
 
             Dim folderPath As String = DirectCast(regKeySystemInfo.GetValue(regSectionName), String)
             If folderPath Is Nothing OrElse folderPath.Equals(String.Empty) Then
-                folderPath = Application.StartupPath
+                folderPath = Application.StartupPath & If(defultPath.Length > 0, "\", String.Empty)
             End If
 
             ' No separator is inserted, so ePAPFolder needs a trailing backslash. For example,
