@@ -157,6 +157,7 @@ Public Class frmePAPCloudLogin
 
                 If macthGroup Is Nothing Then
                     MessageBox.Show("このユーザIDでは取込処理をおこなうことができません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    _cloudUril.Logout(cloudInfo.userID)
                     Return 0
                 End If
 
@@ -192,6 +193,7 @@ Public Class frmePAPCloudLogin
                 logic.SetCloudServerConfiguration(New Jalnorex.Pap05.Framework.Data.UserContextData, cloudInfo.dbServer, cloudInfo.pap05DBName, cloudInfo.pap05LogDBName, cloudInfo.nMDBName, cloudInfo.nMLogDBName, cloudInfo.shareDBName, cloudInfo.dbUserID, cloudInfo.dbPassWord, 0)
             Else
                 MessageBox.Show(_resultDBInfo.ReturnMessage, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                _cloudUril.Logout(cloudInfo.userID)
                 Return 0
             End If
 
