@@ -24,6 +24,9 @@ Public Class AccessController
 ) As Integer
     End Function
 
+    <DllImport("Netapi32.dll", EntryPoint:="NetApiBufferFree")> Private Shared Function NetApiBufferFree(ByVal Buffer As IntPtr) As Integer
+    End Function
+
     ''' <summary>
     ''' Must mirror the native level-0 record, which is a single pointer to a wide-character
     ''' group name. Adding fields would change Marshal.SizeOf and break the stride used to walk
@@ -95,7 +98,7 @@ Public Class AccessController
 
         Dim Svc As FwkAccessControllerLogicGW = New FwkAccessControllerLogicGW
 
-        Return Svc.HasManagementPermission(UserContext, UserContext.User.UserID)
+        Return Svc.HasManagementPermission(UserContext, UserID)
 
     End Function
 
@@ -459,6 +462,7 @@ Public Class AccessController
         Dim bufptr As IntPtr
         Dim dwEntriesRead As Integer
         Dim dwTotalEntries As Integer
+        Dim bufStart As IntPtr
 
         Try
             ' Nothing as the server name queries the local computer. Level 0 returns only
@@ -466,6 +470,7 @@ Public Class AccessController
             ' in one buffer. The status code is not read; the loop runs only for the entries
             ' reported in dwEntriesRead, which starts as 0.
             NetUserGetLocalGroups(Nothing, Environment.UserName, 0, 0, bufptr, -1, dwEntriesRead, dwTotalEntries)
+            bufStart = bufptr
 
             ' VB sizes arrays by upper bound, so this holds dwEntriesRead + 1 elements. Only
             ' indices 0 to dwEntriesRead - 1 are filled.
@@ -482,7 +487,7 @@ Public Class AccessController
                 ' Entries are packed back to back, so the next one starts one record size
                 ' further on. For example, with a 4-byte record the entries sit at offsets 0,
                 ' 4 and 8 from the start.
-                bufptr = New IntPtr(bufptr.ToInt32 + Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0)))
+                bufptr = New IntPtr(bufptr.ToInt64 + Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0)))
                 ' Returns on the first match, and the remaining entries are not read.
                 If localgroupsInfo(iLoop).strGroupname = "Administrators" Then
                     Return True
@@ -492,6 +497,10 @@ Public Class AccessController
             ' Any failure in the call or in marshalling is reported as "not in Administrators"
             ' instead of being thrown.
             Return False
+        Finally
+            If Not IntPtr.Zero.Equals(bufStart) Then
+                NetApiBufferFree(bufStart)
+            End If
         End Try
 
         ' Reached when no entry matched, including when the API reported no groups at all.
