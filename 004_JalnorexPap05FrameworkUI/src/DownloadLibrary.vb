@@ -74,15 +74,14 @@ Public Class DownloadLibrary
     ''' </summary>
     Private Function GetWebService() As DownloadManager
 
-        Using downloadService As New DownloadManager
-            Dim url As String = RegUtil.GetSettingString("DownloadWebServiceURL", "SystemInfo")
-            If Not url.EndsWith("/") Then
-                url += "/"
-            End If
+        Dim downloadService As New DownloadManager
+        Dim url As String = RegUtil.GetSettingString("DownloadWebServiceURL", "SystemInfo")
+        If Not url.EndsWith("/") Then
+            url += "/"
+        End If
 
-            downloadService.Url = url + "NetNavi/DownloadService/webService/DownloadManager.asmx"
-            Return downloadService
-        End Using
+        downloadService.Url = url + "NetNavi/DownloadService/webService/DownloadManager.asmx"
+        Return downloadService
 
     End Function
 
