@@ -332,6 +332,7 @@ Public Class FormBase
             Exit Sub
         End If
 
+        Dim layoutSuspended As Boolean = False
         Try
             Dim ProjectName As String
             ' An empty SubSystemID, NMB, and the listed subsystems at version 0 all read icon data
@@ -365,6 +366,7 @@ Public Class FormBase
             Dim m_MasterDataSet As DataSet = HelpController.Instance.GetKinoKyokaDispManageInfo(Me.UserContext)
 
             Me.SuspendLayout()
+            layoutSuspended = True
 
             '画面上のすべてのコントロールを取得する
             Dim AllControls As New Dictionary(Of String, System.Windows.Forms.Control)(StringComparer.OrdinalIgnoreCase)
@@ -473,6 +475,9 @@ Public Class FormBase
         Catch ex As Exception
             ' A failure while placing icons is only logged as a warning, and the form stays open.
             Logger.Instance.WriteLine(LogLevel.WARN, ex.ToString)
+            If layoutSuspended Then
+                Me.ResumeLayout(False)
+            End If
         End Try
     End Sub
 
@@ -1009,8 +1014,9 @@ Public Class FormBase
         For Each Cnt In TargetControl.Controls
             If Cnt.HasChildren Then
                 MouseDownAddHandler(Cnt)
+            Else
+                AddHandler Cnt.MouseDown, AddressOf MouseDownOnFormBase
             End If
-            AddHandler Cnt.MouseDown, AddressOf MouseDownOnFormBase
         Next
     End Sub
 
