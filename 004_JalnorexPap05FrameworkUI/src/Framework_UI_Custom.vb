@@ -375,10 +375,11 @@ Public Class JuyoInfoWatcher
     End Sub
 
     ''' <summary>
-    ''' Reads the interval once, then polls forever. A registry change takes effect only when a
+    ''' Reads the interval once, then polls until the worker is cancelled. A registry change takes effect only when a
     ''' new worker is started.
     ''' </summary>
     Private Sub m_bgw_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles m_bgw.DoWork
+        Dim worker As System.ComponentModel.BackgroundWorker = CType(sender, System.ComponentModel.BackgroundWorker)
         'デフォルトは10分間隔
         Dim interval As Integer = 600 * 1000
         ' The registry value is in milliseconds, so 300000 gives 5 minutes. A value of 0, or a
@@ -402,8 +403,8 @@ Public Class JuyoInfoWatcher
         End If
 
 
-        ' The loop never exits. Each pass fetches both kinds of notice, reports them, then
-        ' sleeps.
+        ' The loop exits at the end of the pass in which cancellation is requested. Each pass
+        ' fetches both kinds of notice, reports them, then sleeps.
         Do
             Try
                 Dim result As New Information()
@@ -424,7 +425,7 @@ Public Class JuyoInfoWatcher
                 End Try
                 ' ProgressChanged runs through the worker's captured context, so the public
                 ' properties are written there rather than on this thread.
-                m_bgw.ReportProgress(0, result)
+                worker.ReportProgress(0, result)
                 result = Nothing
 
             Catch ex As Exception
@@ -432,7 +433,7 @@ Public Class JuyoInfoWatcher
             End Try
             '指定間隔待機
             Thread.Sleep(interval)
-        Loop
+        Loop Until worker.CancellationPending
 
     End Sub
 
@@ -464,6 +465,7 @@ Public Class JuyoInfoWatcher
             If CanShowNews() = True Then
                 m_bgw = New System.ComponentModel.BackgroundWorker()
                 m_bgw.WorkerReportsProgress = True
+                m_bgw.WorkerSupportsCancellation = True
                 m_bgw.RunWorkerAsync()
             End If
 
@@ -519,6 +521,7 @@ Public Class JuyoInfoWatcher
 
     Public Sub Dispose()
         If m_bgw IsNot Nothing Then
+            m_bgw.CancelAsync()
             m_bgw.Dispose()
             m_bgw = Nothing
         End If
