@@ -131,6 +131,7 @@ Public NotInheritable Class FwkInputSetting
                         File.SetAttributes(fileName, FileAttributes.Normal)
                         File.Delete(fileName)
                     End If
+                    Directory.CreateDirectory(Path.GetDirectoryName(fileName))
                     '記録
                     sw = New StreamWriter(fileName, True, Encoding.GetEncoding("SHIFT-JIS"))
                     Dim x As New XmlSerializer(GetType(FwkInputSetting))
