@@ -918,16 +918,16 @@ Imports Jalnorex.Pap05.Framework.Library.NullReplace
 
         ' ターゲットにコードを設定する
         ' ターゲットには空を設定する
-        If IsCodeInput AndAlso e.NameSelected Then
+        If IsCodeInput AndAlso e.NameSelected AndAlso e.SelectDataRow IsNot Nothing Then
             TargetControl.Text = NStr(e.SelectDataRow(2))
-        ElseIf IsCodeInput AndAlso Not e.NameSelected Then
+        ElseIf IsCodeInput Then
             TargetControl.Text = PreEditValue
         ElseIf Not IsCodeInput Then
             TargetControl.Text = ""
         End If
 
         ' 次の入力項目に結果を設定する
-        If e.NameSelected AndAlso e.SelectDataRow IsNot Nothing Then
+        If e.NameSelected AndAlso e.SelectDataRow IsNot Nothing AndAlso nextTargetControl IsNot Nothing Then
             selectDataRow = e.SelectDataRow
             Dim rowIndex As Integer
             ' Only the first column that is not DataIndexTargetCode, DataIndexNarrowCode or
@@ -1022,7 +1022,7 @@ Imports Jalnorex.Pap05.Framework.Library.NullReplace
         End If
 
         ' 次の入力項目に結果を設定する
-        If e.NameSelected AndAlso e.SelectDataRow IsNot Nothing Then
+        If e.NameSelected AndAlso e.SelectDataRow IsNot Nothing AndAlso Not nextTargetSheetPosition.IsEmpty Then
             selectDataRow = e.SelectDataRow
             Dim rowIndex As Integer
             For rowIndex = 0 To selectDataRow.ItemArray.Length - 1
@@ -1045,8 +1045,12 @@ Imports Jalnorex.Pap05.Framework.Library.NullReplace
         End If
 
         ' 次のフォーカス移動のコントロールを設定する
-        nextTargetSheetPosition = GetNextPosition(TargetWorkSheet, nextTargetSheetPosition, False)
-        nextTargetSheetPosition = GetNextFocusPosition(TargetWorkSheet, nextTargetSheetPosition, True)
+        If Not nextTargetSheetPosition.IsEmpty Then
+            nextTargetSheetPosition = GetNextPosition(TargetWorkSheet, nextTargetSheetPosition, False)
+            nextTargetSheetPosition = GetNextFocusPosition(TargetWorkSheet, nextTargetSheetPosition, True)
+        Else
+            nextTargetSheetPosition = GetNextFocusPosition(TargetWorkSheet, TargetWorkSheetPosition, True)
+        End If
 
         ' ブランクの所があればそこに移動する
         If Not focusSheetPosition.Equals(TargetWorkSheetPosition) Then
