@@ -452,7 +452,7 @@ Public Class FwkKomonsakiUtil
                         '事業年度開始日
                         If HajimeBiBasicSubSystemJigyoNendo < info.JudgeJigyoNendo Then
                             UpDataResult.Add(True)
-                            Exit For
+                            Continue For
                         Else
                             Return False
                         End If
@@ -460,7 +460,7 @@ Public Class FwkKomonsakiUtil
                         '事業年度終了日
                         If SusumuBiBasicSubSystemJigyoNendo < info.JudgeJigyoNendo Then
                             UpDataResult.Add(True)
-                            Exit For
+                            Continue For
                         Else
                             Return False
                         End If
@@ -470,8 +470,8 @@ Public Class FwkKomonsakiUtil
                 End If
             Next
 
-            ' True only when every entry added a True. An Exit For before the last entry
-            ' leaves the count short, giving False. An empty list gives 0 = 0, so True.
+            ' True only when every entry added a True. Each entry either adds one True or
+            ' returns False above. An empty list gives 0 = 0, so True.
             If UpDataResult.Count = UpdataCheckInfoList.Count Then
                 Return (True)
             Else
