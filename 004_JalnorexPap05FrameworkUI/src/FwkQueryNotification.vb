@@ -235,8 +235,12 @@ Friend NotInheritable Class FwkQueryNotification
                 notificationInfo.SubSystemVersion = CInt(row("SubSystemVersion"))
                 notificationInfo.Identifier = CStr(row("Identifier"))
 
-                If notificationData.ContainsKey(notificationInfo) Then
-                    Dim info As SendInfo = notificationData.Item(notificationInfo)
+                Dim info As SendInfo
+                Dim found As Boolean
+                SyncLock notificationData
+                    found = notificationData.TryGetValue(notificationInfo, info)
+                End SyncLock
+                If found Then
                     ' Changes made by the subscriber's own user are not echoed back to it.
                     If CStr(row("UserID")) <> info.Method.usercontext.User.UserID Then
 
