@@ -283,6 +283,7 @@ Public Class HelpController
                     ' The mutex is released in Finally so that a failed download does not leave
                     ' other waiters blocked. WaitOne(-1) above waits with no time limit.
                     mutex.ReleaseMutex()
+                    mutex.Close()
                 End Try
 
             End If
