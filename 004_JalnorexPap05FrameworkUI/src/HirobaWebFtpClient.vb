@@ -123,7 +123,7 @@ Partial Public Class HirobaWebFtpClient
 
         Dim ret As Boolean = False
         Try
-            Dim info As New Uri(m_Prtcl & m_Url & "/" & ftpFileName)
+            Dim info As New Uri(CStr(IIf(UCase(m_Prtcl) = "FTPS://", "ftp://", m_Prtcl)) & m_Url & "/" & ftpFileName)
             m_Connection = CType(System.Net.FtpWebRequest.Create(info), System.Net.FtpWebRequest)
             m_Connection.Credentials = New System.Net.NetworkCredential(m_Uid, m_Pwd)
             m_Connection.Proxy = System.Net.WebRequest.DefaultWebProxy
@@ -283,11 +283,13 @@ Partial Public Class HirobaWebFtpClient
         '送り先チェック
         If Not System.IO.File.Exists(ftpFileName) Then
             resultCode = GetResultCode(FtpResultCode.FtpIOErr)
+            Return resultCode
         End If
 
         Dim file As New System.IO.FileInfo(ftpFileName)
         If (Not ReadyConnect(file.Name, "STOR", passive)) Or (m_ConnectionState = ConnectionState.Disconnect) Then
             resultCode = GetResultCode(FtpResultCode.FtpUrlErr)
+            Return resultCode
         End If
         m_Connection.ContentLength = file.Length
 
@@ -469,6 +471,7 @@ Partial Public Class HirobaWebFtpClient
 
         If (Not ReadyConnect(ftpFileName, "RETR", passive)) Or (m_ConnectionState = ConnectionState.Disconnect) Then
             resultCode = GetResultCode(FtpResultCode.FtpUrlErr)
+            Return resultCode
         End If
         If Not System.IO.Directory.Exists(dir) Then
             resultCode = GetResultCode(FtpResultCode.FtpDirNotFound)
@@ -486,10 +489,9 @@ Partial Public Class HirobaWebFtpClient
                             Dim rlen As Integer = 0
                             rlen = ftpStream.Read(buffer, 0, buffer.Length)
                             Do While (rlen > 0)
-                                ' The full 65-byte buffer is counted per read. Because 65 and 1024
-                                ' share no factor, progress fires only every 1024 reads, first at
-                                ' 66,560.
-                                _size += buffer.Length
+                                ' The bytes actually read are counted. Progress fires whenever the
+                                ' running total is a multiple of 1024.
+                                _size += rlen
                                 If _size Mod 1024 = 0 Then
                                     ' Reports the byte count so far, not a percent.
                                     RaiseProgress(_size)
@@ -547,7 +549,8 @@ Partial Public Class HirobaWebFtpClient
     End Function
     Private Sub RaiseProgress(ByVal len As Long, ByVal now As Long)
         ' Percent of len, rounded. For example, 512 of 2048 gives 25.
-        Dim progress As Integer = CInt(now / len * 100.0)
+        Dim progress As Integer = 100
+        If len <> 0 Then progress = CInt(now / len * 100.0)
         RaiseEvent OnFtpProgressEventHandler(Me, New FtpEventArgs(progress))
     End Sub
     Private Sub RaiseProgress(ByVal size As Integer)
