@@ -53,7 +53,7 @@ Public Class JalnorexBrowser
     ''' </summary>
     Private Function GET_APPCOMMAND_LPARAM(ByVal lParam As IntPtr) As Short
         Try
-            Return CType((CType(lParam, Int32) And &HFFFF0000) >> 16 And &HFFF, Short)
+            Return CType((lParam.ToInt64() And &HFFFF0000L) >> 16 And &HFFFL, Short)
         Catch ex As Exception
 
         End Try
