@@ -121,7 +121,7 @@ Public Class JalnorexCheckEditor
         ' This is half-transparent orange (alpha 128 of 255), 2 px wide, used for a 9 x 9 box.
         Dim rectPen As New Pen(Color.FromArgb(128, Color.Orange), 2)
 
-        ' Boxes are placed from the clip rectangle; Left + 2, Right - 11 and Bottom - 11 leave
+        ' Boxes are placed from the client rectangle; Left + 2, Right - 11 and Bottom - 11 leave
         ' a 2 px inset with the 9 px box.
         Select Case CheckAlign
             Case ContentAlignment.TopCenter
@@ -130,71 +130,72 @@ Public Class JalnorexCheckEditor
                         ' Centre X is Ceiling(Width / 2) less a border-dependent offset; "/"
                         ' divides as floating point, so a width of 101 gives 51, and 51 - 2 =
                         ' 49.
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 2), p.ClipRectangle.Top + 2, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 2), Me.ClientRectangle.Top + 2, 9, 9)
                     ' Offsets are -2, -3, -4 and -5 per border group, and the groups differ
                     ' between alignments, so edit each Select on its own.
                     Case Infragistics.Win.UIElementBorderStyle.Inset, Infragistics.Win.UIElementBorderStyle.Raised, Infragistics.Win.UIElementBorderStyle.Etched, Infragistics.Win.UIElementBorderStyle.Rounded1, Infragistics.Win.UIElementBorderStyle.Rounded4, Infragistics.Win.UIElementBorderStyle.TwoColor, CType(16, Infragistics.Win.UIElementBorderStyle)
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 3), p.ClipRectangle.Top + 2, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 3), Me.ClientRectangle.Top + 2, 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Dotted, Infragistics.Win.UIElementBorderStyle.Dashed, Infragistics.Win.UIElementBorderStyle.Solid, Infragistics.Win.UIElementBorderStyle.InsetSoft, Infragistics.Win.UIElementBorderStyle.RaisedSoft, Infragistics.Win.UIElementBorderStyle.WindowsVista
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 4), p.ClipRectangle.Top + 2, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 4), Me.ClientRectangle.Top + 2, 9, 9)
                     Case Else
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 5), p.ClipRectangle.Top + 2, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 5), Me.ClientRectangle.Top + 2, 9, 9)
                 End Select
             Case ContentAlignment.TopLeft
-                p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, p.ClipRectangle.Top + 2, 9, 9)
+                p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, Me.ClientRectangle.Top + 2, 9, 9)
             Case ContentAlignment.TopRight
-                p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, p.ClipRectangle.Top + 2, 9, 9)
+                p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, Me.ClientRectangle.Top + 2, 9, 9)
             Case ContentAlignment.MiddleCenter
                 Select Case BorderStyle
                     Case Infragistics.Win.UIElementBorderStyle.Rounded1Etched, Infragistics.Win.UIElementBorderStyle.Rounded4Thick
                         ' Middle rows centre on Me.Height with the same offset on both axes; a
                         ' height of 21 and offset 3 gives Ceiling(10.5) - 3 = 8.
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 2), CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 2), CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Inset, Infragistics.Win.UIElementBorderStyle.Etched, Infragistics.Win.UIElementBorderStyle.Rounded1, Infragistics.Win.UIElementBorderStyle.Rounded4, Infragistics.Win.UIElementBorderStyle.TwoColor
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 3), CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 3), CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Dotted, Infragistics.Win.UIElementBorderStyle.Dashed, Infragistics.Win.UIElementBorderStyle.Solid, Infragistics.Win.UIElementBorderStyle.InsetSoft, Infragistics.Win.UIElementBorderStyle.RaisedSoft, Infragistics.Win.UIElementBorderStyle.WindowsVista
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 4), CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 4), CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
                     Case Else
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 5), CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 5), CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
                 End Select
             Case ContentAlignment.MiddleLeft
                 Select Case BorderStyle
                     Case Infragistics.Win.UIElementBorderStyle.Dotted, Infragistics.Win.UIElementBorderStyle.Dashed, Infragistics.Win.UIElementBorderStyle.Solid, Infragistics.Win.UIElementBorderStyle.InsetSoft, Infragistics.Win.UIElementBorderStyle.RaisedSoft, Infragistics.Win.UIElementBorderStyle.WindowsVista
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Etched, Infragistics.Win.UIElementBorderStyle.Rounded1, Infragistics.Win.UIElementBorderStyle.Rounded4, Infragistics.Win.UIElementBorderStyle.TwoColor
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Rounded1Etched, Infragistics.Win.UIElementBorderStyle.Rounded4Thick
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
                     Case Else
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
                 End Select
             Case ContentAlignment.MiddleRight
                 Select Case BorderStyle
                     Case Infragistics.Win.UIElementBorderStyle.Rounded1Etched, Infragistics.Win.UIElementBorderStyle.Rounded4Thick
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 2), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Dotted, Infragistics.Win.UIElementBorderStyle.Dashed, Infragistics.Win.UIElementBorderStyle.Solid, Infragistics.Win.UIElementBorderStyle.InsetSoft, Infragistics.Win.UIElementBorderStyle.RaisedSoft, Infragistics.Win.UIElementBorderStyle.WindowsVista
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 4), 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Inset, Infragistics.Win.UIElementBorderStyle.Raised, Infragistics.Win.UIElementBorderStyle.Etched, Infragistics.Win.UIElementBorderStyle.Rounded1, Infragistics.Win.UIElementBorderStyle.Rounded4, Infragistics.Win.UIElementBorderStyle.TwoColor, CType(16, Infragistics.Win.UIElementBorderStyle)
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 3), 9, 9)
                     Case Else
-                        p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, CInt(Math.Ceiling(Me.Height / 2) - 5), 9, 9)
                 End Select
             Case ContentAlignment.BottomCenter
                 Select Case BorderStyle
                     Case Infragistics.Win.UIElementBorderStyle.Rounded1Etched, Infragistics.Win.UIElementBorderStyle.Rounded4Thick
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 2), p.ClipRectangle.Bottom - 11, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 2), Me.ClientRectangle.Bottom - 11, 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Dotted, Infragistics.Win.UIElementBorderStyle.Dashed, Infragistics.Win.UIElementBorderStyle.Solid, Infragistics.Win.UIElementBorderStyle.InsetSoft, Infragistics.Win.UIElementBorderStyle.RaisedSoft
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 4), p.ClipRectangle.Bottom - 11, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 4), Me.ClientRectangle.Bottom - 11, 9, 9)
                     Case Infragistics.Win.UIElementBorderStyle.Inset, Infragistics.Win.UIElementBorderStyle.Raised, Infragistics.Win.UIElementBorderStyle.Etched, Infragistics.Win.UIElementBorderStyle.Rounded1, Infragistics.Win.UIElementBorderStyle.Rounded4, Infragistics.Win.UIElementBorderStyle.TwoColor, Infragistics.Win.UIElementBorderStyle.WindowsVista, CType(16, Infragistics.Win.UIElementBorderStyle)
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 3), p.ClipRectangle.Bottom - 11, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 3), Me.ClientRectangle.Bottom - 11, 9, 9)
                     Case Else
-                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(p.ClipRectangle.Width / 2) - 5), p.ClipRectangle.Bottom - 11, 9, 9)
+                        p.Graphics.DrawRectangle(rectPen, CInt(Math.Ceiling(Me.ClientRectangle.Width / 2) - 5), Me.ClientRectangle.Bottom - 11, 9, 9)
                 End Select
             Case ContentAlignment.BottomLeft
-                p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Left + 2, p.ClipRectangle.Bottom - 11, 9, 9)
+                p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Left + 2, Me.ClientRectangle.Bottom - 11, 9, 9)
             Case ContentAlignment.BottomRight
-                p.Graphics.DrawRectangle(rectPen, p.ClipRectangle.Right - 11, p.ClipRectangle.Bottom - 11, 9, 9)
+                p.Graphics.DrawRectangle(rectPen, Me.ClientRectangle.Right - 11, Me.ClientRectangle.Bottom - 11, 9, 9)
         End Select
+        rectPen.Dispose()
     End Sub
 
 #End Region
