@@ -82,8 +82,8 @@ Public Class JalnorexColorPicker
         holdForeColor = Me.Appearance.ForeColor
         holdBackColor = Me.Appearance.BackColor
 
-        Me.ForeColor = Me.FocusForeColor
-        Me.BackColor = Me.FocusBackColor
+        Me.Appearance.ForeColor = Me.FocusForeColor
+        Me.Appearance.BackColor = Me.FocusBackColor
 
     End Sub
 
