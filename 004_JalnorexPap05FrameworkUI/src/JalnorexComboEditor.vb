@@ -151,12 +151,18 @@ Public Class JalnorexComboEditor
 #Region "DropDownList"
     Private Sub JalnorexComboEditor_DropDownStyleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DropDownStyleChanged
         ' A DropDownList has no editable text, so the edit menu is removed. Switching back builds
-        ' new menu items, so the alignment items are enabled again whatever the MenuLeftEnabled,
-        ' MenuRightEnabled and MenuCenterEnabled settings were before.
+        ' new menu items, and the alignment items keep the MenuLeftEnabled, MenuRightEnabled and
+        ' MenuCenterEnabled settings they had before.
         If DropDownStyle = ComboBoxStyle.DropDownList Then
             ContextMenu = Nothing
         Else
+            Dim leftEnabled As Boolean = LeftMenu.Enabled
+            Dim rightEnabled As Boolean = RightMenu.Enabled
+            Dim centerEnabled As Boolean = CenterMenu.Enabled
             EditContextMenu()
+            LeftMenu.Enabled = leftEnabled
+            RightMenu.Enabled = rightEnabled
+            CenterMenu.Enabled = centerEnabled
         End If
     End Sub
 #End Region
@@ -247,6 +253,9 @@ Public Class JalnorexComboEditor
     ''編集時の自作コンテクストメニューを作成（有効無効をここで制御）
     Private Sub EditContextMenu()
         '項目ヘルプ追加に伴いorverrideプロパティ化
+        If MyContext IsNot Nothing Then
+            MyContext.Dispose()
+        End If
         MyContext = New ContextMenu
             UndoMenu = New MenuItem("元に戻す(&U)")
             CutMenu = New MenuItem("切り取り(&T)")
@@ -483,15 +492,21 @@ Public Class JalnorexComboEditor
             Dim sjisEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding("shift-jis")
             If sjisEnc.GetByteCount(myText) > m_MaxLength Then
                 Dim sjisBytes As Byte() = sjisEnc.GetBytes(myText)
-                ' Keeps only the first MaxLength bytes and decodes them back to text. Example:
-                ' with MaxLength 4, "ABあい" is 6 Shift_JIS bytes, so the first 4 bytes give "ABあ".
+                ' Keeps the whole characters that fit in the first MaxLength bytes. Example:
+                ' with MaxLength 4, "ABあい" is 6 Shift_JIS bytes, so the first 4 bytes give "ABあ";
+                ' with MaxLength 3 it gives "AB".
                 Dim newSjisBytes() As Byte = New Byte(m_MaxLength - 1) {}
 
                 For i As Integer = 0 To m_MaxLength - 1
                     newSjisBytes(i) = sjisBytes(i)
                 Next
 
-                MyBase.Text = sjisEnc.GetString(newSjisBytes)
+                Dim keepLength As Integer = myText.Length
+                Do While sjisEnc.GetByteCount(myText.Substring(0, keepLength)) > m_MaxLength
+                    keepLength -= 1
+                Loop
+
+                MyBase.Text = sjisEnc.GetString(newSjisBytes, 0, sjisEnc.GetByteCount(myText.Substring(0, keepLength)))
                 Exit Sub
             End If
         Else
