@@ -23,7 +23,7 @@ Public Class JalnorexFileDialog
 	''' <summary>
 	''' Field order and types must match the native SHFILEOPSTRUCT. fFlags is 16-bit.
 	''' </summary>
-	<StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Unicode)> _
+	<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
 	Structure SHFILEOPSTRUCT
 		Friend hwnd As IntPtr
 		Friend wFunc As Integer
@@ -573,6 +573,7 @@ Public Class JalnorexFileDialog
 
 	Private Sub mnuDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDelete.Click
 		Try
+			Dim clipFileEntry() As String
 			If clipItem Is Nothing Then
 				Exit Sub
 			End If
@@ -601,6 +602,7 @@ Public Class JalnorexFileDialog
 	Private Sub mnuNameChange_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuNameChange.Click
 		Try
 			Dim newName, newNamePart As String
+			Dim clipFileEntry() As String
 			If clipItem Is Nothing Then
 				Exit Sub
 			End If

@@ -390,12 +390,10 @@ int CLSIDFromString(const uint16_t *s, GUID *g)
 
 /* ---- shell32 SHFileOperation: one source path, as the file and folder dialogs pass it ---- */
 
-#pragma pack(push, 1)
-typedef struct {  /* laid out as the dialogs declare it (Pack 1) */
+typedef struct {  /* natural alignment, as shell32 lays it out in a 64-bit process */
     void *hwnd; int wFunc; const uint16_t *pFrom, *pTo; short fFlags;
     int fAnyOperationsAborted; void *hNameMappings; const uint16_t *lpszProgressTitle;
 } SHFILEOP;
-#pragma pack(pop)
 
 static void utf8_path(const uint16_t *w, char *out)
 {
