@@ -419,6 +419,12 @@ Public Class JalnorexFixGuide
     ''' <remarks></remarks>
     Private Sub SetGuideInfo(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim tmp As String
+
+        '除外フラグ
+        If Me.FixGuideExclusionControlNames.Contains(CType(sender, Control).Name) Then
+            Exit Sub
+        End If
+
         tmp = guideData.GetGuideinfo(CType(sender, Control).Name)
         ' Only an empty string falls back to the screen guide. A Nothing result is shown as it is.
         If Object.Equals(tmp, "") Then
