@@ -36,8 +36,8 @@ Public Class JalnorexFolderDialog
 
     Private isClipCopy As Boolean = False
     ''' <summary>
-    ''' Full path of the folder last copied or cut. Delete and rename also store their target here,
-    ''' replacing any pending copy or cut source.
+    ''' Full path of the folder last copied or cut. Delete and rename keep their target in a local
+    ''' of the same name, so a pending copy or cut source is kept.
     ''' </summary>
     Private clipFileEntry As String = Nothing
 
@@ -46,7 +46,7 @@ Public Class JalnorexFolderDialog
     ''' Fields must stay in this order and with these sizes, because the structure is marshalled
     ''' sequentially to the shell's native layout.
     ''' </summary>
-    <StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Unicode)> _
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
     Public Structure SHFILEOPSTRUCT
         Friend hwnd As IntPtr
         Friend wFunc As Integer
@@ -480,7 +480,7 @@ Public Class JalnorexFolderDialog
                 Exit Sub
             End If
 
-            clipFileEntry = Me.treFolderList.ActiveNode.Key
+            Dim clipFileEntry As String = Me.treFolderList.ActiveNode.Key
             If Not System.IO.Directory.Exists(clipFileEntry) Then
                 Me.message("削除対象のフォルダが存在しません。" & Chr(13) & Chr(10) & _
                            "削除されたか名称が変更された可能性があります。")
@@ -498,7 +498,7 @@ Public Class JalnorexFolderDialog
                 Exit Sub
             End If
 
-            clipFileEntry = Me.treFolderList.ActiveNode.Key
+            Dim clipFileEntry As String = Me.treFolderList.ActiveNode.Key
             Dim Name = System.IO.Path.GetFileName(clipFileEntry)
             If Not System.IO.Directory.Exists(clipFileEntry) Then
                 Me.message("変更対象のフォルダが存在しません。" & Chr(13) & Chr(10) & _
@@ -755,7 +755,7 @@ Public Class JalnorexFolderDialog
                 Exit Sub
             End If
 
-            pathes = targetPath.Replace(Me.pathServerRoot, "").Split(System.IO.Path.DirectorySeparatorChar)
+            pathes = targetPath.Substring(Me.pathServerRoot.Length).Split(System.IO.Path.DirectorySeparatorChar)
             tmpPath = Me.pathServerRoot
 
         Else
@@ -763,7 +763,7 @@ Public Class JalnorexFolderDialog
                 Exit Sub
             End If
 
-            pathes = targetPath.Replace(Me.localPC, "").Split(System.IO.Path.DirectorySeparatorChar)
+            pathes = targetPath.Substring(Me.localPC.Length).Split(System.IO.Path.DirectorySeparatorChar)
             tmpPath = Me.localPC
         End If
 
@@ -875,9 +875,12 @@ Public Class JalnorexFolderDialog
         fileOp.lpszProgressTitle = Nothing
 
         ret = SHFileOperation(fileOp)
+        If ret <> 0 OrElse fileOp.fAnyOperationsAborted <> 0 Then
+            Throw New System.IO.IOException()
+        End If
 
-        ' The tree is patched whatever the shell returned. For a move, the destination node is
-        ' added before the source node is removed.
+        ' The tree is patched only when the shell operation completed. For a move, the destination
+        ' node is added before the source node is removed.
         Select Case wFunc
             Case FO_MOVE
                 Me.UpdateFolderTree(destName, "", System.IO.WatcherChangeTypes.Created)
