@@ -178,6 +178,11 @@ Public Class JalnorexFunctionButton
         End If
 
         e.Graphics.DrawString(m_ButtonText, m_TextFont, txtBrush, txtRect, bText)
+        txtBrush.Dispose()
+        bText.Dispose()
+        If m_TextFont IsNot locFuncID.Font Then
+            m_TextFont.Dispose()
+        End If
 
     End Sub
 
