@@ -132,7 +132,7 @@ Partial Public Class JalnorexGuide
     End Enum
     <Category("Jalnorex"), _
      Description("入力ガイドの表示位置を取得 または設定します。"), _
-     DefaultValue(GetType(GuidePos), "AutoPotision")> _
+     DefaultValue(GetType(GuidePos), "AutoPosition")> _
      Public Property GuidePosition() As GuidePos
         Get
             Return m_GuidePosition
@@ -743,9 +743,9 @@ Description("ガイド表示時にビューテーブルから情報を取得す�
         ' Builds a guide form only to run the narrowing query for TargetText, and disposes it
         ' straight after. The last argument is False here, while the displayed guide passes
         ' True.
-        m_GuideForm = New JalnorexGuideForm(Me, "", "", False)
-        Dim NarrowText As GuideRowData() = m_GuideForm.GetNarrowCondition(TargetText)
-        m_GuideForm.Dispose()
+        Dim NarrowForm As New JalnorexGuideForm(Me, "", "", False)
+        Dim NarrowText As GuideRowData() = NarrowForm.GetNarrowCondition(TargetText)
+        NarrowForm.Dispose()
         Return NarrowText
     End Function
 
