@@ -112,8 +112,8 @@ Partial Public Class JalnorexGuide2
     Private m_ColumnFormats() As GuideColumnFormat
     Private m_DataIndexTargetName As Integer
     Private m_DataIndexTargetCode As Integer
-    Private m_DataIndexNarrowName As Integer
-    Private m_DataIndexNarrowCode As Integer
+    Private m_DataIndexNarrowName As Integer = -1
+    Private m_DataIndexNarrowCode As Integer = -1
     Private m_GuidePositionID As String
     Private m_GuideViewName As String
     Private m_GuideTitle As String
@@ -202,7 +202,7 @@ Partial Public Class JalnorexGuide2
     End Property
 
     <Description("入力ガイドの表示位置を取得 または設定します。"), _
-    DefaultValue(GetType(GuidePos), "AutoPotision"), _
+    DefaultValue(GetType(GuidePos), "AutoPosition"), _
     Category("Jalnorex")> Public Property GuidePosition() As GuidePos
         Get
             Return Me.m_GuidePosition
@@ -1054,8 +1054,8 @@ Partial Public Class JalnorexGuide2
     Public Function GetNarrowCondition(ByVal TargetText As String) As DataSet
 
         ' Builds a throwaway guide form only to compute the narrowing condition. It is assigned to
-        ' m_GuideForm, so any guide form held there before is no longer referenced by this
-        ' component.
+        ' m_GuideForm only while in use; any guide form held there before is restored afterwards.
+        Dim prevGuideForm As JalnorexGuideForm2 = Me.m_GuideForm
         Me.m_GuideForm = New JalnorexGuideForm2(Me, "", "", False)
         Dim retDataSet As DataSet = Me.m_GuideForm.GetNarrowCondition(TargetText)
         If Not Me.myAsyncResult Is Nothing Then
@@ -1063,6 +1063,7 @@ Partial Public Class JalnorexGuide2
         End If
         ' Disposed only after the result has been read from it.
         Me.m_GuideForm.Dispose()
+        Me.m_GuideForm = prevGuideForm
         Return retDataSet
 
     End Function
