@@ -324,14 +324,16 @@ Partial Public Class JalnorexGuideForm
 
     Private Sub NarrowTable()
 
-        ' With blank narrow text the RowFilter is not reset, so a filter set earlier,
-        ' including the one GetNarrowCondition leaves, still applies.
+        ' With blank narrow text the RowFilter is reset, so a filter set earlier, including
+        ' the one GetNarrowCondition leaves, no longer applies.
         If m_GuideComponent.IsNarrow And Trim$(m_NarrowText) <> "" Then
             ' Code prefix is tried first; only when it finds no rows is the name prefix tried,
             ' and if that also finds none the empty name filter stays in place.
             If NarrowTableByNarrowCode() = 0 Then
                 NarrowTableByName()
             End If
+        Else
+            m_NarrowTable.RowFilter = ""
         End If
 
     End Sub
