@@ -516,10 +516,10 @@ Partial Public Class JalnorexGuideForm2
             NewRow(m_CodeColName) = ""
             NewRow(m_NameColName) = ""
             GuideData.Tables(ConstNarrowTableName).Rows.Add(NewRow)
-            ' Only consecutive equal codes are merged, so each code appears once only if its rows
-            ' are adjacent. Example: codes A, A, B, A give combo entries A, B, A. Rows with an
+            ' Rows are taken in code order and consecutive equal codes are merged, so each code
+            ' appears once. Example: codes A, A, B, A give combo entries A, B. Rows with an
             ' empty code are left out, and a DBNull in that column makes CStr throw.
-            For Each MyRow As DataRow In GuideData.Tables(0).Rows
+            For Each MyRow As DataRow In TempTable.Select("", m_CodeColName)
                 ComboName = CStr(MyRow(m_GuideComponent.DataIndexNarrowCode))
                 If Not (ComboName = "") Then
                     If Not TempText = ComboName Then
@@ -585,6 +585,7 @@ Partial Public Class JalnorexGuideForm2
             cmbNarrow.Text = dgdGuide(m_GuideComponent.DataIndexNarrowName, 0).Text
         End If
         SetGuideFormat()
+        dgdGuide.Redraw = True
     End Sub
 
     Private Sub NarrowTable()
@@ -610,12 +611,12 @@ Partial Public Class JalnorexGuideForm2
         ' column name followed by Like 'O''K*'.
         strFilter = m_CodeColName & " Like " & "'" & Replace(m_NarrowText, "'", "''") & "*" & "'"
 
-        ' An exception from setting this filter is ignored and the view's current count is
-        ' returned. The name filter below has no such guard.
+        ' An exception from setting this filter returns 0, so the name filter decides. The name
+        ' filter below has no such guard.
         Try
             m_GuideView.RowFilter = strFilter
         Catch ex As Exception
-
+            Return 0
         End Try
         Return m_GuideView.Count
     End Function
@@ -766,7 +767,7 @@ Partial Public Class JalnorexGuideForm2
             With AddData.Tables(0)
                 AddRow = .NewRow
                 If Not cmbNarrow.SelectedItem Is Nothing Then
-                    If Trim(CStr(cmbNarrow.SelectedItem.Value)) = "" Then
+                    If Not Trim(CStr(cmbNarrow.SelectedItem.Value)) = "" Then
                         AddRow(m_CodeColName) = (CType(cmbNarrow.SelectedItem.Description, System.Object)).ToString
                         AddRow(m_NameColName) = (CType(cmbNarrow.SelectedItem.Value, System.Object)).ToString
                     End If
@@ -780,6 +781,8 @@ Partial Public Class JalnorexGuideForm2
 
             RaiseEvent GuideAdd(AddText, AddData)
         Catch ex As Exception
+            Me.Enabled = True
+            Cursor.Current = Cursors.Default
             UIUtil.ShowErrorMessage("ガイド登録処理でエラーが発生しました。" + ControlChars.CrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
         End Try
 
@@ -1241,7 +1244,7 @@ Partial Public Class JalnorexGuideForm2
         dgdGuide.Redraw = False
         SortStringBuilder.Append(descAscKey)
         SortStringBuilder.Append(SortColumnName)
-        If 0 <= currentSortStatus.IndexOf(SortColumnName) Then
+        If currentSortStatus.StartsWith(SortColumnName & " ", StringComparison.Ordinal) Then
             ' The direction toggles only when the current sort names this column and ends in
             ' "ASC". Example: "CODE ASC" has length 8 and "ASC" at 5 = 8 - 3, so it becomes "CODE
             ' DESC". Any other sort becomes this column ASC. Each click replaces the whole sort
