@@ -231,7 +231,7 @@ Public Class JalnorexKinokyokaInfoButton
                     If hirobaid <> "" AndAlso hirobaanswer <> "" Then
                         Dim hirobacurrenturl As String = m_LinkURL
                         hirobacurrenturl = hirobacurrenturl.Replace("{#userid}", hirobaid)
-                        hirobacurrenturl = hirobacurrenturl.Replace("{#password}", hirobaanswer)
+                        hirobacurrenturl = hirobacurrenturl.Replace("{#password}", Uri.EscapeDataString(hirobaanswer))
                         Using p As New Process
                             Process.Start(hirobacurrenturl)
                         End Using
