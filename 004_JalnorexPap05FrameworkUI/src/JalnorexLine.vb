@@ -162,10 +162,12 @@ Public Class JalnorexLine
   End Sub
 
   Protected Overrides Sub OnResize(ByVal e As EventArgs)
+    MyBase.OnResize(e)
     Invalidate()
   End Sub
 
   Protected Overrides Sub OnMove(ByVal e As EventArgs)
+    MyBase.OnMove(e)
     Invalidate()
   End Sub
 
