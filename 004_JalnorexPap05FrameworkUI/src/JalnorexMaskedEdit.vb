@@ -206,7 +206,7 @@ Public Class JalnorexMaskedEdit
 
     Private Sub JalnorexEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click, MyBase.DoubleClick
         'クリックイベントでブランクの時は、１文字目にﾌｫｰｶｽを移動
-        If Me.Value.Equals(String.Empty) Then
+        If Me.Value Is Nothing OrElse Me.Value.Equals(String.Empty) Then
             Me.SelectionStart = 0
         End If
     End Sub
