@@ -69,7 +69,7 @@ Public Class JalnorexMergeController
                 Next
 
             Next
-            m_DispSheet.ColumnHeaders.Merge(New GrapeCity.Win.ElTabelle.Range(m_DispCol, 0, m_DispCol + m_MaxCols - 1, 0, RangeStyle.Cells))
+            m_DispSheet.ColumnHeaders.Merge(New GrapeCity.Win.ElTabelle.Range(m_DispCol, 0, m_DispCol + m_MaxCols * 2 - 1, 0, RangeStyle.Cells))
 
         Catch ex As Exception
             Throw New Pap05ArgumentException("例外エラーが発生しました。")
