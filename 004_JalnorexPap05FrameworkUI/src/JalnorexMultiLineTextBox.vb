@@ -376,6 +376,7 @@ Partial Public Class JalnorexMultiLineTextBox
             brush = New SolidBrush(Me.DisabledBackColor)
         End If
         e.Graphics.FillRectangle(brush, Me.ClientRectangle)
+        brush.Dispose()
         Select Case Me.BorderStyle
             Case Windows.Forms.BorderStyle.Fixed3D
                 ControlPaint.DrawBorder3D(e.Graphics, Me.ClientRectangle, Border3DStyle.Sunken)
@@ -1655,10 +1656,10 @@ Partial Public Class JalnorexMultiLineTextBox
 
         Public Property HoldForColor() As Color
             Get
-                Return Me.parent.holdBackColor
+                Return Me.parent.holdForeColor
             End Get
             Set(ByVal Value As Color)
-                Me.parent.holdBackColor = Value
+                Me.parent.holdForeColor = Value
             End Set
         End Property
 
@@ -1804,6 +1805,10 @@ Partial Public Class JalnorexMultiLineTextBox
         For Each editcontol In m_EditControls
             If Not editcontol Is Nothing Then
                 Me.Controls.Remove(editcontol)
+                If Not editcontol.ContextMenu Is Nothing AndAlso Not editcontol.ContextMenu Is MyBase.ContextMenu Then
+                    editcontol.ContextMenu.Dispose()
+                End If
+                editcontol.Dispose()
             End If
         Next
         ReDim Preserve m_EditControls(m_MaxRow - 1)
@@ -1869,6 +1874,15 @@ Partial Public Class JalnorexMultiLineTextBox
             ' so the row applies its settings as one batch.
             CType(m_EditControls(row), System.ComponentModel.ISupportInitialize).BeginInit()
         Next
+
+        RemoveHandler m_EditPropertyHolder.AcceptsTabChanged, AddressOf OnAcceptsTabChanged
+        RemoveHandler m_EditPropertyHolder.AutoSizeChanged, AddressOf OnAutoSizeChanged
+        RemoveHandler m_EditPropertyHolder.BackColorChanged, AddressOf OnBackColorChanged
+        RemoveHandler m_EditPropertyHolder.FontChanged, AddressOf OnFontChanged
+        RemoveHandler m_EditPropertyHolder.ForeColorChanged, AddressOf OnForeColorChanged
+        RemoveHandler m_EditPropertyHolder.HideSelectionChanged, AddressOf OnHideSelectionChanged
+        RemoveHandler m_EditPropertyHolder.ReadOnlyChanged, AddressOf OnReadOnlyChanged
+        RemoveHandler m_EditPropertyHolder.RightToLeftChanged, AddressOf OnRightToLeftChanged
 
         AddHandler m_EditPropertyHolder.AcceptsTabChanged, AddressOf OnAcceptsTabChanged
         AddHandler m_EditPropertyHolder.AutoSizeChanged, AddressOf OnAutoSizeChanged
@@ -3502,7 +3516,7 @@ Partial Public Class JalnorexMultiLineTextBox
             SetText2()
         End Sub
         Private Sub SingleLineTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-            If IsEnter And e.KeyChar = ControlChars.CrLf Then
+            If IsEnter And e.KeyChar = ControlChars.Cr Then
                 '入力でEnterが扱われていることに起因する文字列の除去
             Else
                 IsEnter = False
@@ -3589,6 +3603,11 @@ Partial Public Class JalnorexMultiLineTextBox
             Dim g As Graphics = Graphics.FromHwnd(handle)
             regions = g.MeasureCharacterRanges(text, font, layout, stringFmt)
             layout = regions(0).GetBounds(g)
+            For Each rgn As Region In regions
+                rgn.Dispose()
+            Next
+            g.Dispose()
+            stringFmt.Dispose()
 
             Ajust = font.SizeInPoints / 8.25F * 3
             Return New System.Drawing.Size(CInt(layout.Width + Ajust), CInt(layout.Height))
