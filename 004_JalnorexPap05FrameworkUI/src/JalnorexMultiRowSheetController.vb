@@ -550,6 +550,7 @@ Public Class JalnorexMultiRowSheetController
             ' The target's menu is rebuilt before its items are read below. SetResultCell then
             ' adds the overwrite item only if the source was a result cell.
             SetJalnorexContextMenu(TargetCellPos)
+            .IsResultCell = False
             If SourceCellData.IsResultCell Then
                 SetResultCell(TargetCellPos, True)
                 .OverWriteMenu.Checked = SourceCellData.OverWriteMenu.Checked
@@ -1124,10 +1125,10 @@ Public Class JalnorexMultiRowSheetController
         ' overwrite menu item must exist, so the cell must have been made a result cell first.
         Dim TargetCell As MCell = m_MySheet(CellPos.MRow, CellPos.Column, CellPos.Row)
         Dim CurCellData As MCellManager = m_ManageTable(CellPos.MRow, CellPos.Column, CellPos.Row)
-        m_MySheet.KeyAction(MKeyAction.SuspendEvents)
         If CurCellData.IsOverWrite = Value Then
             Exit Sub
         End If
+        m_MySheet.KeyAction(MKeyAction.SuspendEvents)
 
         If Value Then
             CurCellData.IsOverWrite = True
@@ -1178,15 +1179,15 @@ Public Class JalnorexMultiRowSheetController
             Select Case CType(TargetCell.Editor, Object).GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(TargetCell.Editor, TextEditor)
-                    txt.ReadOnly = Enable
+                    txt.ReadOnly = Enable AndAlso Not CurCellData.IsOverWrite
                     TargetCell.Editor = txt
                 Case "NumberEditor"
                     Dim txt As NumberEditor = TryCast(TargetCell.Editor, NumberEditor)
-                    txt.ReadOnly = Enable
+                    txt.ReadOnly = Enable AndAlso Not CurCellData.IsOverWrite
                     TargetCell.Editor = txt
                 Case "MaskEditor"
                     Dim txt As MaskEditor = TryCast(TargetCell.Editor, MaskEditor)
-                    txt.ReadOnly = Enable
+                    txt.ReadOnly = Enable AndAlso Not CurCellData.IsOverWrite
                     TargetCell.Editor = txt
             End Select
 
@@ -1357,6 +1358,7 @@ Public Class JalnorexMultiRowSheetController
     End Function
     Public Function GetMenuEqualizeEnabled(ByVal CellPos As MPosition) As Boolean
         Dim CurCellData As MCellManager = m_ManageTable(CellPos.MRow, CellPos.Column, CellPos.Row)
+        If CurCellData.EqualizeMenu Is Nothing Then Return False
         Return CurCellData.EqualizeMenu.Enabled
     End Function
 
@@ -1566,6 +1568,16 @@ Public Class JalnorexMultiRowSheetController
             CellLeaved(m_MySheet.ActivePosition)
         End If
 
+        If m_ManageTable IsNot Nothing Then
+            For MRowIndex = 0 To UBound(m_ManageTable, 1)
+                For ColumnIndex = 0 To UBound(m_ManageTable, 2)
+                    For RowIndex = 0 To UBound(m_ManageTable, 3)
+                        DisposeContextMenu(New MPosition(MRowIndex, ColumnIndex, RowIndex))
+                    Next
+                Next
+            Next
+        End If
+
         m_ManageTable = Nothing
         ReDim m_ManageTable(m_MySheet.MaxMRows - 1, _
                             m_MyCellTemplate.MaxColumns - 1, _
@@ -1601,6 +1613,7 @@ Public Class JalnorexMultiRowSheetController
 
             'ダミーのテキストボックスを消去
             m_MySheet.FindForm.Controls.Remove(Dummy)
+            Dummy.Dispose()
 
             'ダミーテキストボックスの消去でシートのフォーカスが消えるため再度取得
             If ActiveWindow IsNot Nothing Then _
@@ -2079,14 +2092,14 @@ Public Class JalnorexMultiRowSheetController
 
             Case "NumberEditor"
                 If Value Is System.DBNull.Value Then
-                    Value = Nothing
+                    TargetCell.Value = Nothing
                 Else
                     TargetCell.Value = Value
                 End If
 
             Case "DateEditor"
                 If TypeOf Value Is System.DBNull Then
-                    Value = Nothing
+                    TargetCell.Value = Nothing
                 Else
                     ' A value that is not a Date clears a date cell instead of throwing.
                     If TypeOf Value Is Date Then
@@ -2098,7 +2111,7 @@ Public Class JalnorexMultiRowSheetController
 
             Case Else
                 If Value Is System.DBNull.Value Then
-                    Value = Nothing
+                    TargetCell.Value = Nothing
                 Else
                     TargetCell.Value = Value
                 End If
@@ -2263,6 +2276,10 @@ Public Class JalnorexMultiRowSheetController
         SetCellError(ErrCellPos)
 
         CurCellManage = m_ManageTable(ErrCellPos.MRow, ErrCellPos.Column, ErrCellPos.Row)
+        If CurCellManage.ErrorInfo.TipControl IsNot Nothing Then
+            m_MySheet.Controls.Remove(CurCellManage.ErrorInfo.TipControl)
+            CurCellManage.ErrorInfo.TipControl.Dispose()
+        End If
         CurCellManage.ErrorInfo.CellTip = New GrapeCity.Win.Input.TipInfo
         CurCellManage.ErrorInfo.TipControl = Nothing
         If ErrorCaption <> "" Then
