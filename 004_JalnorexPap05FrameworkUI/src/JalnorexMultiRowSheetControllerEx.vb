@@ -617,6 +617,7 @@ Private Sub CopyCellManager(ByVal SourceCellPos As MPosition, ByVal TargetCellPo
     ' The menu was just rebuilt with every alignment item disabled. Result-cell state and the
     ' items' checked and enabled states are therefore copied onto the new items after the
     ' rebuild.
+    TargetMgr.IsResultCell = False
     If SourceMgr.IsResultCell Then
         Me.SetResultCell(TargetCellPos, True)
         TargetMgr.OverWriteMenu.Checked = SourceMgr.OverWriteMenu.Checked
@@ -767,7 +768,7 @@ Private Sub MRowAdded()
         For MTmp = 0 To UBound(ManageTable, 3)
             For ColTmp = 0 To UBound(ManageTable, 2)
                 For RowTmp = 0 To EndMRow - 1
-                    If (Not m_ManageTable(EndMRow - 1, ColTmp, MTmp) Is Nothing) Then
+                    If (Not m_ManageTable(RowTmp, ColTmp, MTmp) Is Nothing) Then
                         ManageTable(RowTmp, ColTmp, MTmp) = m_ManageTable(RowTmp, ColTmp, MTmp)
                     End If
                 Next
@@ -1102,7 +1103,7 @@ Private Sub SetEqualizeCell(ByVal CellPos As MPosition)
                 Dim AnserStr As String
                 ansiStr = MaskCell.Format.Pattern
                 ' For a mask, the limit is summed over the segments split at '}', taking the
-                ' part before the first comma of each. A segment with no comma, or with its
+                ' part after the first comma of each. A segment with no comma, or with its
                 ' comma at position 0, adds nothing.
                 m_splitan = ansiStr.Split("}"c)
 
@@ -1111,7 +1112,7 @@ Private Sub SetEqualizeCell(ByVal CellPos As MPosition)
                     Dim kLen As String
                     Sp = AnserStr.IndexOf(",")
                     If Sp > 0 Then
-                        kLen = AnserStr.Remove(Sp, AnserStr.Length - Sp)
+                        kLen = AnserStr.Remove(0, Sp + 1)
                         m_iLengthCnt = m_iLengthCnt + NullReplace.NInt(CStr(kLen))
                     End If
                 Next
@@ -1400,15 +1401,15 @@ Public Sub SetCellUseOverWrite(ByVal CellPos As MPosition, ByVal Enable As Boole
         Select Case CType(SheetCell.Editor, GridEditor).GetType.Name
             Case "TextEditor"
                 Dim TextCell As TextEditor = CType(SheetCell.Editor, TextEditor)
-                TextCell.ReadOnly = Enable
+                TextCell.ReadOnly = Enable AndAlso Not CellMgr.IsOverWrite
                 SheetCell.Editor = TextCell
             Case "NumberEditor"
                 Dim NumberCell As NumberEditor = CType(SheetCell.Editor, NumberEditor)
-                NumberCell.ReadOnly = Enable
+                NumberCell.ReadOnly = Enable AndAlso Not CellMgr.IsOverWrite
                 SheetCell.Editor = NumberCell
             Case "MaskEditor"
                 Dim MaskCell As MaskEditor = CType(SheetCell.Editor, MaskEditor)
-                MaskCell.ReadOnly = Enable
+                MaskCell.ReadOnly = Enable AndAlso Not CellMgr.IsOverWrite
                 SheetCell.Editor = MaskCell
         End Select
     End If
@@ -1522,8 +1523,8 @@ Private Sub SetJalnorexContextMenu(ByVal CellPos As MPosition)
     CellMgr.CenterMenu = New System.Windows.Forms.MenuItem("中央寄せ")
     CellMgr.CenterMenu.Enabled = False
 
-    ' EqualizeMenu is created only for Text and Mask editors, so GetMenuEqualizeEnabled should
-    ' be called only for such cells.
+    ' EqualizeMenu is created only for Text and Mask editors; GetMenuEqualizeEnabled gives
+    ' False for other cells.
     If EditorType = "TextEditor" OrElse EditorType = "MaskEditor" Then
         CellMgr.EqualizeMenu = New System.Windows.Forms.MenuItem("均等割り")
         CellMgr.EqualizeMenu.Enabled = False
@@ -1688,6 +1689,7 @@ Public Function GetMenuEqualizeEnabled(ByVal CellPos As MPosition) As Boolean
         Me.SupplementCellData(CellPos)
         CellMgr = m_ManageTable(CellPos.MRow, CellPos.Column, CellPos.Row)
     End If
+    If CellMgr.EqualizeMenu Is Nothing Then Return False
     Return CellMgr.EqualizeMenu.Enabled
 End Function
 
@@ -1907,6 +1909,18 @@ Public Sub InitSheet()
         End If
     End If
 
+    If Not m_ManageTable Is Nothing Then
+        Dim OldM As Integer
+        Dim OldC As Integer
+        Dim OldR As Integer
+        For OldM = 0 To UBound(m_ManageTable, 1)
+            For OldC = 0 To UBound(m_ManageTable, 2)
+                For OldR = 0 To UBound(m_ManageTable, 3)
+                    Me.DisposeContextMenu(New MPosition(OldM, OldC, OldR))
+                Next
+            Next
+        Next
+    End If
     '管理テーブルの内容をすべて初期化
     m_ManageTable = Nothing
     ReDim m_ManageTable(m_MySheet.MaxMRows - 1, m_MyCellTemplate.MaxColumns - 1, m_MyCellTemplate.MaxRows - 1)
@@ -2490,13 +2504,13 @@ Public Sub SetDBValue(ByVal CellPos As MPosition, ByVal Value As Object)
             End If
         Case "NumberEditor"
             If Value Is System.DBNull.Value Then
-                Value = Nothing
+                CType(MyCell, MCell).Value = Nothing
             Else
                 CType(MyCell, MCell).Value = Value
             End If
         Case "DateEditor"
             If TypeOf Value Is System.DBNull Then
-                Value = Nothing
+                CType(MyCell, MCell).Value = Nothing
             ElseIf TypeOf Value Is System.DateTime Then
                 CType(MyCell, MCell).Value = New GrapeCity.Win.Input.DateTimeEx(CType(Value, DateTime))
             Else
@@ -2504,7 +2518,7 @@ Public Sub SetDBValue(ByVal CellPos As MPosition, ByVal Value As Object)
             End If
         Case Else
             If Value Is System.DBNull.Value Then
-                Value = Nothing
+                CType(MyCell, MCell).Value = Nothing
             Else
                 CType(MyCell, MCell).Value = Value
             End If
@@ -2706,6 +2720,10 @@ Public Sub SetCellError(ByVal ErrCellPos As MPosition, ByVal ErrorCaption As Str
         ErrCell = m_ManageTable(ErrCellPos.MRow, ErrCellPos.Column, ErrCellPos.Row)
     End If
 
+    If Not ErrCell.ErrorInfo.TipControl Is Nothing Then
+        m_MySheet.Controls.Remove(ErrCell.ErrorInfo.TipControl)
+        ErrCell.ErrorInfo.TipControl.Dispose()
+    End If
     ErrCell.ErrorInfo.CellTip = New TipInfo
     ErrCell.ErrorInfo.TipControl = Nothing
     ' An empty caption leaves a blank TipInfo, so ShowTip and CellEntered show nothing for
@@ -2997,8 +3015,7 @@ Friend Sub CellNotifyProcess(ByVal e As MCellNotifyEventArgs)
                 Dim AnserStr As String
                 Dim rtn As Integer = 0
                 AnserStr = oEditor.Format.Pattern
-                ' Here the number after each comma is summed, whereas SetEqualizeCell reads
-                ' the part before it.
+                ' Here the number after each comma is summed, as in SetEqualizeCell.
                 sParts = AnserStr.Split("}"c)
                 For Each sText As String In sParts
                     Dim ip As Integer = sText.IndexOf(",")
@@ -3158,11 +3175,9 @@ Private Function GetMouseOveredZone(ByVal mx As Integer, ByVal my As Integer) As
         m_CellC = cell_c
         m_CellR = sumHeight
 
-        ' Only TextEditor cells get past this cast. For any other editor the exception is
-        ' logged below and the function returns Nothing; putToolTipLabel then also catches and
-        ' logs when it reads the result.
-        teditor = CType(m_MySheet(mrow, cell_c, sumHeight).Editor.Clone, TextEditor)
-        If teditor.MultiLine Then
+        ' Cells of other editors are measured as single-line text.
+        teditor = TryCast(m_MySheet(mrow, cell_c, sumHeight).Editor.Clone, TextEditor)
+        If teditor IsNot Nothing AndAlso teditor.MultiLine Then
             '結合セルをチェックする
             trs = m_MySheet.Template.Cells.GetMergedRanges
 
@@ -3245,6 +3260,8 @@ Private Function GetMouseOveredZone(ByVal mx As Integer, ByVal my As Integer) As
         Return cellText
     Catch ex As Exception
         Logger.Instance.WriteLine(LogLevel.Error, ex.Message.ToString + ex.Source.ToString)
+    Finally
+        gr.Dispose()
     End Try
 End Function
 
