@@ -274,6 +274,7 @@ Public Class JalnorexMultiRowSheetControllerEx2
             ' creates new items with default states, which would undo anything copied before
             ' it.
             Me.SetJalnorexContextMenu(TargetCellPos)
+            .IsResultCell = False
             ' SetResultCell adds the target's overwrite item, so its check state can only be
             ' copied after that call.
             If BaseCellData.IsResultCell Then
@@ -772,13 +773,13 @@ Public Class JalnorexMultiRowSheetControllerEx2
                 Dim msEl As Integer = 0
                 ' The mask width is summed over the pattern's "}"-separated pieces. Each piece
                 ' whose first comma is after index 0 contributes NullReplace.NInt of the text
-                ' before that comma. Pieces without a comma add nothing.
+                ' after that comma. Pieces without a comma add nothing.
                 Dim mstr() As String = msEd.Format.Pattern.Split("}")
                 Dim mstrm As Integer
                 For Each str As String In mstr
                     mstrm = str.IndexOf(",")
                     If mstrm > 0 Then
-                        msEl += NullReplace.NInt(str.Remove(mstrm, str.Length - mstrm))
+                        msEl += NullReplace.NInt(str.Remove(0, mstrm + 1))
                     End If
                 Next
 
@@ -1124,21 +1125,21 @@ Public Class JalnorexMultiRowSheetControllerEx2
                 Case "TextEditor"
 
                     textEd = DirectCast(cell.Editor, Editors.TextEditor)
-                    ' Here ReadOnly follows Enable directly. SetCellWriteOnly, by contrast,
+                    ' ReadOnly follows Enable, but an overwritten cell stays writable. SetCellWriteOnly, by contrast,
                     ' inverts its argument.
-                    textEd.ReadOnly = Enable
+                    textEd.ReadOnly = Enable AndAlso Not CellData.IsOverWrite
                     cell.Editor = textEd
 
                 Case "NumberEditor"
 
                     numEd = DirectCast(cell.Editor, Editors.NumberEditor)
-                    numEd.ReadOnly = Enable
+                    numEd.ReadOnly = Enable AndAlso Not CellData.IsOverWrite
                     cell.Editor = numEd
 
                 Case "MaskEditor"
 
                     msEd = DirectCast(cell.Editor, Editors.MaskEditor)
-                    msEd.ReadOnly = Enable
+                    msEd.ReadOnly = Enable AndAlso Not CellData.IsOverWrite
                     cell.Editor = msEd
 
             End Select
@@ -1415,8 +1416,8 @@ Public Class JalnorexMultiRowSheetControllerEx2
         Dim CellData As MCellManager
         CellData = GetMCellManagerData(CellPos)
 
-        ' This is valid only for text and mask cells, the only cells that have an
-        ' EqualizeMenu.
+        ' Only text and mask cells have an EqualizeMenu; other cells give False.
+        If CellData.EqualizeMenu Is Nothing Then Return False
         Return CellData.EqualizeMenu.Enabled
 
     End Function
@@ -1697,6 +1698,14 @@ Public Class JalnorexMultiRowSheetControllerEx2
                     ' them with new ones.
                     Me.DisposeContextMenu(InitCell)
                     Me.SetJalnorexContextMenu(InitCell)
+                    Dim InitCellData As MCellManager = DirectCast(m_MySheet.Item(InitCell).Tag, MCellManager)
+                    If InitCellData.IsResultCell Then
+                        InitCellData.OverWriteMenu = New System.Windows.Forms.MenuItem("上書きする(&W)")
+                        InitCellData.OverWriteMenu.Enabled = InitCellData.UseOverWrite
+                        InitCellData.OverWriteMenu.Checked = InitCellData.IsOverWrite
+                        InitCellData.MyContext.MenuItems.Add(0, InitCellData.OverWriteMenu)
+                        InitCellData.MyContext.MenuItems.Add(1, New MenuItem("-"))
+                    End If
                     Me.SetCellEditorFormat(InitCell)
 
                 Next
@@ -2747,6 +2756,10 @@ Public Class JalnorexMultiRowSheetControllerEx2
 
             ' The tip is always replaced. An empty caption leaves an empty tip, which
             ' CellEntered and ShowTip treat as no tip.
+            If .ErrorInfo.TipControl IsNot Nothing Then
+                Me.m_MySheet.Controls.Remove(.ErrorInfo.TipControl)
+                .ErrorInfo.TipControl.Dispose()
+            End If
             .ErrorInfo.CellTip = New GrapeCity.Win.Input.TipInfo
             .ErrorInfo.TipControl = Nothing
 
@@ -3156,9 +3169,9 @@ Public Class JalnorexMultiRowSheetControllerEx2
             Me.m_CellR = HitPosY
 
 
-            ToolDummy = DirectCast(Me.m_MySheet.Item(DepartureCell, HitPosX, HitPosY).Editor.Clone, Editors.TextEditor)
+            ToolDummy = TryCast(Me.m_MySheet.Item(DepartureCell, HitPosX, HitPosY).Editor.Clone, Editors.TextEditor)
 
-            If ToolDummy.MultiLine = True Then
+            If ToolDummy IsNot Nothing AndAlso ToolDummy.MultiLine = True Then
 
                 RangeList = Me.m_MySheet.Template.Cells.GetMergedRanges()
                 If RangeList IsNot Nothing AndAlso RangeList.Length > 0 Then
@@ -3491,7 +3504,7 @@ Public Class JalnorexMultiRowSheetControllerEx2
             End If
 
             ' ary(3) is the cell text. Empty text hides the tip.
-            If 0 < ary(3).Length Then
+            If ary.Length > 3 AndAlso 0 < ary(3).Length Then
 
                 ' Unlike putToolTipLabel, an unchanged string exits here even when the label
                 ' is hidden.
