@@ -715,24 +715,24 @@ Public Class JalnorexMultiRowSheetEx
         If EditType <> GrapeCity.Win.ElTabelle.EditType.ReadOnly Then
             If TypeOf ActiveCell.Editor Is NumberEditor Then
                 Dim MyEditor As NumberEditor = DirectCast(ActiveCell.Editor, NumberEditor)
-                ' The multiplied value is checked only against MaxValue, not against MinValue.
+                ' The multiplied value is checked against both MaxValue and MinValue.
                 Dim MyNumber As Decimal = NullReplace.NDec(ActiveCell.Value)
                 Select Case e.KeyCode
                     ' The numeric keypad '*' multiplies by 100, e.g. 12 becomes 1200. If the
-                    ' result would exceed MaxValue, or the editor is read-only, the key falls
+                    ' result would fall outside MinValue to MaxValue, or the editor is read-only, the key falls
                     ' through to the checks below.
                     Case Keys.Multiply
                         If MyEditor.ReadOnly Then Exit Select
-                        If MyEditor.MaxValue >= MyNumber * 100 Then
+                        If MyEditor.MaxValue >= MyNumber * 100 AndAlso MyEditor.MinValue <= MyNumber * 100 Then
                             ActiveCell.Value = MyNumber * 100
                             e.Handled = True
                             Exit Sub
                         End If
                     ' The numeric keypad '/' multiplies by 1000, e.g. 12 becomes 12000, under the
-                    ' same MaxValue rule as '*'.
+                    ' same MinValue and MaxValue rule as '*'.
                     Case Keys.Divide
                         If MyEditor.ReadOnly Then Exit Select
-                        If MyEditor.MaxValue >= MyNumber * 1000 Then
+                        If MyEditor.MaxValue >= MyNumber * 1000 AndAlso MyEditor.MinValue <= MyNumber * 1000 Then
                             ActiveCell.Value = MyNumber * 1000
                             e.Handled = True
                             Exit Sub
@@ -1034,8 +1034,8 @@ Public Class JalnorexMultiRowSheetEx
 
 #Region "数値のフォーマットゼロを表示する"
     ''' <summary>
-    ''' True only for an exact NumberEditor whose format tells null from zero and whose value is not
-    ''' Nothing and is numerically 0.
+    ''' True only for an exact NumberEditor whose format tells null from zero and whose value is
+    ''' numeric and 0.
     ''' </summary>
     Private Function IsSetZeroText(ByVal MyCell As GrapeCity.Win.ElTabelle.MCell) As Boolean
         If MyCell Is Nothing Then
@@ -1047,7 +1047,7 @@ Public Class JalnorexMultiRowSheetEx
             If Not CheckNumberFormatDistinctNullZero(MyNumberEditor) Then
                 Return False
             End If
-            If Not MyCell.Value Is Nothing AndAlso CDbl(MyCell.Value) = 0 Then
+            If Not MyCell.Value Is Nothing AndAlso IsNumeric(MyCell.Value) AndAlso CDbl(MyCell.Value) = 0 Then
                 Return True
             End If
         End If
@@ -1144,9 +1144,9 @@ Public Class JalnorexMultiRowSheetEx
     ''' </remarks>
     ''' <history>20150626　</history>
     Protected Overrides Sub OnCellValueChanged(ByVal e As GrapeCity.Win.ElTabelle.MCellValueChangedEventArgs)
-        ' Is compares references, so this matches only the String.Empty instance itself. The value
-        ' is changed before the base raises CellValueChanged.
-        If Me(e.Position.MRow, e.Position.Column, e.Position.Row).Value Is String.Empty Then
+        ' Any string value equal to String.Empty is replaced by Nothing before the base raises
+        ' CellValueChanged.
+        If String.Empty.Equals(Me(e.Position.MRow, e.Position.Column, e.Position.Row).Value) Then
             Me(e.Position.MRow, e.Position.Column, e.Position.Row).Value = Nothing
         End If
         MyBase.OnCellValueChanged(e)
@@ -1210,9 +1210,8 @@ Public Class JalnorexMultiRowSheetEx
     ''' <param name="pos">pos</param>
     ''' <remarks>pos引数を利用してvalueを取得する</remarks>
     Public Function GetDBValue(ByVal pos As GrapeCity.Win.ElTabelle.MPosition) As Object
-        ' Or evaluates both sides. CStr(Nothing) gives "", so a Nothing value reaches DBNull.Value
-        ' without error, and so does an empty string.
-        If Me(pos).Value Is Nothing Or CStr(Me(pos).Value) = "" Then
+        ' Nothing, a database null and an empty string all give DBNull.Value.
+        If Me(pos).Value Is Nothing OrElse IsDBNull(Me(pos).Value) OrElse CStr(Me(pos).Value) = "" Then
             Return DBNull.Value
         Else
             Return Me(pos).Value
@@ -1360,7 +1359,7 @@ Public Class JalnorexMultiRowSheetEx
                 'JalnorexSheet非マルチヘッダー行に適用されていた処理をマルチヘッダー行でも適用
                 RowIndex = If((Me.Template.Cells.MaxRows - 1) < RowIndex, Me.Template.Cells.MaxRows - 1, RowIndex)
 
-                Controller.ShowAutoHelp(Me.Template.Cells(e.Column, RowIndex).Key)
+                If e.Column <> -1 Then Controller.ShowAutoHelp(Me.Template.Cells(e.Column, RowIndex).Key)
             Else
                 HelpController.Instance.ShowItemHelp(m_HelpControl)
             End If
