@@ -492,7 +492,7 @@ Public Class JalnorexMultiRowSheetEx2
 
     ''' <summary>ツールチップラベルの表示位置をずらすポイントを取得または設定します。</summary>
     <Category("Jalnorex"), Description("ツールチップラベルの表示位置をずらすポイントを取得または設定します。")>
-    <DefaultValue(CSng(0))>
+    <DefaultValue(0)>
     Public Property ToolTipDisplayAdjustYPosition() As Integer
         Get
             Return _ToolTipDisplayAdjustYPosition
@@ -628,7 +628,7 @@ Public Class JalnorexMultiRowSheetEx2
                         Exit Select
                     End If
                     '１００倍した値は最大入力可能桁数（警告値１２桁）をオーバーしていないか確認する 
-                    If (currentNumberEditor.MaxValue >= currentVal * 100) Then
+                    If (currentNumberEditor.MaxValue >= currentVal * 100) AndAlso (currentNumberEditor.MinValue <= currentVal * 100) Then
                         Me.ActiveCell.Value = currentVal * 100
                         e.Handled = True
                         Return
@@ -639,7 +639,7 @@ Public Class JalnorexMultiRowSheetEx2
                         Exit Select
                     End If
                     '１０００倍した値は最大入力可能桁数（警告値１２桁）をオーバーしていないか確認する 
-                    If (currentNumberEditor.MaxValue >= currentVal * 1000) Then
+                    If (currentNumberEditor.MaxValue >= currentVal * 1000) AndAlso (currentNumberEditor.MinValue <= currentVal * 1000) Then
                         Me.ActiveCell.Value = currentVal * 1000
                         e.Handled = True
                         Return
@@ -917,7 +917,7 @@ Public Class JalnorexMultiRowSheetEx2
             End If
 
             ' An empty cell returns False, so only a stored zero counts.
-            If Not (MyCell.Value Is Nothing) Then
+            If Not (MyCell.Value Is Nothing) AndAlso IsNumeric(MyCell.Value) Then
                 If CDbl(MyCell.Value) = 0 Then
                     Return True
                 End If
@@ -1022,9 +1022,8 @@ Public Class JalnorexMultiRowSheetEx2
     End Sub
     Protected Overrides Sub OnCellValueChanged(ByVal e As GrapeCity.Win.ElTabelle.MCellValueChangedEventArgs)
 
-        ' Is compares references, so only a value that is the same instance as String.Empty is
-        ' replaced by Nothing.
-        If Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value Is String.Empty Then
+        ' Any string value equal to String.Empty is replaced by Nothing.
+        If String.Empty.Equals(Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value) Then
             Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value = Nothing
         End If
 
@@ -1080,10 +1079,9 @@ Public Class JalnorexMultiRowSheetEx2
     ''' <param name="pos">シートの行・列</param>
     ''' <returns>シートの値（ＤＢ用の値）</returns>
     Public Function GetDBValue(ByVal pos As GrapeCity.Win.ElTabelle.MPosition) As Object
-        ' Or does not short-circuit, but CStr(Nothing) is "" in Visual Basic, so Nothing still
-        ' yields DBNull. A stored 0 gives "0" and is returned as 0, so zero and null reach the
-        ' database apart.
-        Return If(Me.Item(pos).Value Is Nothing Or CStr(Me.Item(pos).Value) = "", DBNull.Value, Me.Item(pos).Value)
+        ' OrElse short-circuits, so Nothing and DBNull yield DBNull before CStr runs. A stored 0
+        ' gives "0" and is returned as 0, so zero and null reach the database apart.
+        Return If(Me.Item(pos).Value Is Nothing OrElse IsDBNull(Me.Item(pos).Value) OrElse CStr(Me.Item(pos).Value) = "", DBNull.Value, Me.Item(pos).Value)
     End Function
 #End Region
 
@@ -1211,7 +1209,7 @@ Public Class JalnorexMultiRowSheetEx2
                 End If
                 ' A header row beyond the template's cell rows is clamped to the last row.
                 ' Example: MaxRows 2 and header row 3 give cell row 1.
-                Controller.ShowAutoHelp(Template.Cells(e.Column, If(Template.Cells.MaxRows - 1 < e.Row, Template.Cells.MaxRows - 1, e.Row)).Key)
+                If e.Column <> -1 Then Controller.ShowAutoHelp(Template.Cells(e.Column, If(Template.Cells.MaxRows - 1 < e.Row, Template.Cells.MaxRows - 1, e.Row)).Key)
                 Return
             End If
             HelpController.Instance.ShowItemHelp(m_HelpControl)
