@@ -126,7 +126,9 @@ Public Class JalnorexNumericEditor2
     ''' This depends on Enter having run first, because only Enter fills the saved values.
     ''' </summary>
     Private Sub JalnorexNumericEditor2_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Leave
+        Dim enterFont As Font = Me.Font
         Me.Font = holdFont
+        If enterFont IsNot holdFont Then enterFont.Dispose()
         Me.Size = holdSize
         Me.BorderStyle = holdBorderStyle
 
