@@ -454,6 +454,7 @@ Public Class JalnorexProgressDialog
     Private showed As Boolean = False           'ダイアログの表示済みフラグ
 
     Private ownerForm As System.Windows.Forms.Form  '親フォーム
+    Private ownerClosedHandler As FormClosedEventHandler
 
     Private thread As System.Threading.Thread       'ダイアログを表示するスレッド
 #End Region
@@ -514,6 +515,7 @@ Public Class JalnorexProgressDialog
             If form Is Nothing Then Return
             If form.IsDisposed Then Return
             Me.form.minimum = Me._minimum
+            Me.form.value = Me._value
         End Set
     End Property
 
@@ -706,6 +708,7 @@ Public Class JalnorexProgressDialog
         form.UseTimer = Me.m_UseTimer
         form.UseWaitMessage = Me.m_UseWaitMessage
         Me.form.minimum = Me._minimum
+        Me.form.IsShowMaxPage = Me.IsShowMaxPage
         Me.form.maximum = Me._maximum
         Me.form.value = Me._value
         Me.form.prgProgress.Style = Me.m_Style
@@ -720,7 +723,8 @@ Public Class JalnorexProgressDialog
 
         If Not Me.ownerForm Is Nothing Then
             AddHandler ownerForm.Activated, AddressOf Me.ownerForm_Activated
-            AddHandler ownerForm.FormClosed, New FormClosedEventHandler(AddressOf Me.ownerForm_Closed)
+            ownerClosedHandler = New FormClosedEventHandler(AddressOf Me.ownerForm_Closed)
+            AddHandler ownerForm.FormClosed, ownerClosedHandler
             ' ProgressFormの位置の指定を行う  
             form.StartPosition = FormStartPosition.Manual
             ' Centres on the owner by hand. Owner Left 100 and Width 800 with form width 318 gives
@@ -733,14 +737,15 @@ Public Class JalnorexProgressDialog
             form.ShowDialog()
         End If
 
-        If Not Me.form Is Nothing Then
-            If Not Me.form.IsDisposed Then Me.form.Dispose()
+        Dim dialogForm As JalnorexProgressForm = Me.form
+        If Not dialogForm Is Nothing Then
+            If Not dialogForm.IsDisposed Then dialogForm.Dispose()
         End If
 
         If Not Me.ownerForm Is Nothing Then
             If Not Me.ownerForm.IsDisposed Then
                 RemoveHandler Me.ownerForm.Activated, AddressOf Me.ownerForm_Activated
-                RemoveHandler ownerForm.FormClosed, New FormClosedEventHandler(AddressOf Me.ownerForm_Closed)
+                RemoveHandler ownerForm.FormClosed, ownerClosedHandler
             End If
         End If
 
