@@ -48,6 +48,8 @@ Public Class JalnorexQuickHelp
 
     Public Sub New()
         InitializeComponent()
+        Me.JalnorexGroupBox1.ContentAreaAppearance.BackColor = m_CenterEreaBackColer
+        Me.JalnorexGroupBox1.ContentAreaAppearance.BorderColor = m_CenterEreaBorderColer
         ' Init must run after InitializeComponent so the designer sizes (652x68 box, 151x28
         ' buttons) become the scaling base.
         Init()
