@@ -143,7 +143,7 @@ Public Class JalnorexResultComboEditor
                     holdLiteralColor = m_OverWriteLiteralColor
                     MyBase.DropDown.Enabled = True
                 End If
-            Else
+            ElseIf m_UseOverWrite = True Then
                 ' ReadOnly is not touched here. In this control only ViewOnly sets it.
                 If Me.IsActived = True Then
                     holdForeColor = m_UseOverWriteForeColor
@@ -187,6 +187,9 @@ Public Class JalnorexResultComboEditor
             ClearError()
 
 
+            Dim activeForeColor As Color = MyBase.ForeColor
+            Dim activeBackColor As Color = MyBase.BackColor
+            Dim activeLiteralColor As Color = MyBase.LiteralColor
             If m_UseOverWrite = True Then
                 If IsOverWrite = True Then
                     MyBase.ForeColor = m_OverWriteForeColor
@@ -207,6 +210,14 @@ Public Class JalnorexResultComboEditor
                 MyBase.LiteralColor = DefaultMyLiteralColor
                 MyBase.DropDown.Enabled = True
             End If
+            holdForeColor = MyBase.ForeColor
+            holdBackColor = MyBase.BackColor
+            holdLiteralColor = MyBase.LiteralColor
+            If Me.IsActived = True Then
+                MyBase.ForeColor = activeForeColor
+                MyBase.BackColor = activeBackColor
+                MyBase.LiteralColor = activeLiteralColor
+            End If
         End Set
     End Property
 
@@ -222,7 +233,9 @@ Public Class JalnorexResultComboEditor
             ClearError()
             If value Then
                 ' Must run before m_ViewOnly is set, or the guard in UseOverWrite would skip it.
+                Dim keepUseOverWrite As Boolean = m_UseOverWrite
                 UseOverWrite = False
+                m_UseOverWrite = keepUseOverWrite
                 Me.ReadOnly = True
                 MyBase.ForeColor = DefaultMyForeColor
                 MyBase.BackColor = ViewOnlyBackColor
@@ -250,7 +263,7 @@ Public Class JalnorexResultComboEditor
         MyBase.BackColor = m_UseOverWriteBackColor
         MyBase.ForeColor = m_UseOverWriteForeColor
         MyBase.LiteralColor = m_UseOverWriteLiteralColor
-        MyBase.DropDown.Enabled = True
+        MyBase.DropDown.Enabled = False
         EditContextMenu()
         DefaultMyForeColor = MyBase.ForeColor
         DefaultMyBackColor = MyBase.BackColor
