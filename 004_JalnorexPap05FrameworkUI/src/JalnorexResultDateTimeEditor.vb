@@ -145,7 +145,7 @@ Public Class JalnorexResultDateTimeEditor
                     holdLiteralColor = m_OverWriteLiteralColor
                     MyBase.DropDown.Enabled = True
                 End If
-            Else
+            ElseIf m_UseOverWrite = True Then
                 'リードオンリーオン
                 Me.ReadOnly = True
                 If Me.IsActived = True Then
@@ -187,6 +187,9 @@ Public Class JalnorexResultDateTimeEditor
             ClearError()
 
 
+            Dim activeForeColor As Color = MyBase.ForeColor
+            Dim activeBackColor As Color = MyBase.BackColor
+            Dim activeLiteralColor As Color = MyBase.LiteralColor
             ' Reapplies the look of the current IsOverWrite state without raising
             ' OverWriteCheckedChanged.
             If m_UseOverWrite = True Then
@@ -214,6 +217,14 @@ Public Class JalnorexResultDateTimeEditor
                 MyBase.BackColor = DefaultMyBackColor
                 MyBase.LiteralColor = DefaultMyLiteralColor
                 MyBase.DropDown.Enabled = True
+            End If
+            holdForeColor = MyBase.ForeColor
+            holdBackColor = MyBase.BackColor
+            holdLiteralColor = MyBase.LiteralColor
+            If Me.IsActived = True Then
+                MyBase.ForeColor = activeForeColor
+                MyBase.BackColor = activeBackColor
+                MyBase.LiteralColor = activeLiteralColor
             End If
         End Set
     End Property
