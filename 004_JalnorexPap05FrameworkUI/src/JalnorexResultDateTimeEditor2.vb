@@ -211,7 +211,9 @@ Public Class JalnorexResultDateTimeEditor2
             ' Lock and colours are updated before the event is raised, so handlers see the final
             ' state.
             ClearError()
-            If OverWriteMenu.Checked Then
+            If Not m_UseOverWrite OrElse ViewOnly Then
+                ' Feature off or view-only: the lock state and colours stay as they are.
+            ElseIf OverWriteMenu.Checked Then
                 SetReadOnly(False, False)
                 SetColor(OverWriteForeColor, OverWriteBackColor, OverWriteLiteralColor)
             Else
@@ -265,7 +267,9 @@ Public Class JalnorexResultDateTimeEditor2
             ClearError()
             If value Then
                 '表示専用
+                Dim savedUseOverWrite As Boolean = m_UseOverWrite
                 UseOverWrite = False
+                m_UseOverWrite = savedUseOverWrite
                 SetReadOnly(True, False)
                 ' View-only keeps the original fore and literal colours and changes only the back
                 ' colour.
