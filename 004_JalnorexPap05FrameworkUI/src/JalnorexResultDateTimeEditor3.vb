@@ -425,7 +425,9 @@ Public Class JalnorexResultDateTimeEditor3
             btnMonthOverWriteMenu.Checked = Value
             btnDayOverWriteMenu.Checked = Value
             ClearError()
-            If OverWriteMenu.Checked Then
+            If Not m_UseOverWrite OrElse ViewOnly Then
+                ' Feature off or view-only: the lock state and colors stay as they are.
+            ElseIf OverWriteMenu.Checked Then
                 SetReadOnly(False)
                 SetColor(OverWriteForeColor, OverWriteBackColor, OverWriteLiteralColor)
             Else
@@ -479,7 +481,9 @@ Public Class JalnorexResultDateTimeEditor3
         Set(ByVal Value As Boolean)
             ClearError()
             If Value Then
+                Dim savedUseOverWrite As Boolean = m_UseOverWrite
                 UseOverWrite = False
+                m_UseOverWrite = savedUseOverWrite
                 ' UseOverWrite = False leaves the controls unlocked, so they are locked again
                 ' here, buttons included.
                 SetReadOnly(True)
