@@ -164,7 +164,9 @@ Public Class JalnorexResultTextEditor
                 ' This must run before m_ViewOnly is set, or the ViewOnly guard in UseOverWrite
                 ' would skip it. The ReadOnly and colour lines after it then override what it
                 ' applied.
+                Dim keepUseOverWrite As Boolean = m_UseOverWrite
                 UseOverWrite = False
+                m_UseOverWrite = keepUseOverWrite
                 Me.ReadOnly = True
                 Me.ForeColor = DefaultMyForeColor
                 Me.BackColor = Me.ViewOnlyBackColor
