@@ -693,6 +693,7 @@ Imports GrapeCity.Win.ElTabelle
             ' SetJalnorexContextMenu replaces every menu item. SetResultCell then adds the
             ' overwrite item.
             SetJalnorexContextMenu(TargetCellPos)
+            .IsResultCell = False
             If SourceCellData.IsResultCell Then
                 SetResultCell(TargetCellPos, True)
                 .OverWriteMenu.Checked = SourceCellData.OverWriteMenu.Checked
@@ -1311,6 +1312,7 @@ Imports GrapeCity.Win.ElTabelle
         Dim MyCell As Cell = m_MySheet(CellPos.Column, CellPos.Row)
         With m_ManageTable(CellPos.Column, CellPos.Row)
             If .IsOverWrite = Value Then
+                m_MySheet.KeyAction(KeyAction.BeginEdit)
                 Exit Sub
             End If
             If Value Then
@@ -1380,17 +1382,17 @@ Imports GrapeCity.Win.ElTabelle
                     Case "TextEditor"
                         Dim MyEditor As Editors.TextEditor
                         MyEditor = CType(MyCell.Editor, Editors.TextEditor)
-                        MyEditor.ReadOnly = Usable
+                        MyEditor.ReadOnly = Usable AndAlso Not .IsOverWrite
                         MyCell.Editor = MyEditor
                     Case "NumberEditor"
                         Dim MyEditor As Editors.NumberEditor
                         MyEditor = CType(MyCell.Editor, Editors.NumberEditor)
-                        MyEditor.ReadOnly = Usable
+                        MyEditor.ReadOnly = Usable AndAlso Not .IsOverWrite
                         MyCell.Editor = MyEditor
                     Case "MaskEditor"
                         Dim MyEditor As Editors.MaskEditor
                         MyEditor = CType(MyCell.Editor, Editors.MaskEditor)
-                        MyEditor.ReadOnly = Usable
+                        MyEditor.ReadOnly = Usable AndAlso Not .IsOverWrite
                         MyCell.Editor = MyEditor
                 End Select
             End If
@@ -1838,6 +1840,14 @@ Imports GrapeCity.Win.ElTabelle
             ' The active cell is left on the old table first, so its tooltip is closed and its
             ' focus state cleared before that table is dropped.
             CellLeaved(m_MySheet.ActivePosition)
+        End If
+
+        If m_ManageTable IsNot Nothing Then
+            For j = 0 To UBound(m_ManageTable, 2)
+                For i = 0 To UBound(m_ManageTable, 1)
+                    DisposeContextMenu(New Position(i, j))
+                Next
+            Next
         End If
 
         m_ManageTable = Nothing
@@ -2564,13 +2574,13 @@ Imports GrapeCity.Win.ElTabelle
                 End If
             Case "NumberEditor"
                 If Value Is DBNull.Value Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 Else
                     MyCell.Value = Value
                 End If
             Case "DateEditor"
                 If TypeOf Value Is DBNull Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 Else
                     ' Only Date values are shown, wrapped in DateTimeEx. Any other non-null
                     ' value clears the cell.
@@ -2582,7 +2592,7 @@ Imports GrapeCity.Win.ElTabelle
                 End If
             Case Else
                 If Value Is DBNull.Value Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 Else
                     MyCell.Value = Value
                 End If
@@ -2764,6 +2774,10 @@ Imports GrapeCity.Win.ElTabelle
         With m_ManageTable(ErrCellPos.Column, ErrCellPos.Row)
             ' Each call replaces the tip. With an empty caption the cell is coloured as an
             ' error but shows no tip.
+            If .ErrorInfo.TipControl IsNot Nothing Then
+                m_MySheet.Controls.Remove(.ErrorInfo.TipControl)
+                .ErrorInfo.TipControl.Dispose()
+            End If
             .ErrorInfo.CellTip = New GrapeCity.Win.Input.TipInfo
             .ErrorInfo.TipControl = Nothing
             If ErrorCaption <> "" Then
