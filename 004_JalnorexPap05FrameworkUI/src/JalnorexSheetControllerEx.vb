@@ -576,6 +576,7 @@ Public Class JalnorexSheetControllerEx
         ' target's menu items with new ones. SetResultCell then adds the overwrite item into
         ' that new menu.
         SetJalnorexContextMenu(TargetCellPos)
+        TargetData.IsResultCell = False
 
         If SourceData.IsResultCell Then
             SetResultCell(TargetCellPos, True)
@@ -1344,17 +1345,17 @@ Public Class JalnorexSheetControllerEx
                 Case "TextEditor"
                     Dim InclutedCellEditor As TextEditor
                     InclutedCellEditor = MyCell.Editor
-                    InclutedCellEditor.ReadOnly = Usable
+                    InclutedCellEditor.ReadOnly = Usable AndAlso Not MyCellData.IsOverWrite
                     MyCell.Editor = InclutedCellEditor
                 Case "NumberEditor"
                     Dim InclutedCellEditor As NumberEditor
                     InclutedCellEditor = MyCell.Editor
-                    InclutedCellEditor.ReadOnly = Usable
+                    InclutedCellEditor.ReadOnly = Usable AndAlso Not MyCellData.IsOverWrite
                     MyCell.Editor = InclutedCellEditor
                 Case "MaskEditor"
                     Dim InclutedCellEditor As MaskEditor
                     InclutedCellEditor = MyCell.Editor
-                    InclutedCellEditor.ReadOnly = Usable
+                    InclutedCellEditor.ReadOnly = Usable AndAlso Not MyCellData.IsOverWrite
                     MyCell.Editor = InclutedCellEditor
             End Select
         End If
@@ -1787,6 +1788,14 @@ Public Class JalnorexSheetControllerEx
         ' error tip is closed while its manager still exists.
         If m_MySheet.ActivePosition.Row > -1 And (m_ManageTable IsNot Nothing AndAlso m_ManageTable.Length > 0) Then
             CellLeaved(m_MySheet.ActivePosition)
+        End If
+
+        If m_ManageTable IsNot Nothing Then
+            For row = 0 To UBound(m_ManageTable, 2)
+                For col = 0 To UBound(m_ManageTable, 1)
+                    DisposeContextMenu(New Position(col, row))
+                Next
+            Next
         End If
 
         m_ManageTable = Nothing
@@ -2455,9 +2464,7 @@ Public Class JalnorexSheetControllerEx
 
         '操作対象の特定
         Dim MyCell As GrapeCity.Win.ElTabelle.Cell = m_MySheet.Item(CellPos.Column, CellPos.Row)
-        ' For Number, Date and other editors, DBNull leaves the cell's current value as it is,
-        ' because only the local parameter is cleared. For Text and Mask editors, DBNull
-        ' clears the text.
+        ' DBNull clears the cell: the text for Text and Mask editors, the value for the others.
         Dim MyEditor As GrapeCity.Win.ElTabelle.Editors.GridEditor = MyCell.Editor
 
         Select Case MyEditor.GetType.Name
@@ -2470,14 +2477,14 @@ Public Class JalnorexSheetControllerEx
                 End If
             Case "NumberEditor"
                 If Value Is DBNull.Value Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 Else
                     MyCell.Value = Value
                 End If
             ' A Date is wrapped in DateTimeEx. Any other non-null value clears the cell.
             Case "DateEditor"
                 If TypeOf Value Is DBNull Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 ElseIf TypeOf Value Is Date Then
                     MyCell.Value = New GrapeCity.Win.Input.DateTimeEx(CDate(Value))
                 Else
@@ -2485,7 +2492,7 @@ Public Class JalnorexSheetControllerEx
                 End If
             Case Else
                 If Value Is DBNull.Value Then
-                    Value = Nothing
+                    MyCell.Value = Nothing
                 Else
                     MyCell.Value = Value
                 End If
@@ -2695,6 +2702,10 @@ Public Class JalnorexSheetControllerEx
         If MyCellData Is Nothing Then
             SupplementCellData(ErrCellPos)
             MyCellData = m_ManageTable(ErrCellPos.Column, ErrCellPos.Row)
+        End If
+        If MyCellData.ErrorInfo.TipControl IsNot Nothing Then
+            CType(m_MySheet, Control).Controls.Remove(MyCellData.ErrorInfo.TipControl)
+            MyCellData.ErrorInfo.TipControl.Dispose()
         End If
         MyCellData.ErrorInfo.CellTip = New GrapeCity.Win.Input.TipInfo
         MyCellData.ErrorInfo.TipControl = Nothing
