@@ -877,7 +877,7 @@ Public Class JalnorexSheetEx
             End If
             ' True only for a stored zero. An empty cell (Nothing) returns False, which keeps zero
             ' distinct from empty.
-            If Not MyCell.Value Is Nothing AndAlso CDbl(MyCell.Value) = 0 Then
+            If Not MyCell.Value Is Nothing AndAlso IsNumeric(MyCell.Value) AndAlso CDbl(MyCell.Value) = 0 Then
                 Return True
             End If
         End If
@@ -942,9 +942,8 @@ Public Class JalnorexSheetEx
     ''' 値変更時
     ''' </summary>
     Protected Overrides Sub OnCellValueChanged(ByVal e As ValueChangedEventArgs)
-        ' Is compares references, so only a value that is the String.Empty instance itself is
-        ' turned into Nothing.
-        If Me(e.Position.Column, e.Position.Row).Value Is String.Empty Then
+        ' Any string value equal to String.Empty is turned into Nothing.
+        If String.Empty.Equals(Me(e.Position.Column, e.Position.Row).Value) Then
             Me(e.Position.Column, e.Position.Row).Value = Nothing
         End If
         MyBase.OnCellValueChanged(e)
@@ -1050,9 +1049,9 @@ Public Class JalnorexSheetEx
     Public Function GetDBValue(ByVal Pos As GrapeCity.Win.ElTabelle.Position) As Object
 
         'Nullのとき、あるいは空文字列のときは DBNullを返す
-        If Not Me(Pos.Column, Pos.Row).Value Is Nothing = False Or CStr(Me(Pos.Column, Pos.Row).Value) = "" Then
-            ' Not binds looser than Is and =, so the first test reads as Value Is Nothing. CStr of
-            ' Nothing compares equal to "", so both unset and empty-string cells return DBNull.
+        If Not Me(Pos.Column, Pos.Row).Value Is Nothing = False OrElse IsDBNull(Me(Pos.Column, Pos.Row).Value) OrElse CStr(Me(Pos.Column, Pos.Row).Value) = "" Then
+            ' Not binds looser than Is and =, so the first test reads as Value Is Nothing. Unset,
+            ' database null and empty-string cells all return DBNull.
             Return DBNull.Value
         Else
             Return Me(Pos.Column, Pos.Row).Value
