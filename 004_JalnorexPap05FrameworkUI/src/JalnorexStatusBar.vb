@@ -558,7 +558,7 @@ Public Class JalnorexStatusBar
         If e.Panel Is UltraStatusBar1.Panels.Item(5) Then
             Dim parent As FormBase = Me.ParentForm
             ' This is not in a Using block, so the Finally below disposes it even when
-            ' ShowDialog or the refresh throws. Such exceptions are otherwise swallowed.
+            ' ShowDialog or the refresh throws. Such exceptions are reported in an error message.
             Dim messageBoard As New frmFwkMessageBoard
             Try
                 messageBoard.StartPosition = FormStartPosition.CenterParent
@@ -584,6 +584,7 @@ Public Class JalnorexStatusBar
                     svMessage = NewMessage
                 End If
             Catch ex As Exception
+                UIUtil.ShowErrorMessage("伝言板クリック時に例外が発生しました。" & vbCrLf & ex.Message, ex, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
             Finally
                 messageBoard.Dispose()
             End Try
@@ -597,6 +598,7 @@ Public Class JalnorexStatusBar
             Try
                 FormController.Instance.ShowDialog(invitation, parent, Nothing)
             Catch ex As Exception
+                UIUtil.ShowErrorMessage("リモートコントロールクリック時に例外が発生しました。" & vbCrLf & ex.Message, ex, MessageBoxButtons.OK, MessageBoxIcon.Hand, False)
             Finally
                 invitation.Dispose()
             End Try
@@ -684,6 +686,7 @@ Public Class JalnorexStatusBar
                     Else
                         UltraStatusBar1.Panels(6).Enabled = False
                     End If
+                    rKeyWriteTest.Close()
                 End If
                 '■■2012/10/30 保守No.3を反映  End
 
@@ -923,6 +926,7 @@ Public Class JalnorexStatusBar
             UltraStatusBar1.Panels(4).Text = "緊急のお知らせ"
 
             ' Statuses other than these two still show the button text, but without an image.
+            Dim oldImage As Image = TryCast(UltraStatusBar1.Panels(4).Appearance.Image, Image)
             If juyoStatus = JuyoInfoWatcher.JuyoStatus.TodaySystemShogai Then
                 'iconを表示
                 UltraStatusBar1.Panels(4).Appearance.Image = New Bitmap(Me.GetType().Assembly.GetManifestResourceStream("Jalnorex.Pap05.Framework.UI.JuyoIcon1.png"))
@@ -932,6 +936,9 @@ Public Class JalnorexStatusBar
             Else
                 'icon非表示
                 UltraStatusBar1.Panels(4).Appearance.Image = Nothing
+            End If
+            If oldImage IsNot Nothing Then
+                oldImage.Dispose()
             End If
             UltraStatusBar1.Panels(4).Appearance.FontData.Name = "MS UI Gothic"
             UltraStatusBar1.Panels(4).Appearance.FontData.SizeInPoints = 9
