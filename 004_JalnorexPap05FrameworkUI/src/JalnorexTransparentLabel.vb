@@ -219,8 +219,12 @@ Partial Public Class JalnorexTransparentLabel
         ResetRect()
         ' Every parent repaint wipes the label's area, so the label is invalidated each time
         ' to redraw its text on top.
+        If _paintParent IsNot Nothing Then RemoveHandler _paintParent.Paint, AddressOf Parent_Paint
+        _paintParent = Me.Parent
         AddHandler Me.Parent.Paint, AddressOf Parent_Paint
     End Sub
+
+    Private _paintParent As Control
 
 
     '-------------------------------------------------------------------------------
@@ -274,7 +278,9 @@ Partial Public Class JalnorexTransparentLabel
         If _IsEllipse Then
             ' The bounding box is shrunk by one pixel so the 1-pixel pen stays inside the
             ' client area. For example, a 192x16 label gets an ellipse from (0,0) to (191,15).
-            gfx.DrawEllipse(New Pen(If(Me.Enabled, ForeColor, DisabledForColor), 1), 0, 0, Width - 1, Height - 1)
+            Using pen As New Pen(If(Me.Enabled, ForeColor, DisabledForColor), 1)
+                gfx.DrawEllipse(pen, 0, 0, Width - 1, Height - 1)
+            End Using
         End If
 
         brush.Dispose()
@@ -300,6 +306,10 @@ Partial Public Class JalnorexTransparentLabel
 
     Protected Overrides Sub OnParentChanged(e As EventArgs)
         MyBase.OnParentChanged(e)
+        If _paintParent IsNot Nothing AndAlso _paintParent IsNot Me.Parent Then
+            RemoveHandler _paintParent.Paint, AddressOf Parent_Paint
+            _paintParent = Nothing
+        End If
         InvalidateEx()
         Me.Invalidate()
     End Sub
