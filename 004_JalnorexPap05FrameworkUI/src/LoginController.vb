@@ -164,7 +164,10 @@ Public Class LoginController
 		End Try
 	End Sub
 	Private Sub closeNetworkMsg()
-		frmNetworkMsg.closeMsg()
+		Dim msg As frmFwkNetworkMsg = frmNetworkMsg
+		If Not (msg Is Nothing) Then
+			msg.closeMsg()
+		End If
 	End Sub
 
 	Delegate Sub closeMsgDelegate()
