@@ -25,7 +25,7 @@ Public Class MenuBase
 
     Private UpdateCheckInfo As New UpdateCheckInfosCollect
     ''' <summary>
-    ''' MenuIn is True by default and is set False only when the password dialog is cancelled.
+    ''' MenuIn is True by default and is set False when the password dialog is cancelled or the load fails.
     ''' </summary>
     Private mMenuIn As Boolean = True
     Private permissionData As FwkHasAllPermissionData = Nothing
@@ -111,14 +111,15 @@ Public Class MenuBase
                             Exit Try
                         End If
                     End If
-                Else
-                    Me.UserContext.Komonsaki.IsKomonsakiChange = False
                 End If
+            Else
+                Me.UserContext.Komonsaki.IsKomonsakiChange = False
             End If
         Catch oExcep As Exception
-            ' Errors are logged and not rethrown. The menu still opens, keeping any button states
-            ' already set.
+            ' Errors are logged and not rethrown. MenuIn becomes False, as when the password
+            ' dialog is cancelled.
             Logger.Instance.WriteLine(LogLevel.ERR, oExcep.ToString)
+            Me.MenuIn = False
         Finally
             accessControllerGW = Nothing
             passwordForm = Nothing
@@ -152,7 +153,7 @@ Public Class MenuBase
             '事業年度取り出し方
             If in_CheckJigyoNendoType = "0"c Or _
                in_CheckJigyoNendoType = "1"c Or _
-                in_CheckJigyoNendoType.Equals(VariantType.Empty) Then
+                in_CheckJigyoNendoType.Equals(Char.MinValue) Then
 
                 m_CheckJigyoNendoType = in_CheckJigyoNendoType
             Else
@@ -196,7 +197,7 @@ Public Class MenuBase
             Set(ByVal value As Char)
                 If value = "0"c Or _
                    value = "1"c Or _
-                    value.Equals(VariantType.Empty) Then
+                    value.Equals(Char.MinValue) Then
 
                     m_CheckJigyoNendoType = value
                 Else
