@@ -55,6 +55,7 @@ Imports System.IO
             PathDS.ReadXml(configFile)
         Catch ex As Exception
             'パス情報定義ポイル作成する
+            PathDS = New DataSet
             PathDS.Tables.Add("PathInfo")
             ' These four string columns are the key (FormID, HelpID, Control) and the value
             ' (Path) used by GetPathInfo and SetPathInfo.
