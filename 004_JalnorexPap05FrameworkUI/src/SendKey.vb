@@ -38,35 +38,39 @@ Imports Jalnorex.Pap05.Framework.Library
     Private Structure INPUT
         ''' <summary>
         ''' Explicit layout puts the type at offset 0 and overlays the three input kinds at
-        ''' offset 4, mirroring the Win32 union.
+        ''' offset 0; each begins with a pointer-sized slot covering the type and its padding,
+        ''' so their members sit where the Win32 union places them in 32-bit and 64-bit processes.
         ''' </summary>
         <FieldOffset(0)> Public type As Int32
-        <FieldOffset(4)> Public no As MOUSEINPUT
-        <FieldOffset(4)> Public ki As KEYBDINPUT
-        <FieldOffset(4)> Public hi As HARDWAREINPUT
+        <FieldOffset(0)> Public no As MOUSEINPUT
+        <FieldOffset(0)> Public ki As KEYBDINPUT
+        <FieldOffset(0)> Public hi As HARDWAREINPUT
     End Structure
 
     'Mouse Data Structure
     Private Structure MOUSEINPUT
+        Private typeSlot As IntPtr
         Public dx As Int32
         Public dy As Int32
         Public mouseData As Int32
         Public dwFlags As Int32
         Public time As Int32
-        Public dwExtraInfo As Int32
+        Public dwExtraInfo As IntPtr
     End Structure
 
     'Keyboard Data Structure
     Private Structure KEYBDINPUT
+        Private typeSlot As IntPtr
         Public wVk As Short
         Public wScan As Short
         Public dwFlags As Int32
         Public time As Int32
-        Public dwExtraInfo As Int32
+        Public dwExtraInfo As IntPtr
     End Structure
 
     'Hardware Data Structure
     Private Structure HARDWAREINPUT
+        Private typeSlot As IntPtr
         Public uMsg As Int32
         Public wParamL As Short
         Public wParamH As Short
@@ -97,7 +101,7 @@ Imports Jalnorex.Pap05.Framework.Library
         ip(0).ki.wScan = MapVirtualKey(ip(0).ki.wVk, 0)
         ip(0).ki.dwFlags = KEYEVENTF_KEYDOWN
         ip(0).ki.time = 0
-        ip(0).ki.dwExtraInfo = (GetMessageExtraInfo()).ToInt32
+        ip(0).ki.dwExtraInfo = GetMessageExtraInfo()
 
         '------------------------------------------------
         ' タブキー（DOWN）
@@ -106,7 +110,7 @@ Imports Jalnorex.Pap05.Framework.Library
         ip(1).ki.wScan = MapVirtualKey(ip(1).ki.wVk, 0)
         ip(1).ki.dwFlags = KEYEVENTF_KEYDOWN   '整数値　0 ( 0x0000 )
         ip(1).ki.time = 0
-        ip(1).ki.dwExtraInfo = (GetMessageExtraInfo()).ToInt32
+        ip(1).ki.dwExtraInfo = GetMessageExtraInfo()
 
         '------------------------------------------------
         'タブキー(UP)
@@ -115,7 +119,7 @@ Imports Jalnorex.Pap05.Framework.Library
         ip(2).ki.wScan = MapVirtualKey(ip(2).ki.wVk, 0)
         ip(2).ki.dwFlags = KEYEVENTF_KEYUP   '整数値　2 ( 0x0002 )
         ip(2).ki.time = 0
-        ip(2).ki.dwExtraInfo = (GetMessageExtraInfo()).ToInt32
+        ip(2).ki.dwExtraInfo = GetMessageExtraInfo()
 
         'シフトキー（UP）
         ip(3).type = INPUT_KEYBOARD
@@ -123,7 +127,7 @@ Imports Jalnorex.Pap05.Framework.Library
         ip(3).ki.wScan = MapVirtualKey(ip(3).ki.wVk, 0)
         ip(3).ki.dwFlags = KEYEVENTF_KEYUP   '整数値　2 ( 0x0002 )
         ip(3).ki.time = 0
-        ip(3).ki.dwExtraInfo = (GetMessageExtraInfo()).ToInt32
+        ip(3).ki.dwExtraInfo = GetMessageExtraInfo()
 
         ' The first element is passed by reference with a count of 4, so all four are read
         ' from contiguous array memory. The size argument is that of a single INPUT.

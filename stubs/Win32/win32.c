@@ -319,8 +319,8 @@ int MapVirtualKeyA(int code, int type) { return type ? 0 : code == 0x10 ? 0x2A :
 
 intptr_t GetMessageExtraInfo(void) { return 0; }
 
-/* The records as SendKey declares INPUT: type (Int32) at 0, the KEYBDINPUT at 4 (wVk, wScan,
- * dwFlags), size cbSize each (all Int32 fields, so 28 bytes with 4- or 8-byte pointers).
+/* The records as Win32 lays out INPUT: type (Int32) at 0, the KEYBDINPUT (wVk, wScan, dwFlags)
+ * in the union at pointer alignment (4 or 8), size cbSize each.
  * Returns the number of keys sent; none without a display or its XTEST extension. */
 unsigned SendInput(unsigned n, const unsigned char *inputs, int cbSize)
 {
@@ -333,8 +333,8 @@ unsigned SendInput(unsigned n, const unsigned char *inputs, int cbSize)
         int32_t type, flags;
         uint16_t vk;
         memcpy(&type, r, 4);
-        memcpy(&vk, r + 4, 2);
-        memcpy(&flags, r + 8, 4);
+        memcpy(&vk, r + sizeof(void *), 2);
+        memcpy(&flags, r + sizeof(void *) + 4, 4);
         KeyCode kc = type == 1 ? XKeysymToKeycode(dpy, vk_keysym(vk)) : 0;
         if (kc && XTestFakeKeyEvent(dpy, kc, !(flags & 2), CurrentTime)) sent++;  /* KEYEVENTF_KEYUP */
     }
