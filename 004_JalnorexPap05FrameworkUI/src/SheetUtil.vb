@@ -193,7 +193,8 @@ Public Class SheetUtil
 
     ''' <summary>
     ''' Same steps as the JalnorexSheet form, but validation uses DateCheckEx, so an era
-    ''' abbreviation is accepted too. Its blank pass is skipped when Err equals EraPosition.
+    ''' abbreviation is accepted too. Its blank pass is skipped when Err equals EraPosition and
+    ''' the group held some input before the check.
     ''' </summary>
     Public Shared Function DateCheckBySheet(ByVal Sheet As JalnorexSheetEx, _
                                             ByVal EraPosition As Integer, _
@@ -244,6 +245,12 @@ Public Class SheetUtil
             ' DateCheckEx is used here, so an abbreviation typed in the era cell passes the era
             ' check.
             Dim LastError As Integer = DateCheckEx(era, year, month, day)
+
+            Dim OrgDateText As String = ""
+            If EraPosition <> -1 Then OrgDateText = OrgDateText & Sheet(EraPosition, RowNumber).Text
+            If YearPosition <> -1 Then OrgDateText = OrgDateText & Sheet(YearPosition, RowNumber).Text
+            If MonthPosition <> -1 Then OrgDateText = OrgDateText & Sheet(MonthPosition, RowNumber).Text
+            If DayPosition <> -1 Then OrgDateText = OrgDateText & Sheet(DayPosition, RowNumber).Text
 
             Select Case LastError
                 Case 0
@@ -309,11 +316,11 @@ Public Class SheetUtil
 
             '### [修正] ### 空白は通過
             '全てのテキストボックスに値がない場合
-            If Not Err = EraPosition Then
-                ' Reached only when Err differs from EraPosition. A rejected era clears all four
-                ' parts and leaves Err at the era column. In that case this blank pass is skipped,
-                ' so the emptied group still goes on to the error marking below instead of passing
-                ' as blank.
+            If Not Err = EraPosition OrElse Trim(OrgDateText) = "" Then
+                ' Reached when Err differs from EraPosition or the group was blank before the
+                ' check. A rejected era clears all four parts and leaves Err at the era column.
+                ' If the group held input, this blank pass is skipped, so the emptied group still
+                ' goes on to the error marking below instead of passing as blank.
                 If Trim(SumDateText) = "" Then
                     If DayPosition <> -1 Then Sheet.Controller.ClearCellError(New Position(DayPosition, RowNumber))
                     If MonthPosition <> -1 Then Sheet.Controller.ClearCellError(New Position(MonthPosition, RowNumber))
@@ -516,7 +523,7 @@ Public Class SheetUtil
 
     ''' <summary>
     ''' Multi-row form with DateCheckEx. Era abbreviations are accepted, and the blank pass is
-    ''' skipped when Err equals EraPosition, as in the JalnorexSheetEx form.
+    ''' skipped when Err equals EraPosition and the group held input, as in the JalnorexSheetEx form.
     ''' </summary>
     Public Shared Function DateCheckBySheet(ByVal Sheet As JalnorexMultiRowSheetEx, _
                                             ByVal EraPosition As Integer, _
@@ -568,6 +575,12 @@ Public Class SheetUtil
             ' DateCheckEx is used here, so an abbreviation typed in the era cell passes the era
             ' check.
             Dim LastError As Integer = DateCheckEx(era, year, month, day)
+
+            Dim OrgDateText As String = ""
+            If EraPosition <> -1 Then OrgDateText = OrgDateText & Sheet(MRowNumber, EraPosition, RowNumber).Text
+            If YearPosition <> -1 Then OrgDateText = OrgDateText & Sheet(MRowNumber, YearPosition, RowNumber).Text
+            If MonthPosition <> -1 Then OrgDateText = OrgDateText & Sheet(MRowNumber, MonthPosition, RowNumber).Text
+            If DayPosition <> -1 Then OrgDateText = OrgDateText & Sheet(MRowNumber, DayPosition, RowNumber).Text
 
             Select Case LastError
                 Case 0
@@ -633,10 +646,11 @@ Public Class SheetUtil
 
             '### [修正] ### 空白は通過
             '全てのテキストボックスに値がない場合
-            If Not Err = EraPosition Then
-                ' Reached only when Err differs from EraPosition. A rejected era clears every part
-                ' and leaves Err at the era column. In that case this blank pass is skipped, so
-                ' the emptied group still reaches the error marking instead of passing as blank.
+            If Not Err = EraPosition OrElse Trim(OrgDateText) = "" Then
+                ' Reached when Err differs from EraPosition or the group was blank before the
+                ' check. A rejected era clears every part and leaves Err at the era column. If the
+                ' group held input, this blank pass is skipped, so the emptied group still
+                ' reaches the error marking instead of passing as blank.
                 If Trim(SumDateText) = "" Then
                     If DayPosition <> -1 Then Sheet.Controller.ClearCellError(New MPosition(MRowNumber, DayPosition, RowNumber))
                     If MonthPosition <> -1 Then Sheet.Controller.ClearCellError(New MPosition(MRowNumber, MonthPosition, RowNumber))
