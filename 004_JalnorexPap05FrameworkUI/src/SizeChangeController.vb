@@ -251,6 +251,7 @@ Public Class SizeChangeController
         ' redraw and the auto-size behaviours are switched off before Scale and back on only
         ' after every adjustment. The per-form CSV values are applied last, so they override
         ' the automatic scaling.
+        Dim isControlOff As Boolean = False
         Try
             'コントロール一覧作成
             CreateControlList(Target, ContList)
@@ -260,6 +261,7 @@ Public Class SizeChangeController
 
             '値変更の不具合を防止するため
             scaleChangeControlOff(ContList, m_Magnification)
+            isControlOff = True
 
 
             ' The value stays Size.Empty unless the form was already bigger than its scaled
@@ -308,6 +310,7 @@ Public Class SizeChangeController
 
             '値変更不具合防止設定の解除
             scaleChangeControlRestore(ContList)
+            isControlOff = False
 
             '再描画
             changeRedraw(ContList, True)
@@ -329,6 +332,8 @@ Public Class SizeChangeController
             Target.Refresh()
 
         Catch ex As Exception
+            If isControlOff Then scaleChangeControlRestore(ContList)
+            changeRedraw(ContList, True)
             ' The original exception is kept as InnerException.
             Throw New Exception("フォントサイズ連動処理でエラーが発生しました。", ex)
         Finally
@@ -1145,7 +1150,7 @@ Public Class SizeChangeController
 
         ' 改行追従テキストボックスの停止処理を解除する
         index = 0
-        targetRows = contList.Tables(0).Select("Type = 'JalnorexMultiLineTextBox'")
+        targetRows = contList.Tables(0).Select("Type = 'JalnorexMultiLineTextBox'", "Name ASC")
         For Each targetRow As DataRow In targetRows
             Dim target As JalnorexMultiLineTextBox = CType(targetRow("Instance"), JalnorexMultiLineTextBox)
             target.IsScaleChanging = CBool(aryMultiLineTextBoxAutoSize(index))
