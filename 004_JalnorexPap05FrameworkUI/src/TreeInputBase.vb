@@ -524,6 +524,7 @@ NEXTUSERCONTROL:
             Dim uclBase As TreePageBase
             Dim nodeKey As String
             For Each userControlName As String In m_UserControlNames
+                uclBase = Nothing
 
                 ' Layoutデータのuclname と同じユーザーコントロールを表示する
                 For Each userControlType As System.Type In Me.GetType().Assembly.GetTypes()
@@ -536,6 +537,7 @@ NEXTUSERCONTROL:
                         Exit For
                     End If
                 Next
+                If uclBase Is Nothing Then Continue For
                 uclBase.Visible = False
                 uclBase.TreeBase = Nothing
                 ' 用意した画面格納パネルにユーザーコントロールを追加
@@ -978,7 +980,7 @@ NEXTUSERCONTROL:
             Me.nowUclInstance.Width = Me.nowUclInstance.initWidth
         ElseIf Me.pnlBaseApp.Width <= Me.nowUclInstance.initWidth And Me.pnlBaseApp.Height > Me.nowUclInstance.initHeight Then
             Me.pnlBaseApp.AutoScroll = True
-            Me.nowUclInstance.Height = Me.pnlBaseApp.Height - SystemInformation.HorizontalScrollBarThumbWidth - 3
+            Me.nowUclInstance.Height = Me.pnlBaseApp.Height - SystemInformation.HorizontalScrollBarHeight - 3
             Me.nowUclInstance.Width = Me.nowUclInstance.initWidth
         ElseIf Me.pnlBaseApp.Width > Me.nowUclInstance.initWidth And Me.pnlBaseApp.Height <= Me.nowUclInstance.initHeight Then
             Me.pnlBaseApp.AutoScroll = True
