@@ -1022,7 +1022,7 @@ Public Class TreeInputBase2
             nowUclInstance.Width = nowUclInstance.initWidth
         ElseIf pnlBaseApp.Width <= nowUclInstance.initWidth And pnlBaseApp.Height > nowUclInstance.initHeight Then
             pnlBaseApp.AutoScroll = True
-            nowUclInstance.Height = pnlBaseApp.Height - SystemInformation.HorizontalScrollBarThumbWidth - 3
+            nowUclInstance.Height = pnlBaseApp.Height - SystemInformation.HorizontalScrollBarHeight - 3
             nowUclInstance.Width = nowUclInstance.initWidth
         ElseIf pnlBaseApp.Width > nowUclInstance.initWidth And pnlBaseApp.Height <= nowUclInstance.initHeight Then
             pnlBaseApp.AutoScroll = True
