@@ -107,6 +107,7 @@ Public Class UIController
                 Finally
                     ' Released even on failure so waiting processes are not blocked.
                     mutex.ReleaseMutex()
+                    mutex.Close()
                 End Try
             Else
                 '必要なし（UpdateTime == GetLastWriteTime）
