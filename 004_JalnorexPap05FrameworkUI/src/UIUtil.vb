@@ -936,7 +936,7 @@ Public NotInheritable Class UIUtil
         End If
         ' All three indices are checked before the cell is fetched. MRow is checked against
         ' MaxMRows, Row against the template's rows and Column against MaxColumns.
-        If CellPos.MRow < 0 Or CellPos.MRow > MRowSheet.MaxMRows Or _
+        If CellPos.MRow < 0 Or CellPos.MRow > MRowSheet.MaxMRows - 1 Or _
             CellPos.Row < 0 Or CellPos.Row > MRowSheet.Template.Cells.MaxRows - 1 Or _
             CellPos.Column < 0 Or CellPos.Column > MRowSheet.MaxColumns - 1 Then
             Throw New Pap05ArgumentException("セルのインデックスが不正です。")
@@ -1144,7 +1144,7 @@ Public NotInheritable Class UIUtil
         If MRowSheetEx Is Nothing Then
             Throw New Pap05ArgumentException("コントロールが指定されていません。")
         End If
-        If CellPos.MRow < 0 Or CellPos.MRow > MRowSheetEx.MaxMRows Or _
+        If CellPos.MRow < 0 Or CellPos.MRow > MRowSheetEx.MaxMRows - 1 Or _
             CellPos.Row < 0 Or CellPos.Row > MRowSheetEx.Template.Cells.MaxRows - 1 Or _
             CellPos.Column < 0 Or CellPos.Column > MRowSheetEx.MaxColumns - 1 Then
             Throw New Pap05ArgumentException("セルのインデックスが不正です。")
@@ -1841,6 +1841,9 @@ Public NotInheritable Class UIUtil
             ' Returns 0 as soon as the process has started, without waiting for it or reading
             ' its exit code.
             Dim p As Process = System.Diagnostics.Process.Start(psi)
+            If p IsNot Nothing Then
+                p.Dispose()
+            End If
             Return 0
         Catch ex As Exception
             '管理者権限がない場合取得できなかった
@@ -1944,7 +1947,7 @@ Public NotInheritable Class UIUtil
         Form.UserContext = objKomonsakiUtilLogicGW.GetSubSystemUserContext(Form.UserContext, Form.UserContext.Komonsaki.NaibuID, SubSystemID)
 
         ' 画面を開く
-        Dim Result As FormBase = OtherFormShowDialog(AssemblyName, SubSystemID, NextFormID, Form, DataHolder, Nothing)
+        Dim Result As FormBase = OtherFormShowDialog(AssemblyName, SubSystemID, NextFormID, Form, DataHolder, Params)
 
         ' Formを開きなおす前のUserContextに戻す
         Form.UserContext = BeforeUserContext
@@ -1986,7 +1989,7 @@ Public NotInheritable Class UIUtil
         Form.UserContext.Komonsaki.ShimebiDay = 0
 
         ' 画面を開く
-        Dim Result As FormBase = OtherFormShowDialog(AssemblyName, SubSystemID, NextFormID, Form, DataHolder, Nothing)
+        Dim Result As FormBase = OtherFormShowDialog(AssemblyName, SubSystemID, NextFormID, Form, DataHolder, Params)
 
         ' Formを開きなおす前のUserContextに戻す
         Form.UserContext = copy
