@@ -121,7 +121,7 @@ Imports System.ComponentModel
                     ByVal MessageButtons As MessageBoxButtons, _
                     ByVal MessageIcon As MessageBoxIcon, _
                     ByVal ShowSupport As Boolean)
-        Me.New(MessageTitle, MessageText, MessageButtons, MessageIcon, False, Nothing)
+        Me.New(MessageTitle, MessageText, MessageButtons, MessageIcon, ShowSupport, Nothing)
 
     End Sub
 
@@ -407,9 +407,9 @@ Imports System.ComponentModel
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub btnTechnicalSupport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTechnicalSupport.Click
-        ' frm always holds an instance, so the Finally block can dispose it even if construction
-        ' on the next line throws.
-        Dim frm As New frmTechnicalSupport
+        ' frm starts as Nothing, so the Finally block disposes it only when construction inside
+        ' the Try succeeded.
+        Dim frm As frmTechnicalSupport = Nothing
 
         Try
             frm = New frmTechnicalSupport()
@@ -420,7 +420,7 @@ Imports System.ComponentModel
             ' caller.
             MsgBox("テクニカルサポート画面が表示できませんでした。")
         Finally
-            frm.Dispose()
+            If frm IsNot Nothing Then frm.Dispose()
         End Try
     End Sub
 
