@@ -504,7 +504,7 @@ Public Property FormVersion() As String
             dr.Item(n_AssemblyName) = IO.Path.GetFileName(Me.GetType.Assembly.CodeBase)
             dr.Item(n_AssemblyVersion) = Me.GetType.Assembly.GetName.Version.ToString
             dr.Item(n_FormID) = Me.GetType.Name
-            dr.Item(n_FormVersion) = m_FormVersion
+            dr.Item(n_FormVersion) = If(m_FormVersion, String.Empty)
             ds.Tables.Item(n_SaveDataInfo).Rows.Add(dr)
 
             Try
