@@ -116,6 +116,7 @@ Public Class frmFwkGraphLoadDialog
             If Path.GetExtension(fileName).ToLower.Equals(".zip") Then
                 Dim picPath As String = tempPath & Path.GetFileNameWithoutExtension(fileName)      'zip解凍場所
                 Dim zip As New ZipUtil
+                Try
 
                 If zip.Melt(fileName, picPath) = False Then
                     Throw New Exception("設定ファイルの復元に失敗しました。")
@@ -134,13 +135,15 @@ Public Class frmFwkGraphLoadDialog
                 FormInstance = DirectCast(InstanceUtil.CreateInstance(CStr(sDR.Item(n_AssemblyName)), CStr(sDR.Item(n_FormID)), Nothing), frmFwkGraphBase)
 
                 Dim isCreate As String
+                Try
                 If CStr(sDR(n_FormVersion)) = FormInstance.FormVersion Then
                     isCreate = ""
                 Else
                     isCreate = "呼出し不可能"
                 End If
-
+                Finally
                 FormInstance.Dispose()
+                End Try
 
                 Dim r As DataRow = myData.Tables(n_SaveDataInfo).NewRow()
 
@@ -153,9 +156,14 @@ Public Class frmFwkGraphLoadDialog
 
                 myData.Tables(n_SaveDataInfo).Rows.Add(r)
 
+                Catch ex As Exception
+                    '読み込めないファイルは一覧に表示しない
+                    Logger.Instance.WriteLine(LogLevel.Error, ex.ToString)
+                Finally
                 If (IO.Directory.Exists(picPath)) Then
                     IO.Directory.Delete(picPath, True)
                 End If
+                End Try
             End If
         Next
         DispDV = myData.Tables(n_SaveDataInfo).DefaultView
