@@ -98,7 +98,7 @@ Public Class frmFwkHojinNumberSelect
             If String.IsNullOrEmpty(Me.txtCompanyName.Text) = False Then
                 ' A passed-in company name starts the search during Load. The search itself shows
                 ' the empty-name message, so this only avoids it for an empty name.
-                Call btnSearch.PerformClick()
+                Call btnSearch_Click(btnSearch, EventArgs.Empty)
             Else
                 Me.txtCompanyName.Select()
             End If
