@@ -33,8 +33,8 @@ Imports System.IO
 
         Dim dataRow As DataRow
         Dim InvitationListDir As String
-        ' The whole load shares one Try, so an unreadable file, a missing table or column, or a
-        ' bad date stops the listing, and later files are never read.
+        ' Each file is read in its own Try, so an unreadable file, a missing table or column, or a
+        ' bad date skips the rest of that file, and later files are still read.
         Try
             InvitationListDir = RegUtil.GetSettingString("InstallPosition", "InstallInfo")
             ' The trailing separator is needed because a user's file path is built below by plain
@@ -46,6 +46,7 @@ Imports System.IO
             Dim fileArray As String() = Directory.GetFiles(InvitationListDir, "*.XML")
             Dim XMLFileName As String
             For Each XMLFileName In fileArray
+                Try
                 Dim line As Integer = 0
                 Dim dataSet As New DataSet()
                 dataSet.ReadXml(XMLFileName)
@@ -80,6 +81,10 @@ Imports System.IO
                         End If
                     End If
                 Next
+                Catch fileEx As Exception
+                    ' This file is logged and skipped, and the remaining files are still listed.
+                    Logger.Instance.WriteLine(LogLevel.Error, fileEx.ToString)
+                End Try
             Next
 
             shtStandByPerson.DataSource = dataTable
@@ -129,7 +134,7 @@ Imports System.IO
             ' The registry value must end with a separator, since it is joined by concatenation.
             processName = installDir & "ePAP\System\startInvitation.exe"
             incidentFile = shtStandByPerson.Item(shtStandByPerson.ActivePosition.MRow, "xmlFile").Text
-            proc = Process.Start(processName, "OpenFile " & incidentFile)
+            proc = Process.Start(processName, "OpenFile """ & incidentFile & """")
             Me.Close()
         Catch ex As Exception
             UIUtil.ShowErrorMessage("リモートアシスタンス起動中にエラーが発生しました。", ex, MessageBoxButtons.OK, MessageBoxIcon.Error, False)
