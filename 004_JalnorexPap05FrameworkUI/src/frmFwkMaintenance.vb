@@ -135,10 +135,11 @@ Public Class frmFwkMaintenance
 
         Me.Refresh()
 
-        ' Only an exact zero ends the countdown. IsForceClose is set before Close so the caller
-        ' can read it afterwards. With count at zero, the Closing handler no longer cancels, so
-        ' the form really closes.
-        If count = 0 Then
+        ' Zero or below ends the countdown, also one that started at zero, and stops the timer.
+        ' IsForceClose is set before Close so the caller can read it afterwards. With count at
+        ' zero or below, the Closing handler no longer cancels, so the form really closes.
+        If count <= 0 Then
+            LoopTime.Stop()
             IsForceClose = True
             Me.Close()
         End If
@@ -160,6 +161,8 @@ Public Class frmFwkMaintenance
 
         Dim maintenanceHour As Integer
         Dim maintenanceMinute As Integer
+        ' Every call sets a new icon, so the one shown before is released at the end.
+        Dim previousImage As Image = Me.picMaintenanceIcon.Image
 
         With MaintenanceInfo
 
@@ -232,7 +235,9 @@ Public Class frmFwkMaintenance
                             Me.btnClose.Location = New Point(288, Me.btnClose.Location.Y)
 
                             If Me.UseForceClose Then
+                                Dim alertImage As Image = Me.picMaintenanceIcon.Image
                                 Me.picMaintenanceIcon.Image = New Bitmap(Me.GetType().Assembly.GetManifestResourceStream("Jalnorex.Pap05.Framework.UI.C_Maintenance.png"))
+                                alertImage.Dispose()
                                 count = .RemainingTime * 60
                                 lblMessage.Text = String.Format(ForceCloseMessage, .RemainingTime)
                                 Me.lblCountDown.Visible = True
@@ -296,6 +301,7 @@ Public Class frmFwkMaintenance
             End If
 
         End With
+        If previousImage IsNot Nothing AndAlso previousImage IsNot Me.picMaintenanceIcon.Image Then previousImage.Dispose()
         Me.BringToFront()
 
     End Sub
