@@ -245,11 +245,11 @@ Partial Public Class frmFwkMessageBoardEdit
     Private Sub UpdateData()
         Dim logicGW As ServiceGateway.FwkMessageBoardLogicGW = New ServiceGateway.FwkMessageBoardLogicGW()
 
+        logicGW.UpdateBoard(UserContext, Me.MessageBoardGUID, txtTitle.Text, txtContents.Text, chkJimushoName.Checked)
+
         Me.Title = txtTitle.Text
         Me.Contents = txtContents.Text
         Me.JimushoNameAddKbn = chkJimushoName.Checked
-
-        logicGW.UpdateBoard(UserContext, Me.MessageBoardGUID, Me.Title, Me.Contents, Me.JimushoNameAddKbn)
 
     End Sub
 
