@@ -57,7 +57,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
     'コンストラクタ
     Public Sub New(ByVal MessageTitle As String, ByVal MessageText As String, ByVal MessageButtons As MessageBoxButtons, ByVal MessageIcon As MessageBoxIcon, ByVal ShowSupport As Boolean)
 
-        Me.New(MessageTitle, MessageText, MessageButtons, MessageIcon, False, Nothing)
+        Me.New(MessageTitle, MessageText, MessageButtons, MessageIcon, ShowSupport, Nothing)
 
     End Sub
 
@@ -297,7 +297,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
     '   イベントハンドル（テクニカルサポート）
     '
     Private Sub btnTechnicalSupport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTechnicalSupport.Click
-        Dim sup As New TechnicalSupport.UI.frmTechnicalSupport
+        Dim sup As TechnicalSupport.UI.frmTechnicalSupport = Nothing
         Try
             sup = New TechnicalSupport.UI.frmTechnicalSupport
 
@@ -309,7 +309,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             ' open.
             MsgBox("テクニカルサポート画面が表示できませんでした。")
         Finally
-            sup.Dispose()
+            If sup IsNot Nothing Then sup.Dispose()
         End Try
 
     End Sub
