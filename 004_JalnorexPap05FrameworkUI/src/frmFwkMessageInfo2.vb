@@ -52,7 +52,7 @@ Public Class frmFwkMessageInfo2
                    ByVal ShowSupport As Boolean)
         ' Delegates with no exception, so Load logs nothing for dialogs built through this
         ' overload.
-        Me.new(MessageTitle, MessageText, MessageButtons, MessageIcon, MessageIsHTML, OutputSize, ButtonInitFocus, IsKomonsakiUser, False, Nothing)
+        Me.new(MessageTitle, MessageText, MessageButtons, MessageIcon, MessageIsHTML, OutputSize, ButtonInitFocus, IsKomonsakiUser, ShowSupport, Nothing)
 
     End Sub
 
@@ -620,7 +620,7 @@ Public Class frmFwkMessageInfo2
 
     Private Sub btnTechnicalSupport_Click(sender As Object, e As EventArgs) Handles btnTechnicalSupport.Click
         ' The support form is disposed in Finally, whether ShowDialog succeeds or throws.
-        Dim technicalSuport As New TechnicalSupport.UI.frmTechnicalSupport
+        Dim technicalSuport As TechnicalSupport.UI.frmTechnicalSupport = Nothing
         Try
             technicalSuport = New TechnicalSupport.UI.frmTechnicalSupport
             technicalSuport.setException(myException)
@@ -628,7 +628,9 @@ Public Class frmFwkMessageInfo2
         Catch ex As Exception
             MsgBox("テクニカルサポート画面が表示できませんでした。")
         Finally
-            technicalSuport.Dispose()
+            If technicalSuport IsNot Nothing Then
+                technicalSuport.Dispose()
+            End If
         End Try
     End Sub
 
@@ -744,7 +746,7 @@ Public Class frmFwkMessageInfo2
                             ' after the path is converted to backslashes, so that it matches.
                             If System.IO.Path.GetFileName(System.Environment.GetCommandLineArgs()(0)).ToUpper = "EPAPCLOUD.EXE" Then
                                 Dim app2cachepath As String = System.IO.Path.Combine(RegUtil.GetSettingString("ePAPFolder", "SystemInfo"), "Application2/")
-                                path = Replace(path, "file:///", "")
+                                path = Replace(System.Uri.UnescapeDataString(path), "file:///", "")
                                 path = Replace(path, "/", "\")
                                 Dim cacheapp2path As String = Replace(System.IO.Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Application2/"), "/", "\")
                                 path = Replace(path, cacheapp2path, app2cachepath)
@@ -754,7 +756,7 @@ Public Class frmFwkMessageInfo2
                         Else
                             If System.IO.Path.GetFileName(System.Environment.GetCommandLineArgs()(0)).ToUpper = "EPAPCLOUD.EXE" Then
                                 Dim help11 As String = PathInfo.GetHelpChmPath(False)
-                                path = Replace(path, "file:///", "")
+                                path = Replace(System.Uri.UnescapeDataString(path), "file:///", "")
                                 path = Replace(path, "/", "\")
                                 Dim cachehelppath As String = Replace(System.IO.Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Help/"), "/", "\")
                                 path = Replace(path, cachehelppath, help11)
