@@ -19,6 +19,11 @@ Public Class frmFwkNetworkMsg
         End If
     End Sub
 
+    Private Sub frmFwkNetworkMsg_FormClosed(ByVal sender As Object, _
+                                            ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler My.Computer.Network.NetworkAvailabilityChanged, AddressOf Network_NetworkAvailabilityChanged
+    End Sub
+
     Private Sub Network_NetworkAvailabilityChanged(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.Devices.NetworkAvailableEventArgs)
         ' After closeMsg, a reconnect no longer closes the dialog.
         If btnEnd.Text = "OK" Then Exit Sub
