@@ -300,11 +300,13 @@ Partial Public Class frmFwkZipcodeSearch
 
             If Not IsNothing(searchResultData) Then
 
-                searchResultDV.Dispose()
+                If Not IsNothing(searchResultDV) Then searchResultDV.Dispose()
                 searchResultDV = Nothing
 
-                searchResultData.CmmZipCodeDs.Clear()
-                searchResultData.CmmZipCodeDs.Dispose()
+                If Not IsNothing(searchResultData.CmmZipCodeDs) Then
+                    searchResultData.CmmZipCodeDs.Clear()
+                    searchResultData.CmmZipCodeDs.Dispose()
+                End If
                 searchResultData = Nothing
 
             End If
@@ -788,16 +790,18 @@ Partial Public Class frmFwkZipcodeSearch
         name = txtSearchName.Text.Replace("　", String.Empty).Replace(" ", String.Empty)
 
         ' The previous results are released before the new search. searchResultDV and
-        ' searchResultData are always replaced and released together, with searchResultData used
-        ' as the check.
+        ' searchResultData are released together, with searchResultData used as the check;
+        ' searchResultDV is Nothing when the previous result had no tables.
         If Not IsNothing(searchResultData) Then
 
             'データが入っていたらデータセット、データビューを削除する。
-            searchResultDV.Dispose()
+            If Not IsNothing(searchResultDV) Then searchResultDV.Dispose()
             searchResultDV = Nothing
 
-            searchResultData.CmmZipCodeDs.Clear()
-            searchResultData.CmmZipCodeDs.Dispose()
+            If Not IsNothing(searchResultData.CmmZipCodeDs) Then
+                searchResultData.CmmZipCodeDs.Clear()
+                searchResultData.CmmZipCodeDs.Dispose()
+            End If
             searchResultData = Nothing
 
         End If
