@@ -69,13 +69,19 @@ Public Class frmKaiseiSplash
             'バージョン情報を参照
             Dim SprRev As String = IniFileUtil.GetIni(SprFlagSectionName, SprFlagRevName, "", SprIniFilePath)
             ' Both revisions must contain a "."; otherwise Left gets -1 and throws. Everything
-            ' after the last "." is dropped, so "2.1.3" gives 2.1. This runs outside the Try, so a
-            ' failure propagates to the caller.
-            Dim SprRevValue As Decimal = CDec(Strings.Left(SprRev, SprRev.LastIndexOf(".")))
-            Dim VersionValue As Decimal = CDec(Strings.Left(Version, Version.LastIndexOf(".")))
-            ' Compared as text, character by character, not as numbers: "1.10" sorts before "1.9".
-            ' A revision counts as newer only when this text comparison says so.
-            If SprRev.ToUpper < Version.ToUpper Then
+            ' after the last "." is dropped, so "2.1.3" gives 2.1. A failure restores the saved
+            ' version and propagates to the caller.
+            Dim SprRevValue As Decimal
+            Dim VersionValue As Decimal
+            Try
+                SprRevValue = CDec(Strings.Left(SprRev, SprRev.LastIndexOf(".")))
+                VersionValue = CDec(Strings.Left(Version, Version.LastIndexOf(".")))
+            Catch
+                Owner.UserContext.SubSystemVersion = hozonDataVersion
+                Throw
+            End Try
+            ' Compared as numbers between the dots, so "1.10" is newer than "1.9".
+            If Strings.CompareRevision(SprRev, Version) < 0 Then
                 'バージョン額大きいの場合、CHKフラグを判断せず
                 IniFileUtil.SetIni(SprFlagSectionName, SprFlagRevName, Version, SprIniFilePath)
                 'レベル値は同じで、小数が異なる場合
