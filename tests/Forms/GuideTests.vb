@@ -46,6 +46,25 @@ Namespace Forms
         End Sub
 
         <Fact>
+        Public Sub TheViewGuideStillOpensAfterANarrowConditionLookup()
+            Dim uc As UserContextData = Context()
+            RunSql("Pap05DB", "CREATE VIEW V_TestZeimushoGuide AS SELECT N'' AS NarrowName, N'' AS NarrowCode, ZeimushoNumber AS Code, ZeimushoName AS Name FROM M_CmmZeimusho")
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim target As New TextBox With {.Name = "txtZeimusho"}
+            owner.Controls.Add(target)
+            Try
+                Dim guide As New JalnorexGuide With {.GuideViewName = "V_TestZeimushoGuide", .ParentForm = owner, .TargetControl = target, .GuideSize = New Size(300, 300)}
+                Assert.Equal("神田", guide.GetNarrowCondition("01102").Single().Name)
+                target.Focus()
+                OpenGuide(Of JalnorexGuideForm)()
+                guide.DeleteGuide()
+            Finally
+                owner.Dispose()
+                RunSql("Pap05DB", "DROP VIEW V_TestZeimushoGuide")
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub TheBankSearchPutsThePickedBankIntoTheNextFieldOnEnter()
             Dim uc As UserContextData = Context()
             Dim owner As FormBase = OwnerForm(uc)
