@@ -194,6 +194,18 @@ Namespace Controls
             End Using
         End Sub
 
+        <Fact>
+        Public Sub AResultEditorLeavingViewOnlyIsReadOnlyWithItsOverwriteItemAgain()
+            Dim result As New JalnorexResultTextEditor
+            Using f As Form = Show(New TextBox, result)
+                result.ViewOnly = True
+                result.ViewOnly = False
+                Assert.True(result.UseOverWrite)
+                Assert.True(result.ReadOnly)
+                Assert.True(result.ContextMenu.MenuItems(0).Visible)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace

@@ -256,6 +256,23 @@ Public Class SheetTests
     End Sub
 
     <Fact>
+    Public Sub ADBNullEmptiesANumberCellAndIsReadBackAsADBNull()
+        Dim plain As JalnorexSheet = Host(New JalnorexSheet With {.MaxColumns = 1, .MaxRows = 1})
+        plain.Columns(0).Editor = New NumberEditor
+        plain.Controller.SetDBValue(New Position(0, 0), 12D)
+        plain.Controller.SetDBValue(New Position(0, 0), DBNull.Value)
+        Assert.Null(plain(0, 0).Value)
+
+        Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 2, .MaxRows = 1})
+        sheet.Columns(0).Editor = New NumberEditor
+        sheet.Controller.SetDBValue(New Position(0, 0), 12D)
+        sheet.Controller.SetDBValue(New Position(0, 0), DBNull.Value)
+        Assert.Null(sheet(0, 0).Value)
+        sheet.SetDBValue(New Position(1, 0), DBNull.Value)
+        Assert.Equal(DBNull.Value, sheet.GetDBValue(New Position(1, 0)))
+    End Sub
+
+    <Fact>
     Public Sub AComboCellIsCutToItsLengthInShiftJisBytes()
         Dim multi As JalnorexMultiRowSheetEx = Host(New JalnorexMultiRowSheetEx)
         multi.Template = New Template(1, 1, 1, 1)
@@ -303,6 +320,14 @@ Public Class SheetTests
         Dim converted As Jalnorex.Pap05.Framework.Data.SheetUtilResultData = SheetUtil.DateConvertBySheet(sheet, 0, 1, 2, 3, 0, New Position(4, 0))
         Assert.True(converted.ErrCode)
         Assert.Equal(#4/30/2020#, converted.ReturnDate)
+    End Sub
+
+    <Fact>
+    Public Sub ABlankEraDateGroupOfASheetExPasses()
+        Dim sheet As JalnorexSheetEx = Host(New JalnorexSheetEx With {.MaxColumns = 5, .MaxRows = 1})
+        sheet.Controller.InitCell()
+        Assert.Equal(-1, SheetUtil.DateCheckBySheet(sheet, 0, 1, 2, 3, 0, New Position(4, 0)))
+        Assert.False(sheet.Controller.IsCellError(New Position(0, 0)))
     End Sub
 
     <Fact>
