@@ -103,15 +103,17 @@ Partial Public Class StartTests
         Dim invitation = Path.Combine(folder, "w" & Path.GetRandomFileName().Substring(0, 8) & ".XML")
         File.WriteAllText(invitation, "<NewDataSet><InvitationTable><userID>w1</userID><userName>w1 san</userName><windowsAccount>w1-pc</windowsAccount><timelimit>" &
                           Now.AddHours(1).ToString("yyyy-MM-ddTHH:mm:ss") & "</timelimit><incidentFile>" & invitation & ".msrcincident</incidentFile></InvitationTable></NewDataSet>")
+        ' handed on as one argument, just as the list found it in its folder
+        Dim listed = Directory.GetFiles(Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "RemoteCtrl\"), Path.GetFileName(invitation)).Single()
         Dim log = Path.Combine(If(Environment.GetEnvironmentVariable("EPAP_STATE"), "/tmp/jalnorex-epap"), "startInvitation.log")
         Dim menu = TopMenu("u1")
         Try
             Assert.Empty(Press(menu, "btnInvitationList", [On](Of frmFwkInvitationList)(Sub(f) Find(Of Button)(f, "btnOK").PerformClick())))
             Dim watch = Stopwatch.StartNew()
-            While Not (File.Exists(log) AndAlso File.ReadAllText(log).Contains("OpenFile " & invitation & vbLf)) AndAlso watch.Elapsed.TotalSeconds < 10
+            While Not (File.Exists(log) AndAlso File.ReadAllText(log).Contains("OpenFile " & listed & vbLf)) AndAlso watch.Elapsed.TotalSeconds < 10
                 Threading.Thread.Sleep(100)
             End While
-            Assert.Contains("startInvitation OpenFile " & invitation & vbLf, If(File.Exists(log), File.ReadAllText(log), ""))
+            Assert.Contains("startInvitation OpenFile " & listed & vbLf, If(File.Exists(log), File.ReadAllText(log), ""))
         Finally
             menu.Dispose()
             File.Delete(invitation)
