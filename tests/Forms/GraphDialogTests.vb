@@ -102,6 +102,26 @@ Namespace Forms
         End Sub
 
         <Fact>
+        Public Sub TheLoadListsTheSavesBesideAZipThatIsNoSave()
+            Dim uc As UserContextData = Context()
+            File.WriteAllText(Path.Combine(SeedSave(uc), "B.Zip"), "no archive")
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim listed As String = Nothing
+            Try
+                WhenShown(Of frmFwkGraphLoadDialog)(Sub(f)
+                                                        listed = Names(f)
+                                                        Click(f, "btnCancel")
+                                                    End Sub)
+                FormController.Instance.ShowDialog(New frmFwkGraphLoadDialog, owner)
+                Assert.True(AllStepsRan())
+                Assert.Equal("A", listed)
+            Finally
+                owner.Dispose()
+                ClearSaves()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub ADeleteRemovesTheSaveAndTheListKeepsItsHeadings()
             Dim uc As UserContextData = Context()
             SeedSave(uc)
