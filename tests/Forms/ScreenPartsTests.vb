@@ -86,6 +86,29 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>Revision 25.1 is newer than the 9.1 last seen: its notice shows although "do not show again" was ticked.</summary>
+        <Fact>
+        Public Sub ANewerRevisionShowsItsNoticeAlthoughTheLastOneWasTicked()
+            Dim uc As UserContextData = Context()
+            uc.SubSystemVersion = 9902
+            Dim owner As FormBase = OwnerForm(uc)
+            Dim note As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+            File.WriteAllText(note, "年末調整の改正に対応しました。")
+            Dim ini As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "JalnorexSoftware", "ePAP", "SprNen9902.ini")
+            Try
+                Directory.CreateDirectory(Path.GetDirectoryName(ini))
+                Jalnorex.Pap05.Framework.Library.IniFileUtil.SetIni("ｽﾌﾟﾗｯｼｭﾌﾗｸﾞ", "REV", "9.1.0", ini)
+                Jalnorex.Pap05.Framework.Library.IniFileUtil.SetIni("ｽﾌﾟﾗｯｼｭﾌﾗｸﾞ", "CHK", "ON", ini)
+                WhenShown(Of frmKaiseiSplash)(Sub(f) Click(f, "btnClose"))
+                Call New frmKaiseiSplash().ShowDialog(2025, note, "", owner)
+                Assert.True(AllStepsRan())
+            Finally
+                owner.Dispose()
+                File.Delete(note)
+                If File.Exists(ini) Then File.Delete(ini)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
