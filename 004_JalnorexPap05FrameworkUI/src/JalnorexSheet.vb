@@ -971,10 +971,10 @@ Public Class JalnorexSheet
     ''' <returns>データベースにセットする値</returns>
     Public Function GetDBValue(ByVal Pos As Position) As Object
 
-        ' Nothing and the empty string both map to DBNull. A numeric 0 is returned as is, so
+        ' Nothing, DBNull and the empty string all map to DBNull. A numeric 0 is returned as is, so
         ' blank and zero stay distinct in the database.
-        If Me.Item(Pos.Column, Pos.Row).Value Is Nothing _
-            Or CStr(Me.Item(Pos.Column, Pos.Row).Value) = "" Then
+        If Me.Item(Pos.Column, Pos.Row).Value Is Nothing OrElse IsDBNull(Me.Item(Pos.Column, Pos.Row).Value) _
+            OrElse CStr(Me.Item(Pos.Column, Pos.Row).Value) = "" Then
             Return System.DBNull.Value
         End If
         Return Me.Item(Pos.Column, Pos.Row).Value
