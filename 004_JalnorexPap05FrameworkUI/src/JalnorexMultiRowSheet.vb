@@ -797,9 +797,9 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
     End Sub
 
     Protected Overrides Sub OnCellValueChanged(ByVal e As MCellValueChangedEventArgs)
-        ' A value that is the String.Empty instance is replaced by Nothing before the base
+        ' Any string value equal to String.Empty is replaced by Nothing before the base
         ' event runs, so empty text and an unset value are stored alike.
-        If Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value Is String.Empty Then
+        If String.Empty.Equals(Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value) Then
             Me.Item(e.Position.MRow, e.Position.Column, e.Position.Row).Value = Nothing
         End If
         MyBase.OnCellValueChanged(e)
@@ -855,9 +855,8 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
 
     '-----2011/10/14-----
     Public Function GetDBValue(ByVal [pos] As MPosition) As Object
-        ' Nothing or empty text becomes DBNull for the database. Or does not short-circuit, so
-        ' the string conversion runs even when the value is Nothing.
-        If Me.Item([pos]).Value Is Nothing Or CType(Me.Item([pos]).Value, String) = "" Then
+        ' Nothing, DBNull or empty text becomes DBNull for the database.
+        If Me.Item([pos]).Value Is Nothing OrElse IsDBNull(Me.Item([pos]).Value) OrElse CType(Me.Item([pos]).Value, String) = "" Then
             Return System.DBNull.Value
         Else
             Return Me.Item([pos]).Value
