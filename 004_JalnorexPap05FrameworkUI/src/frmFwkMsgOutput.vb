@@ -109,7 +109,7 @@ Public Class frmFwkMsgOutput
                             ' The cache prefix is matched case-sensitively. For example,
                             ' InstallPosition\ePAPCloud\Cache\Application2\a.pdf becomes a.pdf
                             ' under the ePAPFolder Application2 folder.
-                            str = Replace(Replace(Replace(str, "file:///", ""), "/", "\"), Replace(Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Application2/"), "/", "\"), bc)
+                            str = Replace(Replace(Replace(System.Uri.UnescapeDataString(str), "file:///", ""), "/", "\"), Replace(Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Application2/"), "/", "\"), bc)
                         End If
                         ' e-Plusのアプリケーション2のドキュメントはe-Plus下の特定フォルダより参照
                         UIController.Instance.ShowApp2File(Me, str)
@@ -117,7 +117,7 @@ Public Class frmFwkMsgOutput
                     Else
                         If System.IO.Path.GetFileName(Environment.GetCommandLineArgs()(0)).ToUpper = "EPAPCLOUD.EXE" Then
                             Dim bc As String = PathInfo.GetHelpChmPath(False)
-                            str = Replace(Replace(Replace(str, "file:///", ""), "/", "\"), Replace(Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Help/"), "/", "\"), bc)
+                            str = Replace(Replace(Replace(System.Uri.UnescapeDataString(str), "file:///", ""), "/", "\"), Replace(Path.Combine(RegUtil.GetSettingString("InstallPosition", "InstallInfo"), "ePAPCloud/Cache/Help/"), "/", "\"), bc)
                         End If
                         ' e-Plusのアプリケーション3以降のヘルプはe-Plus下の特定フォルダより参照
                         HelpController.Instance.ShowHelp(Me, str, Nothing)
