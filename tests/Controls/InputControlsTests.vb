@@ -34,6 +34,15 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub ComboEditorCutsAssignedTextBeforeAShiftJisCharacterThatDoesNotFit()
+            Dim combo As New JalnorexComboEditor With {.MaxLength = 3}
+            Using f As Form = Show(combo)
+                combo.Text = "abあ"
+                Assert.Equal("ab", combo.Text)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub NumericEditorRefusesADigitThatGoesPastMaxValue()
             Dim editor As New JalnorexNumericEditor
             Dim other As New TextBox

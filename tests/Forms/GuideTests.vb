@@ -95,6 +95,27 @@ Namespace Forms
         End Sub
 
         <Fact>
+        Public Sub TheBankSearchOnTheLastFieldOfTheScreenPutsThePickedCodeIn()
+            Dim owner As FormBase = OwnerForm(Context())
+            Dim target As New JalnorexTextEditor With {.Name = "txtBankCode"}
+            owner.Controls.Add(target)
+            Try
+                target.Focus()
+                Application.DoEvents()
+                Dim search As New FwkJalnorexBankSearch(owner) With {.TargetControl = target, .IsCodeInput = True}
+                search.ShowGuide()
+                OpenGuide(Of JalnorexBankSearchForm)()
+                target.Text = "三井住友"
+                Application.DoEvents()
+                PressKey(target, Keys.Enter)
+                Assert.Equal("3", target.Text)
+                Assert.Empty(Application.OpenForms.OfType(Of JalnorexBankSearchForm))
+            Finally
+                owner.Dispose()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub EnterOnATextThatMatchesNoBankClosesTheSearchWithoutAPick()
             Dim uc As UserContextData = Context()
             Dim owner As FormBase = OwnerForm(uc)
