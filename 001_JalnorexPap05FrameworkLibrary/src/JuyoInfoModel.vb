@@ -329,7 +329,7 @@ End Class
 ''' </summary>
 ''' <remarks></remarks>
 ''' <history>
-'''     2013/07/12      新規作成（#2980）
+'''     2013/07/12      新規作成
 ''' </history>
 Public Class KinoKyokaListModel
     ''' <summary>
@@ -365,7 +365,7 @@ End Class
 ''' </summary>
 ''' <remarks></remarks>
 ''' <history>
-'''     2013/07/12      新規作成（#2980）
+'''     2013/07/12      新規作成
 ''' </history>
 Public Class IconInfo
     ''' <summary>
@@ -422,7 +422,7 @@ Public Class IconInfo
     ''' <remarks></remarks>
     Public Property LinkURL As String
 
-#Region "追加C#uc #3644 MKS #1799"
+#Region "追加"
     ''' <summary>
     ''' アイコンを張り付けるフォームのコントロール座標X軸
     ''' </summary>

@@ -173,7 +173,7 @@ Public Class FwkPrintItemSettingLogic
     ''' <param name="afterUserID">変更後ユーザID</param>
     ''' <returns>処理件数</returns>
     ''' <history>
-    '''  2016/05/26 #5473 個人の情報でユーザID/ユーザ名を変更しても、何も表示されない
+    '''  2016/05/26 個人の情報でユーザID/ユーザ名を変更しても、何も表示されない
     ''' </history>
     Public Function UpdatePrintItemSettingUser(ByVal userContext As UserContextData, ByVal beforeUserID As String, ByVal afterUserID As String, Optional ByVal con As System.Data.SqlClient.SqlConnection = Nothing, Optional ByVal trans As System.Data.SqlClient.SqlTransaction = Nothing) As Integer
         ' con and trans are passed through, so the ID change can commit or roll back together

@@ -84,7 +84,7 @@ Public Class FwkVersionControlLogic
             Select Case SubSystemID.ToUpper
                 ' These return 0 without reading the version history, and SHZ below returns
                 ' its fixed value the same way.
-                Case "GSK", "HTT", "JGS", "KUS", "NKY", "ZAI" 'Line No=00360040、00360105、00360170、00360370、00360453対応
+                Case "GSK", "HTT", "JGS", "KUS", "NKY", "ZAI"
                     retVer = 0
                     ' Exit Try still runs Finally, where dsSSVer is Nothing and nothing is
                     ' disposed.
@@ -94,7 +94,7 @@ Public Class FwkVersionControlLogic
                     Exit Try
             End Select
 
-            'Line No=00360453対応　HTS以外は　配列番号を指定したサブシステムの事業年度開始日とする
+            'HTS以外は　配列番号を指定したサブシステムの事業年度開始日とする
             If SubSystemID.ToUpper = "HTS" Then
                 ' HTS compares the judge date with the year end date; every other subsystem
                 ' uses the start date.

@@ -5,11 +5,11 @@
  * Where Linux can do the work it is done (counter, ini files, key state, file operations);
  * functions of hosts and devices this machine lacks answer as a plain workstation would.
  *
- * Who reaches each function (jobs):
+ * Who reaches each function:
  *   kernel32 QueryPerformanceCounter/Frequency  001 Logger.WriteLine: every log line
- *   kernel32 GetPrivateProfileString            003 ScanSnapControl.CheckCanScanSnap (J6: Manager version)
- *   kernel32 WritePrivateProfileString          003 ScanSnapControl.CreateScanSnapIniFile (J7 profile, J9 scan)
- *   user32 FindWindow, SendMessage              003 ScanSnapControl Reserve/Release/GetInfo/Scan (J7, J9)
+ *   kernel32 GetPrivateProfileString            003 ScanSnapControl.CheckCanScanSnap (Manager version)
+ *   kernel32 WritePrivateProfileString          003 ScanSnapControl.CreateScanSnapIniFile (profile, scan)
+ *   user32 FindWindow, SendMessage              003 ScanSnapControl Reserve/Release/GetInfo/Scan
  *   user32 GetKeyState                          004 JalnorexFunctionControl: Shift labels, right Ctrl key
  *   user32 SendInput, MapVirtualKeyA,           004 SendKey.SendShiftTab: Shift+Tab to the focused window
  *          GetMessageExtraInfo
