@@ -558,10 +558,10 @@ Namespace GrapeCity.Win.ElTabelle
                 Case Keys.Enter
                     If editing AndAlso e.Control AndAlso TypeOf m_EditCell.Editor Is TextEditor AndAlso DirectCast(m_EditCell.Editor, TextEditor).MultiLine Then Return
                     If editing AndAlso m_EditCell.Editor.DropDown Then m_EditCell.Editor.DropDown = False : e.Handled = True : Return
-                    Step1(Not back, True, If(back, MoveStatus.Prev, MoveStatus.Next), False)
+                    StepActiveCell(Not back, True, If(back, MoveStatus.Prev, MoveStatus.Next), False)
                 Case Keys.Tab
                     If ProcessTabKey Then
-                        Step1(Not back, True, If(back, MoveStatus.Prev, MoveStatus.Next), False)
+                        StepActiveCell(Not back, True, If(back, MoveStatus.Prev, MoveStatus.Next), False)
                     Else
                         EndEdit(True)
                         LeaveSheet(Not back)
@@ -571,10 +571,10 @@ Namespace GrapeCity.Win.ElTabelle
                     EndEdit(False)
                 Case Keys.Left, Keys.Right
                     If editing Then Return
-                    Step1(e.KeyCode = Keys.Right, True, If(e.KeyCode = Keys.Right, MoveStatus.Next, MoveStatus.Prev), ExitOnArrows)
+                    StepActiveCell(e.KeyCode = Keys.Right, True, If(e.KeyCode = Keys.Right, MoveStatus.Next, MoveStatus.Prev), ExitOnArrows)
                 Case Keys.Up, Keys.Down
                     If editing AndAlso (m_EditCell.Editor.DropDown OrElse m_Box IsNot Nothing AndAlso m_Box.Visible AndAlso m_Box.Multiline) Then Return
-                    Step1(e.KeyCode = Keys.Down, False, If(e.KeyCode = Keys.Down, MoveStatus.Next, MoveStatus.Prev), ExitOnArrows)
+                    StepActiveCell(e.KeyCode = Keys.Down, False, If(e.KeyCode = Keys.Down, MoveStatus.Next, MoveStatus.Prev), ExitOnArrows)
                 Case Keys.PageDown, Keys.PageUp
                     Dim page As Integer = Math.Max(1, VisibleRowCount() - 1)
                     ScrollTo(TopRow + If(e.KeyCode = Keys.PageDown, page, -page), LeftCol)
@@ -623,7 +623,7 @@ Namespace GrapeCity.Win.ElTabelle
         End Sub
 
         ''' <summary>One step of the default navigation; at the sheet's edge the focus leaves when leaveAtEdge.</summary>
-        Private Sub Step1(ByVal forward As Boolean, ByVal horizontal As Boolean, ByVal status As MoveStatus, ByVal leaveAtEdge As Boolean)
+        Private Sub StepActiveCell(ByVal forward As Boolean, ByVal horizontal As Boolean, ByVal status As MoveStatus, ByVal leaveAtEdge As Boolean)
             If Not InRange(ActC, ActR) Then Return
             Dim c As Integer = ActC, r As Integer = ActR
             Dim m As Range = MergeAt(c, r)
