@@ -62,6 +62,18 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub AResultEraDateEditorIsLockedAgainWhenViewOnlyIsLifted()
+            Dim d3 As New JalnorexResultDateTimeEditor3
+            Using f As Form = Show(New TextBox, d3)
+                d3.ViewOnly = True
+                d3.ViewOnly = False
+                Assert.True(d3.cmbYear.ReadOnly)
+                ChooseMenuItem(d3.ContextMenu, "上書きする")
+                Assert.False(d3.cmbYear.ReadOnly)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TelEditorSplitsTheNumberAndTakesOnlyDigits()
             Dim tel As New JalnorexTelEditor
             Using f As Form = Show(New TextBox, tel)

@@ -32,6 +32,18 @@ Namespace Forms
         End Sub
 
         <Fact>
+        Public Sub TheProgressDialogShowsTheTotalPagesAskedForBeforeItOpens()
+            Dim progress As New JalnorexProgressDialog With {.Maximum = 1234, .IsShowMaxPage = True, .Title = "印刷中", .NotClosedSleep = True}
+            progress.Show()
+            Try
+                Dim form As JalnorexProgressForm = Application.OpenForms.OfType(Of JalnorexProgressForm).Last(Function(f) f.Text = "印刷中")
+                Assert.Equal("総頁数：1,234頁", CStr(form.Invoke(Function() Find(Of Label)(form, "lblMaxPage").Text)))
+            Finally
+                progress.Dispose()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub TheFixedGuideShowsTheScreensTextAndThenTheFocusedFieldsText()
             Dim uc As UserContextData = Context()
             RunSql("Pap05DB", "DELETE FROM M_FwkFixGuide WHERE FormID = 'frmTestGuided'")

@@ -273,6 +273,20 @@ Public Class SheetTests
     End Sub
 
     <Fact>
+    Public Sub ADatabaseNullClearsAMultiRowCellAndReadsBackAsNull()
+        Dim sheet As JalnorexMultiRowSheet = Host(New JalnorexMultiRowSheet With {.Template = New Template(1, 1, 1, 1), .MaxMRows = 1})
+        sheet(0, 0, 0).Editor = New NumberEditor
+        sheet.Controller.InitSheet()
+        sheet.Controller.SetDBValue(New MPosition(0, 0, 0), 5D)
+        sheet.Controller.SetDBValue(New MPosition(0, 0, 0), DBNull.Value)
+        Assert.Equal(DBNull.Value, sheet.Controller.GetDBValue(New MPosition(0, 0, 0)))
+
+        Dim ex2 As JalnorexMultiRowSheetEx2 = Host(New JalnorexMultiRowSheetEx2 With {.Template = New Template(1, 1, 1, 1), .MaxMRows = 1})
+        ex2.SetDBValue(New MPosition(0, 0, 0), DBNull.Value)
+        Assert.Equal(DBNull.Value, ex2.GetDBValue(New MPosition(0, 0, 0)))
+    End Sub
+
+    <Fact>
     Public Sub AComboCellIsCutToItsLengthInShiftJisBytes()
         Dim multi As JalnorexMultiRowSheetEx = Host(New JalnorexMultiRowSheetEx)
         multi.Template = New Template(1, 1, 1, 1)
