@@ -141,6 +141,21 @@ Public Class MobileCheckOutTests
         Assert.False(gw.IsMobileUser(uc, "Jalnorex00", "u1"))
     End Sub
 
+    <Fact>
+    Public Sub CheckInOnTheCallersTransactionClearsTheMobileFlagOfItsLastClient()
+        Dim mobile As New FwkMobileControlLogic, uc As UserContextData = Context("u1", "Nen")
+        SetLocalType(FwkConst.LocalType.vLocalClient)
+        mobile.CheckOut(uc, "u1", "00001", False, False, False)
+        Using con As SqlConnection = Jalnorex.Pap05.Framework.DataAccess.Connection.Create("Pap05DB")
+            con.Open()
+            Using trans As SqlTransaction = con.BeginTransaction()
+                mobile.CheckIn(uc, "u1", "00001", False, con, trans)
+                trans.Commit()
+            End Using
+        End Using
+        Assert.False(mobile.IsMobileUser(uc, "Jalnorex00", "u1"))
+    End Sub
+
 End Class
 
 Public Class KomonsakiUtilTests
