@@ -267,6 +267,26 @@ Public Class ToolJobTests
     End Sub
 
     <Fact>
+    Public Sub WithoutAnEPAPFolderTheDataLibraryIsTheDataLibFolderOfTheProgram()
+        Const systemInfo = "HKEY_LOCAL_MACHINE\SOFTWARE\WOW6432Node\JalnorexSoftware\ePap\SystemInfo"
+        Dim folder = Registry.GetValue(systemInfo, "ePAPFolder", Nothing)
+        Dim export As Object = RunSql("Pap05DB", "SELECT ExportFolderPath FROM M_CmmJimushoInfo WHERE JimushoID = 'Jalnorex00'")
+        Dim shown As String = Nothing
+        Registry.SetValue(systemInfo, "ePAPFolder", "")
+        RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = NULL WHERE JimushoID = 'Jalnorex00'")
+        Try
+            Storage([On](Of frmScanSnapDataStorage)(Sub(f)
+                                                       shown = f.lblDatalibPath.Text
+                                                       f.btnEnd.PerformClick()
+                                                   End Sub))
+        Finally
+            Registry.SetValue(systemInfo, "ePAPFolder", folder)
+            RunSql("Pap05DB", "UPDATE M_CmmJimushoInfo SET ExportFolderPath = @p0 WHERE JimushoID = 'Jalnorex00'", export)
+        End Try
+        Assert.Equal("データライブラリ：" & Application.StartupPath & "\DataLib\年末調整AI-OCR読取書類", shown)
+    End Sub
+
+    <Fact>
     Public Sub ProfileSetUpWritesTheWholeProfileAndRegistersTheToolWithScanSnapHome()
         Dim ini = Path.Combine(Path.GetDirectoryName(GetType(ScanSnapControl).Assembly.Location), "ScanDataStorage.ScanSnap.ini")
         Dim messages = Storage(Enter(Of frmScanSnapDataStorage)(Function(f) f.txtScanDataPath, Nothing, Function(f) f.btnDefalutProfile),
