@@ -22,4 +22,19 @@ Public Class LoggerTests
         Assert.True(CDbl(stamps(1)) >= CDbl(stamps(0)) AndAlso CDbl(stamps(0)) > 0)
     End Sub
 
+    <Fact>
+    Public Sub TheAutoBackupLogIsWrittenToTheBackupFolderOfTheEPAPFolder()
+        Dim before = RegUtil.GetSettingString("ePAPFolder", "SystemInfo")
+        Dim folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        RegUtil.SaveSettingString("ePAPFolder", folder, "SystemInfo")
+        Try
+            Logger.Instance.LogAutoBackupProcess("Backup", "Run", "1", "started")
+        Finally
+            RegUtil.SaveSettingString("ePAPFolder", before, "SystemInfo")
+        End Try
+
+        Dim logFile = Path.Combine(folder, "Backup", "AutoBackupLog", "AutoBackup" & Date.Now.ToString("yyyyMMdd") & ".log")
+        Assert.Contains("処理番号：1　メッセージ：started", IO.File.ReadAllText(logFile))
+    End Sub
+
 End Class
