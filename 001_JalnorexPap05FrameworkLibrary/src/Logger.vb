@@ -131,7 +131,7 @@ Public Class Logger
     ''' <param name="Keepdate">ログファイルを残す日時</param>
     ''' <remarks></remarks>
     ''' <history>
-    ''' 　2013/07/22　#3012 ログファイルがパークされるのを防止する。
+    ''' 　2013/07/22　ログファイルがパークされるのを防止する。
     ''' </history>
     Public Sub DeleteLogFile(ByVal Keepdate As Date)
 

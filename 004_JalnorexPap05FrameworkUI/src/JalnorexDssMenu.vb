@@ -196,7 +196,7 @@ Public Class JalnorexDssMenu
             Dim T As Double = CDbl(MyBase.Height / Me.myDefaultControlSize.Height)
 
             With s
-                '#1063 タイトルバーを呼ぶ場合ボタンオブジェクトがリサイズされない。
+                'タイトルバーを呼ぶ場合ボタンオブジェクトがリサイズされない。
                 'デフォルトサイズ/リサイズ後サイズで実行後実際のボタンにセット
                 .Width = CInt(myDefaultEtaxButtonSize.Width * R)
                 .Height = CInt(myDefaultEtaxButtonSize.Height * T)

@@ -2125,7 +2125,7 @@ Partial Public Class JalnorexMultiLineTextBox
 
         Dim delimiter As Char
 
-        'デバッグで動作不備発見（occ#70）。テキストの末尾が特定文字である場合、改行フラグを立てる。
+        'デバッグで動作不備発見。テキストの末尾が特定文字である場合、改行フラグを立てる。
         For Each delimiter In dLiter
             ' Only the last piece takes its break flag from here, and it gets one only when
             ' m_Text ends with Cr. Every earlier piece is always given a break.

@@ -420,7 +420,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             Return
         End If
 
-        'テンキーで「×１００」「÷１０００」の入力をサポート(チケット：#6)
+        'テンキーで「×１００」「÷１０００」の入力をサポート
         If Me.EditType <> EditType.ReadOnly Then
             If TypeOf ActiveCell.Editor Is NumberEditor Then
                 Dim MyNumberEditor As NumberEditor
@@ -559,12 +559,10 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
     ''' <param name="e">LeaveCellイベントクラス</param>
     ''' --------------------------------------------------
     Protected Overrides Sub OnLeaveCell(ByVal e As MLeaveCellEventArgs)
-        '※Issue No.353対応 Start
         If Me.ActivePosition.MRow < 0 Or Me.ActivePosition.Row < 0 Or Me.ActivePosition.Column < 0 Then Exit Sub
-        '※Issue No.353対応 End
 
         ' 2013/11/26 add start
-        ' Bug No.13111900100–　一部の画面でレベルの高い固定表示吹き出しが表示されてしまう
+        ' 一部の画面でレベルの高い固定表示吹き出しが表示されてしまう
         If Me.EditState Then
             ' Editing is ended before the value is cleared and the controller is told, so both
             ' see the committed cell value.
@@ -591,7 +589,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         MyBase.KeepHighlighted = m_KeepHighlighted
 
         ' 2013/11/26 add start
-        ' Bug No.13111900100–　一部の画面でレベルの高い固定表示吹き出しが表示されてしまう
+        ' 一部の画面でレベルの高い固定表示吹き出しが表示されてしまう
         If Me.EditState Then
             Me.KeyAction(MKeyAction.LeaveSheet)
         End If
@@ -688,7 +686,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
     ''' --------------------------------------------------
     Protected Overrides Sub OnEnterEdit(ByVal e As MEnterEditEventArgs)
         'Enter処理
-        SetZeroText()   '※Issue No.353対応
+        SetZeroText()
         ' The flag is used by one edit only. Clearing it stops a later edit of the same cell
         ' from writing the Zero text again.
         SetZeroFlg = False
@@ -791,7 +789,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
 
     Protected Overrides Sub OnCellNotify(ByVal e As MCellNotifyEventArgs)
 
-        Controller.CellNotifyProcess(e)                         ' 2013/11/7 no.012　update
+        Controller.CellNotifyProcess(e)
 
         MyBase.OnCellNotify(e)
     End Sub
@@ -809,14 +807,12 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         If e.NewPosition.MRow >= 0 _
         AndAlso e.NewPosition.Column >= 0 Then
 
-            ' 2015/1/5 Add Start Feature No.20
             If e.NewPosition.Row >= 0 AndAlso Me.Item(e.NewPosition).ImeSentenceMode = ImeSentenceMode.Disable Then
                 ' A cell whose IME sentence mode is Disable is changed to NoControl as it is
                 ' entered. The Row check keeps Item from being called for a position that is
                 ' not a cell.
                 Me.Item(e.NewPosition).ImeSentenceMode = ImeSentenceMode.NoControl
             End If
-            ' 2015/1/5 Add End
         End If
 
         MyBase.OnEnteringCell(e)

@@ -66,7 +66,7 @@ Public Class JalnorexSheetControllerEx
         Public IsEqualizeText As Boolean
         Public EqualizeLength As Integer = 0
 
-#Region "##一時退避(Bug305)"
+#Region "##一時退避"
         Public IsSubstituteTextEditor As Boolean = False
 #End Region
 
@@ -203,7 +203,7 @@ Public Class JalnorexSheetControllerEx
             End If
 
             ' Maskの場合は特殊とする
-#Region "##一時退避(Bug305)"
+#Region "##一時退避"
             ' Mask には文字列を入力する設定のため、マスク書式にしている項目は、メンテ画面のbtios.xmlの書式でやっかい事になった！
             If TypeOf MyCell.Editor Is MaskEditor AndAlso Not IsSubstituteTextEditor Then
                 LeftMenu.Checked = False
@@ -473,7 +473,7 @@ Public Class JalnorexSheetControllerEx
         End Set
     End Property
 
-#Region "##一時退避(Bug305)"
+#Region "##一時退避"
     ''' <summary>
     ''' Copied into each mask cell's manager when that manager is created. CellNotifyProcess
     ''' reads this controller value directly.
@@ -517,7 +517,7 @@ Public Class JalnorexSheetControllerEx
             .UseOverWrite = True
             .IsSelectAll = True
 
-#Region "##一時退避(Bug305)"
+#Region "##一時退避"
             ' The substitute flag is copied from the controller only when the manager is
             ' created, and only for mask editors. Changing the controller property later does
             ' not update managers that already exist.
@@ -1097,7 +1097,7 @@ Public Class JalnorexSheetControllerEx
                 ' Nothing here.
                 Dim MyCellData As CellManager = m_ManageTable(CellPos.Column, CellPos.Row)
 
-#Region "##一時退避(Bug330)"
+#Region "##一時退避"
                 Dim length2 As Integer = 0
                 ' The mask width is the sum of what follows the first comma in each part of
                 ' the pattern split at "}". Example: "a{1,5}b{2,3}" gives parts "a{1,5",
@@ -1133,7 +1133,7 @@ Public Class JalnorexSheetControllerEx
             End If
         End If
 
-#Region "##一時退避(Bug257)"
+#Region "##一時退避"
         ' Leaves edit mode again so the editor shows the padded or stripped Text written
         ' above.
         m_MySheet.KeyAction(KeyAction.ExitEditMode)
@@ -1880,7 +1880,7 @@ Public Class JalnorexSheetControllerEx
                 MyCell.Editor = MyImput
             Case "DateEditor"
                 ' spin処理を停止
-#Region "##Bug247、Bug262対応"
+#Region "##日付エディタの自動入力停止"
                 ' 自動入力を止める＆日付部分が変になる問題対応
                 Dim MyImput As DateEditor = MyCell.Editor
                 MyImput.SpinOnKeys = False
@@ -2648,7 +2648,7 @@ Public Class JalnorexSheetControllerEx
         End If
     End Sub
 
-#Region "##Bug676、Bug677、Bug688"
+#Region "##データクリア"
     Public Sub ClearColumnsData()
         If m_MySheet.Columns.Count > 0 Then
             Dim Repaint As Boolean = m_MySheet.Redraw

@@ -28,9 +28,7 @@ Public Class JalnorexStatusBar
     Private m_StatusPanelVersion As Boolean = False    'バーション(6.00)表示フォーマットフラグ
     Private m_StatusPanelMessageBord As Boolean = False '伝言板の表示フラグ
 
-    '#5985 Start 20210728
     Private WithEvents MemoryCounter As System.Timers.Timer
-    '#5985 End
 
     Private WithEvents MessageTimer As System.Timers.Timer
 
@@ -40,11 +38,8 @@ Public Class JalnorexStatusBar
     Private m_HelpControl As Control
     Private svMessage As String
 
-    '#6101 Start
     Private marqueeStatus As Boolean = False
-    '#6101 End
 
-    '#5773 Start 20210721
     Private loadSize As New Drawing.Size()
     Private Event Activate As EventHandler '親画面のActivate時
     Private Event DeActivate As EventHandler '親画面のDeActivate時
@@ -359,7 +354,7 @@ Public Class JalnorexStatusBar
         If svFlg = "Y" Then
             ' The memory display runs only when the MemoryTest setting is exactly "Y", and it
             ' ticks every second.
-            Me.MemoryCounter = New System.Timers.Timer(1000)   '#5985 Start 20210727 参考:サブストリーム01.vb
+            Me.MemoryCounter = New System.Timers.Timer(1000)   '20210727 参考:サブストリーム01.vb
             Me.MemoryCounter.AutoReset = True
             Me.MemoryCounter.SynchronizingObject = Me
             Me.MemoryCounter.Start()
@@ -432,7 +427,7 @@ Public Class JalnorexStatusBar
 
     End Sub
 
-    '#5985 Start 20210727 参考:サブストリーム01.vb/MemoryTimer_Elapsedメソッド補正
+    '20210727 参考:サブストリーム01.vb/MemoryTimer_Elapsedメソッド補正
     ''' <summary>
     ''' タイマーイベント　メモリーカウンタ
     ''' </summary>
@@ -474,7 +469,6 @@ Public Class JalnorexStatusBar
                 Me.UltraStatusBar1.ForeColor = Color.Red
         End Select
     End Sub
-    '#5985 End
     ''' <summary>
     ''' タイマーイベント　緊急ニュース
     ''' </summary>
@@ -619,7 +613,6 @@ Public Class JalnorexStatusBar
                 Exit Sub
             End If
 
-            '#5773 Start 20210721
             'フォームのサイズ初期設定
             loadSize.Width = m_MyParentForm.Width
             ' loadSize is written only here. RefreshJuyoInfo and formActivate compare against
@@ -628,7 +621,6 @@ Public Class JalnorexStatusBar
             loadSize.Height = m_MyParentForm.Height
 
             If AccessController.Instance.isRemote Then
-                '#5773 Start
                 'サイズの幅より小さい場合、伝言板、リモートメンテナンス以下の文字表示を隠す
                 If loadSize.Width < 830 Then
                     ' Below 830 wide, the message text is made transparent rather than
@@ -647,7 +639,6 @@ Public Class JalnorexStatusBar
                     ' Forms named by IsMatchFormChangedHeight get a fixed bar height of 23.
                     Me.Height = 23
                 End If
-                '#5773 End
                 Me.Font = New Font("MS UI Gothic", 9)
                 Me.ForeColor = Color.Black
 
@@ -665,7 +656,6 @@ Public Class JalnorexStatusBar
                 UltraStatusBar1.Panels(6).Width = 115
                 UltraStatusBar1.Panels(6).Visible = True
 
-                '■■2012/10/30 保守No.3を反映  Start
 
                 '招待がエラーになることが無いよう
                 '稼働できないコントロールは使用不可とする
@@ -688,7 +678,6 @@ Public Class JalnorexStatusBar
                     End If
                     rKeyWriteTest.Close()
                 End If
-                '■■2012/10/30 保守No.3を反映  End
 
 
                 'JalnorexIcon
@@ -727,7 +716,6 @@ Public Class JalnorexStatusBar
                 UltraStatusBar1.Panels(0).Text = str
                 UltraStatusBar1.Panels(0).MarqueeInfo.Start()
                 svMessage = str
-                '#5773 Start 20210721
                 '伝言板、リモートメンテナンス、JalnorexIcon、緊急のお知らせ、ステータスの文字削除
                 If Me.Height < 11 Then
                     ' This runs after the panels were made visible above, so a bar lower than
@@ -737,7 +725,6 @@ Public Class JalnorexStatusBar
                     UltraStatusBar1.Panels(6).Visible = False
                     UltraStatusBar1.Panels(7).Visible = False
                 End If
-                '#5773 End
             End If
 
             '■■2012/11/07 ステータスバーのクラウド表示  Start
@@ -794,7 +781,6 @@ Public Class JalnorexStatusBar
         Return retFlg
     End Function
 
-    '#6101 Start
     Private Sub Display_Marquee(ByVal isDisplay As Boolean)
         Try
             ' Outside remote sessions nothing here runs, so StatusPanelLoad only sets the text
@@ -887,7 +873,7 @@ Public Class JalnorexStatusBar
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RefreshJuyoInfo()
-        '#5773 Start 20210728 高さが小さすぎたら非表示
+        '20210728 高さが小さすぎたら非表示
         If Me.Height < 18 Then
             ' Below a height of 18 the notice panel is left as it is, whether it is shown or
             ' not.
@@ -908,7 +894,6 @@ Public Class JalnorexStatusBar
                 Exit Sub
             End If
         End If
-        '#5773 End
 
         Dim juyoStatus As JuyoInfoWatcher.JuyoStatus = JuyoInfoWatcher.Instance.CheckJuyo()
         ' None turns panel 4 back into an empty text panel, so it no longer acts as a button.

@@ -10,23 +10,6 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
 '''     10.0.2版
 ''' </summary>
 '''<!-- <version>10.0.2</version>
-'''<history date="2013/09/02">
-''' <remarks>
-''' <item>
-'''     11095対応
-''' </item>
-''' </remarks>
-'''</history>
-'''<history date="2013/10/31">
-''' <remarks>
-''' <item>
-'''     14413対応
-''' </item>
-''' <item>
-'''     14712対応
-''' </item>
-''' </remarks>
-'''</history>
 '''-->
 <ClassVersion("10.0.2")> _
 #End If
@@ -74,14 +57,12 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                 Return MyBase.MaxLength
             End Get
             Set(ByVal Value As Integer)
-                '#11031既存機能改善案件 2013/09/02 add start
                 If Value > 0 And m_EqualizeLength > Value Then
                     ' The check is skipped when the new MaxLength is 0. The value is checked
                     ' before it reaches the base, so a rejected value leaves MaxLength unchanged.
                     ' With EqualizeLength 8, setting MaxLength 6 throws, while 0 or 8 is accepted.
                     Throw New Jalnorex.Pap05.Framework.Library.Pap05ArgumentException("EqualizeLengthより小さい値が指定されています。")
                 End If
-                '#11031既存機能改善案件 2013/09/02 add end
                 MyBase.MaxLength = Value
                 ' Padding and equalizing use MaxLength as the width, so the text is laid out again
                 ' for the new value.
@@ -161,7 +142,6 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                 Call SetText()
             End Set
         End Property
-        '#11031既存機能改善案件 2013/09/02 add start
         ''' <summary>
         '''     均等割の長さ
         ''' </summary>
@@ -176,19 +156,16 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                 Return m_EqualizeLength
             End Get
             Set(ByVal value As Integer)
-                '#11031対策
                 If MyBase.MaxLength > 0 And value > MyBase.MaxLength Then
                     ' This mirrors the MaxLength check. While MaxLength is 0 any length is
                     ' accepted here, and a later MaxLength below it then throws instead. With
                     ' MaxLength 10, 12 throws and 10 is accepted.
                     Throw New Jalnorex.Pap05.Framework.Library.Pap05ArgumentException("MaxLengthより大きい値が指定されています。")
                 End If
-                'End #11031対策
 
                 m_EqualizeLength = value
             End Set
         End Property
-        '#11031既存機能改善案件 2013/09/02 add end
 
         ''' <summary>
         '''     スペース埋めによる右・中央寄せを行うかを指定する
@@ -323,7 +300,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         End Property
 
 
-        '項目ヘルプ対応(START)2011/01/06〔評価連絡票No:95〕
+        '項目ヘルプ対応(START)2011/01/06
         ''' <summary>
         '''     コンテキストメニュー項目ヘルプ設定を行います
         ''' </summary>
@@ -339,7 +316,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                 m_MenuHelpEnabled = Value
             End Set
         End Property
-        '項目ヘルプ対応(END)2011/01/06〔評価連絡票No:95〕
+        '項目ヘルプ対応(END)2011/01/06
 
 
         ''' <summary>
@@ -366,7 +343,6 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                 If value Is DBNull.Value Then
                     MyBase.Text = Nothing
                 Else
-                    '#18326 #11095案件漏れ修正 2014/05/12
                     MyBase.Text = CStr(value)
                 End If
 
@@ -415,15 +391,13 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         Private m_FocusForeColor As System.Drawing.Color = SystemColors.WindowText
         Private m_FocusBackColor As System.Drawing.Color = Color.FromArgb(244, 226, 189)
 
-        '項目ヘルプ対応(START)2011/01/06〔評価連絡票No:95〕
+        '項目ヘルプ対応(START)2011/01/06
         Private m_MenuHelpEnabled As Boolean = True
-        '項目ヘルプ対応(END)2011/01/06〔評価連絡票No:95〕
+        '項目ヘルプ対応(END)2011/01/06
 
         Private m_IsError As Boolean = False
         Private m_IsEqualizeText As Boolean = False
-        '#11031既存機能改善案件 2013/09/02 add start
         Private m_EqualizeLength As Integer = 0
-        '#11031既存機能改善案件 2013/09/02 add end
         Private m_IsSpaceAlign As Boolean
         Private m_IsSpaceAlignCheckClear As Boolean = True
         ''' <summary>
@@ -550,7 +524,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             If Not m_IsAddToZero Then Exit Sub
             If Me.ReadOnly Then Exit Sub
             If Not IsNumeric(Me.Text) Then Exit Sub
-            '#12335対応 データ型の誤り 2013/07/12
+            'データ型の誤り 2013/07/12
             Data = CDec(Me.Text)
 
             '付加後の計算時LengthがMaxLengthの時操作処理を行わない
@@ -567,7 +541,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                             Me.Text = CStr(Data * 100)
                             Me.SelectionStart = Me.Text.Length
                             e.Handled = True
-                            '#9612対応、*操作時に00の付加処理がModifiedプロパティにセットされないため追加 2013/06/13
+                            '*操作時に00の付加処理がModifiedプロパティにセットされないため追加 2013/06/13
                             Me.Modified = True
                         End If
 
@@ -577,7 +551,7 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
                             Me.Text = CStr(Data * 1000)
                             Me.SelectionStart = Me.Text.Length
                             e.Handled = True
-                            '#9612対応、/操作時に000の付加処理がModifiedプロパティにセットされないため追加 2013/06/13
+                            '/操作時に000の付加処理がModifiedプロパティにセットされないため追加 2013/06/13
                             Me.Modified = True
                         End If
                 End Select
@@ -599,13 +573,13 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             ' this control when none is set. The base handler is skipped, so the caret and
             ' selection do not change.
             If HelpController.Instance.IsItemHelp Then
-                '項目ヘルプ対応(START)2011/01/10〔評価連絡票No:95〕
+                '項目ヘルプ対応(START)2011/01/10
                 If m_HelpControl Is Nothing Then
                     HelpController.Instance.ShowItemHelp(Me)
                 Else
                     HelpController.Instance.ShowItemHelp(m_HelpControl)
                 End If
-                '項目ヘルプ対応(END)2011/01/10〔評価連絡票No:95〕
+                '項目ヘルプ対応(END)2011/01/10
             Else
                 MyBase.OnMouseDown(e)
             End If
@@ -769,9 +743,9 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             RightMenu = New MenuItem("右寄せ")
             CenterMenu = New MenuItem("中央寄せ")
             EqualizeMenu = New MenuItem("均等割り")
-            '項目ヘルプ対応(START)2011/01/06〔評価連絡票No:95〕
+            '項目ヘルプ対応(START)2011/01/06
             HelpMenu = New MenuItem("項目ヘルプ")
-            '項目ヘルプ対応(END)2011/01/06〔評価連絡票No:95〕
+            '項目ヘルプ対応(END)2011/01/06
 
             MyContext.MenuItems.Add(LeftMenu)
             MyContext.MenuItems.Add(RightMenu)
@@ -788,9 +762,9 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             MyContext.MenuItems.Add("-")
             MyContext.MenuItems.Add(SelectAllMenu)
             MyContext.MenuItems.Add("-")
-            '項目ヘルプ対応(START)2011/01/06〔評価連絡票No:95〕
+            '項目ヘルプ対応(START)2011/01/06
             MyContext.MenuItems.Add(HelpMenu)
-            '項目ヘルプ対応(END)2011/01/06〔評価連絡票No:95〕
+            '項目ヘルプ対応(END)2011/01/06
             Me.ContextMenu = MyContext
 
         End Sub
@@ -986,9 +960,9 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
         ''' </remarks>
         Protected Overridable Sub HelpMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
 
-            '項目ヘルプ対応(START)2011/01/14〔評価連絡票No:120〕
+            '項目ヘルプ対応(START)2011/01/14
             HelpController.Instance.SetItemHelpMode(CType(Me.FindForm, FormBase))
-            '項目ヘルプ対応(END)2011/01/14〔評価連絡票No:120〕
+            '項目ヘルプ対応(END)2011/01/14
 
             If m_HelpControl Is Nothing Then
                 ' Help goes to the control set by SetHelpControl when there is one, otherwise to
@@ -1065,7 +1039,6 @@ Imports Jalnorex.Pap05.Framework.Library.Attribute
             ' writes MyBase.Text and MyBase.TextHAlign, never Text or TextHAlign of this class,
             ' because those setters would call SetText again.
             If IsEqualizeText Then
-                '#11031既存機能改善案件 2013/09/02 MOD start
                 If m_EqualizeLength = 0 Then
                     MyBase.Text = Jalnorex.Pap05.Framework.Library.Strings.EqualizeText(MyBase.Text, MyBase.MaxLength)
                 Else

@@ -77,14 +77,14 @@ Public Class MenuBase
             ' Each menu button's Enabled state comes from the user's permissions and needs
             ' UserContext, so this runs at Load and not in the constructor.
             SetAccessController(Me)
-            '2015/08/11 FS#10593 ステータスバーのメッセージ欄を表示
+            '2015/08/11 ステータスバーのメッセージ欄を表示
             Me.staMenu.StatusPanelMessageBord = True
             ' F3 starts disabled and blank on every menu. SetF3FunctionKey below turns it on only
             ' for the two menus, and only for users with management permission.
             Me.uclBaseFunction.F3Enabled = False
             Me.uclBaseFunction.F3KeyText = ""
 
-            '20140805 FS#9397 管理者パスワード設定でメンテナンス権限を設定されている場合にのみF3キー有効化する処理ををます
+            '20140805 管理者パスワード設定でメンテナンス権限を設定されている場合にのみF3キー有効化する処理ををます
             'インスタンス生成時点では、各AccessControllerに値が設定されていないため、
             '管理者パスワード設定で権限を与えられていてもF3は無効のまま
             '委員所変更メニュー、年度更新メニューのみF3でパスワードをを設定できる
@@ -672,7 +672,6 @@ Public Class MenuBase
         Me.txtMenuOder.Text = ""
     End Sub
 
-    '20140805 FS#9397
     ''' <summary>
     ''' F3キーのテキストを設定するメソッドです
     ''' </summary>

@@ -1826,7 +1826,7 @@ Public NotInheritable Class UIUtil
     ''' <remarks></remarks>
     ''' <history>
     ''' 2.7.0.0 2012.12.17
-    ''' <para>ePAP Win7_64bit対応(要望票ID583)</para>
+    ''' <para>ePAP Win7_64bit対応</para>
     ''' </history>
     Public Shared Function AdminExcec(path As String) As Integer
         Dim psi As New ProcessStartInfo()
