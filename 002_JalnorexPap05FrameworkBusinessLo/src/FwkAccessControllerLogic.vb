@@ -707,12 +707,12 @@ Public Class FwkAccessControllerLogic
         End If
 
         Try
-            ' A client user's kind comes from that user's own record, converted through CInt
+            ' A client user's kind comes from that user's own record, converted
             ' into the enum. Office users get the office-wide value.
             If Me.IsKomonsakiUser(usercontext, usercontext.User.UserID) Then
                 Dim UserInfoDac As New UserInfoDac()
 
-                Return CType(CInt(UserInfoDac.GetKeiriSystemKbn(usercontext.JimushoID, usercontext.User.UserID)), FwkConst.ZaiSystemKbn)
+                Return CType(UserInfoDac.GetKeiriSystemKbn(usercontext.JimushoID, usercontext.User.UserID), FwkConst.ZaiSystemKbn)
             Else
                 Dim SystemControlDac As New SystemControlDac()
                 ZaimuSystemFlg = SystemControlDac.isZaimu(usercontext.JimushoID)

@@ -1131,14 +1131,14 @@ Public Class FwkMyNumberUtilLogic
         dac = New MyNumberUtilDac()
 
         '台帳があるか確認してからレコードを特定する
-        Dim dtCmmNumberInfo As Jalnorex.Pap05.Framework.Data.CmmNumberInfoData = CType(dac.GetZeirishiNumberInfo(userContext, Nothing, Nothing), Jalnorex.Pap05.Framework.Data.CmmNumberInfoData)
+        Dim dtCmmNumberInfo As Jalnorex.Pap05.Framework.Data.CmmNumberInfoData = dac.GetZeirishiNumberInfo(userContext, Nothing, Nothing)
         If dtCmmNumberInfo.M_CmmNumberInfo.Count = 0 Then
             Return InyoZeirishiMyNumber
         End If
 
         Dim infoRow As Jalnorex.Pap05.Framework.Data.CmmNumberInfoData.M_CmmNumberInfoRow = dtCmmNumberInfo.M_CmmNumberInfo(0)
 
-        Dim dtCmmNumberBasicInfo As Jalnorex.Pap05.Framework.Data.CmmNumberBasicInfoData = CType(dac.GetNumberBasicInfoByKomonsakiIDNumberID(userContext, infoRow.KomonsakiID, infoRow.NumberID, Nothing, Nothing), Jalnorex.Pap05.Framework.Data.CmmNumberBasicInfoData)
+        Dim dtCmmNumberBasicInfo As Jalnorex.Pap05.Framework.Data.CmmNumberBasicInfoData = dac.GetNumberBasicInfoByKomonsakiIDNumberID(userContext, infoRow.KomonsakiID, infoRow.NumberID, Nothing, Nothing)
         If dtCmmNumberBasicInfo.M_CmmNumberBasicInfo.Count = 0 Then
             Return InyoZeirishiMyNumber
         End If

@@ -1207,9 +1207,9 @@ Public Class JalnorexDateTimeEditor3
             lblMonth.Height = Me.Height - btnMonth.Height + 2
             lblDay.Height = Me.Height - btnDay.Height + 2
 
-            lblYear.Font = New Font(lblYear.Font.FontFamily, CInt(m_LblFontSize))
-            lblMonth.Font = New Font(lblMonth.Font.FontFamily, CInt(m_LblFontSize))
-            lblDay.Font = New Font(lblDay.Font.FontFamily, CInt(m_LblFontSize))
+            lblYear.Font = New Font(lblYear.Font.FontFamily, m_LblFontSize)
+            lblMonth.Font = New Font(lblMonth.Font.FontFamily, m_LblFontSize)
+            lblDay.Font = New Font(lblDay.Font.FontFamily, m_LblFontSize)
 
             NowWidth = Me.Width
             DrowsabilityParts = 0

@@ -87,7 +87,7 @@ Public Class JalnorexMultiRowSheetController
 
             ' Dispatches on the exact runtime type name. A subclass of one of these editors
             ' matches no case and keeps its previous Undo, Cut and Copy states.
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     EqualizeMenu.Checked = IsEqualizeText
@@ -203,7 +203,7 @@ Public Class JalnorexMultiRowSheetController
         ''' </summary>
         Private Sub CutMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CutMenu.Click
             Dim MyCell As MCell = MySheet.ActiveCell
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     txt.Cut()
@@ -227,7 +227,7 @@ Public Class JalnorexMultiRowSheetController
 
         Private Sub CopyMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyMenu.Click
             Dim MyCell As MCell = MySheet.ActiveCell
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     txt.Copy()
@@ -251,7 +251,7 @@ Public Class JalnorexMultiRowSheetController
 
         Private Sub PasteMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteMenu.Click
             Dim MyCell As MCell = MySheet.ActiveCell
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     txt.Paste()
@@ -275,7 +275,7 @@ Public Class JalnorexMultiRowSheetController
 
         Private Sub SelectAllMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectAllMenu.Click
             Dim MyCell As MCell = MySheet.ActiveCell
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     txt.SelectAll()
@@ -299,7 +299,7 @@ Public Class JalnorexMultiRowSheetController
 
         Private Sub UndoMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UndoMenu.Click
             Dim MyCell As MCell = MySheet.ActiveCell
-            Select Case CType(MyCell.Editor, Object).GetType.Name
+            Select Case MyCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(MyCell.Editor, TextEditor)
                     txt.Undo()
@@ -939,7 +939,7 @@ Public Class JalnorexMultiRowSheetController
 
         'すべてのイベント抑止
         m_MySheet.KeyAction(MKeyAction.SuspendEvents)
-        If CType(MyMCell.Editor, Object).GetType.Name = "TextEditor" Then
+        If MyMCell.Editor.GetType.Name = "TextEditor" Then
             Dim txt As TextEditor = TryCast(MyMCell.Editor, TextEditor)
             If IsEqualizeText(CellPos) Then
                 With MyMCell
@@ -976,7 +976,7 @@ Public Class JalnorexMultiRowSheetController
                     .Text = Library.Strings.RemoveSpace(.Text)
                 End With
             End If
-        ElseIf CType(MyMCell.Editor, Object).GetType.Name = "MaskEditor" Then
+        ElseIf MyMCell.Editor.GetType.Name = "MaskEditor" Then
             Dim txt As MaskEditor = TryCast(MyMCell.Editor, MaskEditor)
             If IsEqualizeText(CellPos) Then
                 With MyMCell
@@ -995,7 +995,7 @@ Public Class JalnorexMultiRowSheetController
                     For Each MaxLen In slist
                         c = MaxLen.IndexOf(","c)
                         If c > 0 Then
-                            Max = Max + CType(Library.NullReplace.NInt(MaxLen.Remove(0, c + 1)), Integer)
+                            Max = Max + Library.NullReplace.NInt(MaxLen.Remove(0, c + 1))
                         End If
                     Next
 
@@ -1084,7 +1084,7 @@ Public Class JalnorexMultiRowSheetController
 
         ' Read-only is applied to TextEditor, NumberEditor and MaskEditor only. Other editor
         ' types keep their input state but still get the result flag.
-        Select Case CType(TargetCell.Editor, Object).GetType.Name
+        Select Case TargetCell.Editor.GetType.Name
             Case "TextEditor"
                 Dim txt As New TextEditor
                 txt = TryCast(TargetCell.Editor, TextEditor)
@@ -1141,7 +1141,7 @@ Public Class JalnorexMultiRowSheetController
             ClearCellStatus(CurCellData, ConstEventOverWrite)
         End If
 
-        Select Case CType(TargetCell.Editor, Object).GetType.Name
+        Select Case TargetCell.Editor.GetType.Name
             Case "TextEditor"
                 Dim txt As TextEditor = TryCast(TargetCell.Editor, TextEditor)
                 txt.ReadOnly = Not Value
@@ -1176,7 +1176,7 @@ Public Class JalnorexMultiRowSheetController
             CurCellData.OverWriteMenu.Enabled = Enable
             Dim TargetCell As MCell = m_MySheet(CellPos.MRow, CellPos.Column, CellPos.Row)
 
-            Select Case CType(TargetCell.Editor, Object).GetType.Name
+            Select Case TargetCell.Editor.GetType.Name
                 Case "TextEditor"
                     Dim txt As TextEditor = TryCast(TargetCell.Editor, TextEditor)
                     txt.ReadOnly = Enable AndAlso Not CurCellData.IsOverWrite
@@ -1209,7 +1209,7 @@ Public Class JalnorexMultiRowSheetController
     ''' Attaches the menu to the cell's editor; editors of other types get no menu.
     ''' </summary>
     Private Sub SetContextMenu(ByVal MyMenu As ContextMenu, ByVal MyCell As MCell)
-        Select Case CType(MyCell.Editor, Object).GetType.Name
+        Select Case MyCell.Editor.GetType.Name
             Case "TextEditor"
                 Dim txt As New TextEditor
                 txt = TryCast(MyCell.Editor, TextEditor)
@@ -1266,9 +1266,9 @@ Public Class JalnorexMultiRowSheetController
     ''' </summary>
     Private Sub SetJalnorexContextMenu(ByVal CellPos As MPosition)
         Dim CurCellData As MCellManager = m_ManageTable(CellPos.MRow, CellPos.Column, CellPos.Row)
-        Dim EditorName As String = CType(m_MySheet(CellPos.MRow, _
+        Dim EditorName As String = m_MySheet(CellPos.MRow, _
                                                         CellPos.Column, _
-                                                        CellPos.Row).Editor, Object).GetType.Name
+                                                        CellPos.Row).Editor.GetType.Name
 
         CurCellData.LeftMenu = New System.Windows.Forms.MenuItem("左寄せ")
         CurCellData.LeftMenu.Enabled = False
@@ -1642,7 +1642,7 @@ Public Class JalnorexMultiRowSheetController
         Dim TargetCell As MCell = m_MySheet(CellPos.MRow, CellPos.Column, CellPos.Row)
 
         'エディタの取得
-        Select Case CType(TargetCell.Editor, Object).GetType.Name
+        Select Case TargetCell.Editor.GetType.Name
             Case "TextEditor"
                 Dim txt As TextEditor = TryCast(TargetCell.Editor, TextEditor)
                 TargetCell.Editor = txt
@@ -1898,12 +1898,12 @@ Public Class JalnorexMultiRowSheetController
         End If
 
         Dim CurCell As MCell = m_MySheet(MyMPosition.MRow, MyMPosition.Column, MyMPosition.Row)
-        Dim EditorName As String = CType(CurCell.Editor, Object).GetType.Name
+        Dim EditorName As String = CurCell.Editor.GetType.Name
         ' Cells that cannot take input, and every cell in a hidden MRow, are skipped by
         ' recursing from the cell just found.
         If (CurCell.CanActivate = False) Or _
         (CurCell.Enabled = False) Or _
-        (CType(CurCell.Editor, Object).GetType.Name = "LabelEditor") Or _
+        (CurCell.Editor.GetType.Name = "LabelEditor") Or _
         (m_MySheet.GetMRow(MyMPosition.MRow).Hidden = True) Or _
         (EditorName = "LabelEditor") Or _
         (EditorName = "LinkLabelEditor") Or _
@@ -2438,7 +2438,7 @@ Public Class JalnorexMultiRowSheetController
         Else
             Dim CurCell As MCell = m_MySheet.ActiveCell
             Dim CurEditor As GridEditor = CurCell.Editor
-            Select Case CType(CurEditor, Object).GetType.Name
+            Select Case CurEditor.GetType.Name
                 Case "ComboBoxEditor"
                     Return CType(CurEditor, ComboBoxEditor).DropDown
                 Case "SuperiorComboEditor"
@@ -2466,7 +2466,7 @@ Public Class JalnorexMultiRowSheetController
                 Dim CurCell As MCell
                 Dim Txt As Editors.NumberEditor
                 CurCell = m_MySheet.ActiveCell
-                If CType(CurCell.Editor, Object).GetType.Name = "NumberEditor" Then
+                If CurCell.Editor.GetType.Name = "NumberEditor" Then
                     Txt = CType(CurCell.Editor, NumberEditor)
                     Txt.SelectAll()
                 End If
@@ -2503,7 +2503,7 @@ Public Class JalnorexMultiRowSheetController
         Else
             curCell = m_MySheet(e.Position.MRow, e.Position.Column, e.Position.Row)
         End If
-        If CType(curCell.Editor, Object).GetType.Name = "ComboBoxEditor" Then
+        If curCell.Editor.GetType.Name = "ComboBoxEditor" Then
             If e.Name = CellNotifyEvents.NotifyChanged Then
                 Dim curEditor As ComboBoxEditor = CType(curCell.Editor, ComboBoxEditor)
                 ' Example: with MaxLength 4, "あいう" counts 6 bytes. The text is cut with MidB2
@@ -2519,7 +2519,7 @@ Public Class JalnorexMultiRowSheetController
                 End If
             End If
 
-        ElseIf CType(curCell.Editor, Object).GetType.Name = "MaskEditor" Then
+        ElseIf curCell.Editor.GetType.Name = "MaskEditor" Then
             If e.Name = CellNotifyEvents.NotifyChanged Then
                 '入力されたデータのバイト数計算
                 If m_IsSubstituteTextEditor = True Then

@@ -1113,7 +1113,7 @@ Private Sub SetEqualizeCell(ByVal CellPos As MPosition)
                     Sp = AnserStr.IndexOf(",")
                     If Sp > 0 Then
                         kLen = AnserStr.Remove(0, Sp + 1)
-                        m_iLengthCnt = m_iLengthCnt + NullReplace.NInt(CStr(kLen))
+                        m_iLengthCnt = m_iLengthCnt + NullReplace.NInt(kLen)
                     End If
                 Next
 
@@ -2498,29 +2498,29 @@ Public Sub SetDBValue(ByVal CellPos As MPosition, ByVal Value As Object)
     Select Case MyEditor.GetType.Name
         Case "TextEditor", "MaskEditor"
             If Value Is System.DBNull.Value Then
-                CType(MyCell, MCell).Text = Nothing
+                MyCell.Text = Nothing
             Else
-                CType(MyCell, MCell).Text = CType(Value, String)
+                MyCell.Text = CType(Value, String)
             End If
         Case "NumberEditor"
             If Value Is System.DBNull.Value Then
-                CType(MyCell, MCell).Value = Nothing
+                MyCell.Value = Nothing
             Else
-                CType(MyCell, MCell).Value = Value
+                MyCell.Value = Value
             End If
         Case "DateEditor"
             If TypeOf Value Is System.DBNull Then
-                CType(MyCell, MCell).Value = Nothing
+                MyCell.Value = Nothing
             ElseIf TypeOf Value Is System.DateTime Then
-                CType(MyCell, MCell).Value = New GrapeCity.Win.Input.DateTimeEx(CType(Value, DateTime))
+                MyCell.Value = New GrapeCity.Win.Input.DateTimeEx(CType(Value, DateTime))
             Else
-                CType(MyCell, MCell).Value = Nothing
+                MyCell.Value = Nothing
             End If
         Case Else
             If Value Is System.DBNull.Value Then
-                CType(MyCell, MCell).Value = Nothing
+                MyCell.Value = Nothing
             Else
-                CType(MyCell, MCell).Value = Value
+                MyCell.Value = Value
             End If
 
     End Select
@@ -2540,32 +2540,32 @@ Public Function GetDBValue(ByVal CellPos As MPosition) As Object
     Select Case MyEditor.GetType.Name
         Case "TextEditor"
             If Me.IsEqualizeText(CellPos) Then
-                Value = CType(Strings.RemoveSpace(CType(MyCell.Text, String)), Object)
+                Value = Strings.RemoveSpace(MyCell.Text)
             Else
-                Value = CType(MyCell.Text, Object)
+                Value = MyCell.Text
             End If
         Case "MaskEditor"
 
             If Me.IsCellSubstituteTextEditor(CellPos) Then
                 '均等割り時は、全てのスペースを取り除く
                 If IsEqualizeText(CellPos) Then
-                    Value = CType(Strings.RemoveSpace(CType(MyCell.Text, String)), Object)
+                    Value = Strings.RemoveSpace(MyCell.Text)
                 Else
-                    Value = CType(MyCell.Text, Object)
+                    Value = MyCell.Text
                 End If
             Else
 
-                If DirectCast(MyCell, MCell).Value Is Nothing Then
+                If MyCell.Value Is Nothing Then
                     Value = System.DBNull.Value
                 Else
-                    Value = DirectCast(MyCell, MCell).Value
+                    Value = MyCell.Value
                 End If
             End If
         Case Else
-            If DirectCast(MyCell, MCell).Value Is Nothing Then
+            If MyCell.Value Is Nothing Then
                 Value = System.DBNull.Value
             Else
-                Value = DirectCast(MyCell, MCell).Value
+                Value = MyCell.Value
             End If
     End Select
     Return Value
@@ -2583,7 +2583,7 @@ End Function
 Public Sub SetCalculateValue(ByVal CellPos As MPosition, ByVal Value As Decimal)
     Dim MyCell As MCell = m_MySheet(CellPos.MRow, CellPos.Column, CellPos.Row)
     Dim MyEditor As GridEditor = MyCell.Editor
-    CType(MyCell, MCell).Value = Value
+    MyCell.Value = Value
 End Sub
 ''' <summary>
 ''' 計算結果取得
@@ -2595,10 +2595,10 @@ Public Function GetCalculateValue(ByVal CellPos As MPosition) As Decimal
     Dim MyCell As MCell = m_MySheet(CellPos.MRow, CellPos.Column, CellPos.Row)
     Dim MyEditor As GridEditor = MyCell.Editor
     ' An empty cell reads as 0; a value that does not convert to Decimal throws.
-    If DirectCast(MyCell, MCell).Value Is Nothing Then
+    If MyCell.Value Is Nothing Then
         Return 0D
     Else
-        Return CType(DirectCast(MyCell, MCell).Value, Decimal)
+        Return CType(MyCell.Value, Decimal)
     End If
 End Function
 #End Region

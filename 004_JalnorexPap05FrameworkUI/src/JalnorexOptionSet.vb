@@ -53,7 +53,7 @@ Public Class JalnorexOptionSet
         ' Item help mode is switched on for the owning form before the help is shown.
         HelpController.Instance.SetItemHelpMode(Me.FindForm())
         If m_HelpControl Is Nothing Then
-            HelpController.Instance.ShowItemHelp(CType(Me, Control))
+            HelpController.Instance.ShowItemHelp(Me)
         Else
             HelpController.Instance.ShowItemHelp(m_HelpControl)
         End If
@@ -69,7 +69,7 @@ Public Class JalnorexOptionSet
         ' not change.
         If HelpController.Instance.IsItemHelp Then
             If m_HelpControl Is Nothing Then
-                HelpController.Instance.ShowItemHelp(CType(Me, Control))
+                HelpController.Instance.ShowItemHelp(Me)
             Else
                 HelpController.Instance.ShowItemHelp(m_HelpControl)
             End If

@@ -39,7 +39,7 @@ Public Class JalnorexPictureBox
         ' The help target replaces normal mouse handling while item help mode is on.
         If HelpController.Instance.IsItemHelp Then
             If m_HelpControl Is Nothing Then
-                HelpController.Instance.ShowItemHelp(CType(Me, Control))
+                HelpController.Instance.ShowItemHelp(Me)
             Else
                 HelpController.Instance.ShowItemHelp(m_HelpControl)
             End If

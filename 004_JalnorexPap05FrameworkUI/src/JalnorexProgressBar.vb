@@ -50,7 +50,7 @@ Public Class JalnorexProgressBar
         ' When no help control is set, help is shown for the progress bar itself.
         If HelpController.Instance.IsItemHelp Then
             If m_HelpControl Is Nothing Then
-                HelpController.Instance.ShowItemHelp(CType(Me, Control))
+                HelpController.Instance.ShowItemHelp(Me)
             Else
                 HelpController.Instance.ShowItemHelp(m_HelpControl)
             End If

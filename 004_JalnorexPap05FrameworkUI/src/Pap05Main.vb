@@ -685,7 +685,7 @@ Public Class Pap05Main
         '-----------------------------------------------
         Dim flw As FwkExclusionLogicGW = New FwkExclusionLogicGW
         Dim myUC As UserContextData
-        myUC = CType(pf.UserContext, UserContextData)
+        myUC = pf.UserContext
         flw.ClearMyExclusion(myUC)
 
         ' 前回のデバッグログを削除
