@@ -55,8 +55,7 @@ Partial Public Class FwkHelpLogic
     Public Function GetKinoKyokaDispManageInfo(ByVal userContext As UserContextData) As DataSet
         Dim dac As New FwkKinoKyokaDispManageInfoDac
         ' Rows are read per office and per user.
-        Dim ds As DataSet = dac.GetKinoKyokaDispManageInfo(userContext.JimushoID, userContext.User.UserID, Nothing, Nothing, 0)
-        Return ds
+        Return dac.GetKinoKyokaDispManageInfo(userContext.JimushoID, userContext.User.UserID, Nothing, Nothing, 0)
     End Function
 
     ''' <summary>

@@ -184,8 +184,7 @@ Public Class FwkLoginLogic
         'SELECT
         Dim Dac As SystemInfoDac = New SystemInfoDac()
         Dim SystemInfoDs As DataTable = Dac.GetSystemInfo(usercontext.JimushoID, Nothing, Nothing, 0).Tables("Systeminfo")
-        Dim ePAPSetupFlg As Boolean = NullReplace.NBool(SystemInfoDs.Rows(0).Item("ePAPSetupFlg"))
-        Return ePAPSetupFlg
+        Return NullReplace.NBool(SystemInfoDs.Rows(0).Item("ePAPSetupFlg"))
     End Function
 
     ''' <summary>
@@ -219,8 +218,7 @@ Public Class FwkLoginLogic
         'SELECT
         Dim Dac As SystemInfoDac = New SystemInfoDac()
         Dim SystemInfoDs As DataTable = Dac.GetSystemInfo("Jalnorex00", Nothing, Nothing, 0).Tables("Systeminfo")
-        Dim DwldSetupFlg As Boolean = NullReplace.NBool(SystemInfoDs.Rows(0).Item("DwldSetupFlg"))
-        Return DwldSetupFlg
+        Return NullReplace.NBool(SystemInfoDs.Rows(0).Item("DwldSetupFlg"))
     End Function
 
     ''' <summary>

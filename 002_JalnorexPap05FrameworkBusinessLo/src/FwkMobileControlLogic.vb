@@ -79,8 +79,7 @@ Public Class FwkMobileControlLogic
     Public Function GetCheckOutListAll(ByVal UserContext As UserContextData) As DataSet
         ' Lists the clients checked out by every user in the current office.
         Dim MobileDac As New MobileControlDac
-        Dim MobileDs As DataSet = MobileDac.SelectMobileControl(UserContext.JimushoID, Nothing, Nothing, 0)
-        Return MobileDs
+        Return MobileDac.SelectMobileControl(UserContext.JimushoID, Nothing, Nothing, 0)
     End Function
 
     ''' <summary>
@@ -175,8 +174,7 @@ Public Class FwkMobileControlLogic
                                 ByVal JimushoID As String, _
                                 ByVal UserID As String) As Boolean
         Dim userDac As New UserInfoDac
-        Dim result As Boolean = userDac.GetMobileState(JimushoID, UserID, Nothing, Nothing, 0)
-        Return result
+        Return userDac.GetMobileState(JimushoID, UserID, Nothing, Nothing, 0)
     End Function
 
     ''' <summary>

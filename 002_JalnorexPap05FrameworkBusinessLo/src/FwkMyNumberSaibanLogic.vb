@@ -27,8 +27,7 @@ Public Class FwkMyNumberSaibanLogic
         ' The number comes from MyNumberSaibanDac on the caller's connection and transaction,
         ' so it commits or rolls back with the caller's other work.
         Dim da As MyNumberSaibanDac = New MyNumberSaibanDac()
-        Dim maxID As Integer = da.GetNumber(userContext, con, trans)
-        Return maxID
+        Return da.GetNumber(userContext, con, trans)
     End Function
 
     ''' <summary>
@@ -45,8 +44,7 @@ Public Class FwkMyNumberSaibanLogic
         ' Same as GetNumber, but the number is drawn from the log sequence for the given
         ' nendo, on the caller's connection and transaction.
         Dim da As MyNumberSaibanDac = New MyNumberSaibanDac()
-        Dim maxID As Integer = da.GetLogNumber(userContext, nendo, con, trans)
-        Return maxID
+        Return da.GetLogNumber(userContext, nendo, con, trans)
     End Function
 
     ''' <summary>

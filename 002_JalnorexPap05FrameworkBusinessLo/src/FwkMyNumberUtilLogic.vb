@@ -1047,8 +1047,7 @@ Public Class FwkMyNumberUtilLogic
     ''' <returns>存在するかどうか</returns>
     ''' <remarks></remarks>
     Public Function IsInputAuthiID(ByVal userContext As UserContextData) As Boolean
-        Dim result As Boolean = New MyNumberUtilDac().IsInputAuthiID(userContext.JimushoID)
-        Return result
+        Return New MyNumberUtilDac().IsInputAuthiID(userContext.JimushoID)
     End Function
 
 #End Region

@@ -125,14 +125,12 @@ Public Class ScanSnapCommonUtil
                 ' is missing.
                 Dim regKeyUser As String = "Software\JalnorexSoftware\" + _regBaseSubKey + addKey
                 'HKEY_CURRENT_USERのサブキーを開く
-                Dim regKeySystemUser As RegistryKey = Registry.CurrentUser.OpenSubKey(regKeyUser, False)
-                Return regKeySystemUser
+                Return Registry.CurrentUser.OpenSubKey(regKeyUser, False)
             '書込み
             Case 1
                 Dim regKeyUser As String = "Software\JalnorexSoftware\" + _regBaseSubKey + addKey
                 'HKEY_CURRENT_USERのサブキーを開く
-                Dim regKeySystemUser As RegistryKey = Registry.CurrentUser.CreateSubKey(regKeyUser)
-                Return regKeySystemUser
+                Return Registry.CurrentUser.CreateSubKey(regKeyUser)
         End Select
         Return Nothing
     End Function

@@ -158,8 +158,7 @@ Public Class HelpController
         frm.Hide()
         ' The prefix depends on IsSystem and is joined by plain concatenation; no separator is
         ' added.
-        Dim jpcmm As String = PathInfo.GetHelpChmPath(data.IsSystem)
-        Me.ShowHelp(frm, jpcmm & data.HelpNamespace, data.Helpcontext)
+        Me.ShowHelp(frm, PathInfo.GetHelpChmPath(data.IsSystem) & data.HelpNamespace, data.Helpcontext)
         frm.Dispose()
         frm = Nothing
         ' Item help is one-shot: the mode ends after each topic is shown.
@@ -188,8 +187,7 @@ Public Class HelpController
 
         Dim frm As FormBase = New FormBase
         frm.Hide()
-        Dim jpcmm As String = PathInfo.GetHelpChmPath(data.IsSystem)
-        Me.ShowHelp(frm, jpcmm & data.HelpNamespace, data.Helpcontext)
+        Me.ShowHelp(frm, PathInfo.GetHelpChmPath(data.IsSystem) & data.HelpNamespace, data.Helpcontext)
         frm.Dispose()
         frm = Nothing
         ClearItemHelpMode(TargetForm)
@@ -207,8 +205,7 @@ Public Class HelpController
 
         Dim frm As FormBase = New FormBase
         frm.Hide()
-        Dim jpcmm As String = PathInfo.GetHelpChmPath(data.IsSystem)
-        Me.ShowHelp(frm, jpcmm & data.HelpNamespace, data.Helpcontext)
+        Me.ShowHelp(frm, PathInfo.GetHelpChmPath(data.IsSystem) & data.HelpNamespace, data.Helpcontext)
         frm.Dispose()
         frm = Nothing
 

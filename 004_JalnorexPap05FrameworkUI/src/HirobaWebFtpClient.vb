@@ -560,10 +560,9 @@ Partial Public Class HirobaWebFtpClient
     'status変化の通知メッセージは以下の内容を含んでいる
     '総容量 進捗％ ダウンロード済容量 所要時間 平均速度 最大速度 最小速度 ステータス
     Private Sub OnBProgress(ByVal s As String)
-        Dim stsm As String = s
         ' Only the first space-separated field is used, with any % removed. Convert.ToInt64 throws
         ' if that field is not an integer. Upload and download report it the same way.
-        Dim sarr As String() = stsm.Split(New [Char]() {" "c})
+        Dim sarr As String() = s.Split(New [Char]() {" "c})
         If m_ExecMode = ExecMode.DL Then
             'Downloadのとき
             RaiseEvent OnFtpProgressEventHandler(Me, New FtpEventArgs(Convert.ToInt64(sarr(0).Replace("%", ""))))

@@ -1169,10 +1169,8 @@ Partial Public Class JalnorexGuideForm2
 
     Private Sub putToolTipLabelSub2(ByVal shti As String)
 
-        Dim bufferst As String = shti
-
         '文字列から表示対象文字列を抽出
-        Dim shtritu() As String = bufferst.Split(CChar(shti.Substring(shti.Length - 1)))
+        Dim shtritu() As String = shti.Split(CChar(shti.Substring(shti.Length - 1)))
         ' The last character of the key is its delimiter, so splitting on it gives the index
         ' digits, the cell text and an empty tail, and element 1 is the text. Example: "15,ABC,"
         ' splits into "15", "ABC" and "".

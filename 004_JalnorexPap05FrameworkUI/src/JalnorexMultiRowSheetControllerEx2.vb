@@ -2445,8 +2445,7 @@ Public Class JalnorexMultiRowSheetControllerEx2
             If TypeOf Value Is System.DBNull Then
                 MyMCell.Value = Nothing
             ElseIf TypeOf Value Is Date Then
-                Dim pkosa As New GrapeCity.Win.Input.DateTimeEx(CType(Value, Date))
-                MyMCell.Value = pkosa
+                MyMCell.Value = New GrapeCity.Win.Input.DateTimeEx(CType(Value, Date))
             Else
                 MyMCell.Value = Nothing
             End If

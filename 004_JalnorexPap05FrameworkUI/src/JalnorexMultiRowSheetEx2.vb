@@ -684,8 +684,7 @@ Public Class JalnorexMultiRowSheetEx2
             If Controller.IsComboDropDown() Then
                 'ComboBox Cell's DropDown List Shown
 
-                Dim SendKey As KeyEventArgs = New KeyEventArgs(Keys.Enter)
-                MyBase.OnKeyDown(SendKey)
+                MyBase.OnKeyDown(New KeyEventArgs(Keys.Enter))
                 Return
 
 

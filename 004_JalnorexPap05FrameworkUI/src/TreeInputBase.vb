@@ -613,8 +613,7 @@ NEXTUSERCONTROL:
             Me.NodeInfoCollection.Add(nodeInfo)
 
             ' 子要素が有る場合 -> 再起呼出し
-            Dim jnodes As Infragistics.Win.UltraWinTree.TreeNodesCollection = node.Nodes
-            MakeNodeInfoCollection(jnodes)
+            MakeNodeInfoCollection(node.Nodes)
         Next
 
 

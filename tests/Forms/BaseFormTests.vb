@@ -41,8 +41,7 @@ Namespace Forms
 
         <Fact>
         Public Sub AClientIsChosenByItsNumberUnlessItIsCheckedOutToMobile()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             RunSql("Pap05DB", "DELETE FROM T_FwkMobileControl WHERE JimushoID = 'Jalnorex00'")
             RunSql("Pap05DB", "INSERT INTO T_FwkMobileControl (JimushoID, KomonsakiID, UserID, CheckOutTime) VALUES ('Jalnorex00', '00001', 'u1', '2030-01-01')")
             Dim refusal As String = Nothing

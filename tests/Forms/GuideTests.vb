@@ -66,8 +66,7 @@ Namespace Forms
 
         <Fact>
         Public Sub TheBankSearchPutsThePickedBankIntoTheNextFieldOnEnter()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim target As New JalnorexTextEditor With {.Name = "txtBankCode", .TabIndex = 0}
             Dim bankName As New JalnorexTextEditor With {.Name = "txtBankName", .TabIndex = 1, .Top = 30}
             owner.Controls.AddRange({target, bankName})
@@ -117,8 +116,7 @@ Namespace Forms
 
         <Fact>
         Public Sub EnterOnATextThatMatchesNoBankClosesTheSearchWithoutAPick()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim target As New JalnorexTextEditor With {.Name = "txtBankCode", .TabIndex = 0, .Text = "1"}
             Dim bankName As New JalnorexTextEditor With {.Name = "txtBankName", .TabIndex = 1, .Top = 30}
             owner.Controls.AddRange({target, bankName})

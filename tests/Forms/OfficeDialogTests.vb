@@ -104,8 +104,7 @@ Namespace Forms
 
         <Fact>
         Public Sub AnInvitationPasswordShorterThanSixCharactersIsRefused()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim refusal As String = Nothing
             Try
                 WhenShown(Of frmFwkInvitation)(Sub(f)

@@ -13,8 +13,7 @@ Namespace Forms
 
         <Fact>
         Public Sub TheProgressDialogShowsOnItsOwnThreadAndReportsACancel()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim cancelled As Boolean = False
             Try
                 Dim progress As New JalnorexProgressDialog With {.Maximum = 10, .UseCancel = True, .Title = "処理中"}

@@ -11,8 +11,7 @@ Namespace Forms
 
         <Fact>
         Public Sub APostalCodeSearchHandsBackTheCodeOfTheAddressPicked()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim target As New TextBox With {.Name = "txtZip"}
             owner.Controls.Add(target)
             Try
@@ -35,8 +34,7 @@ Namespace Forms
 
         <Fact>
         Public Sub TheCorporateNumberSearchAsksForANameAndHandsBackTheNumberPicked()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim holder As New FwkHojinNumberDataHolder With {.KeyCompanyName = "", .KeyAddress = ""}
             Dim asked As String = Nothing, count As String = Nothing
             Try
@@ -66,8 +64,7 @@ Namespace Forms
 
         <Fact>
         Public Sub TheClientBoxNeedsTheClientsBoxID()
-            Dim uc As UserContextData = Context()
-            Dim owner As FormBase = OwnerForm(uc)
+            Dim owner As FormBase = OwnerForm(Context())
             Dim refusal As String = Nothing
             Try
                 WhenShown(Of frmFwkLibSelect)(Sub(f) Click(f, "btnKomonsakiBox"))
