@@ -27,8 +27,8 @@ Public Class FwkMobileControlLogic
         ' querying. CInt throws if the setting is not numeric. Both comparisons are always
         ' evaluated because Or does not short-circuit.
         If CInt(RegUtil.GetSettingString("LocalType", _
-                            "SystemInfo")) = 3 Or CInt(RegUtil.GetSettingString("LocalType", _
-                            "SystemInfo")) = 2 Then Return False
+                            "SystemInfo")) = FwkConst.LocalType.Mobile Or CInt(RegUtil.GetSettingString("LocalType", _
+                            "SystemInfo")) = FwkConst.LocalType.Local Then Return False
         Dim MobileDac As New MobileControlDac
         Dim MobileDs As DataSet = MobileDac.SelectMobileControlKomon(UserContext.JimushoID, _
                                                                      KomonsakiID, Nothing, Nothing, 0)

@@ -266,21 +266,21 @@ Partial Public Class JalnorexGuideForm
 
         Dim gridTemplate As New GrapeCity.Win.ElTabelle.Template(4, 1, 1, 1)
         gridTemplate.ColumnHeaders.Merge(New GrapeCity.Win.ElTabelle.TRange(0, 0, 0, 0))
-        gridTemplate.ColumnHeaders(0, 0).Caption = ""
-        gridTemplate.ColumnHeaders(1, 0).Caption = ""
-        gridTemplate.ColumnHeaders(2, 0).Caption = "コード"
-        gridTemplate.ColumnHeaders(3, 0).Caption = "名称"
-        gridTemplate.ColumnHeaders(1, 0).Caption = ""
-        gridTemplate.ColumnHeaders(2, 0).Caption = "コード"
-        gridTemplate.ColumnHeaders(3, 0).Caption = "名称"
+        gridTemplate.ColumnHeaders(ConstNarrowNameColumnIndex, 0).Caption = ""
+        gridTemplate.ColumnHeaders(ConstNarrowCodeColumnIndex, 0).Caption = ""
+        gridTemplate.ColumnHeaders(ConstCodeColumnIndex, 0).Caption = "コード"
+        gridTemplate.ColumnHeaders(ConstNameColumnIndex, 0).Caption = "名称"
+        gridTemplate.ColumnHeaders(ConstNarrowCodeColumnIndex, 0).Caption = ""
+        gridTemplate.ColumnHeaders(ConstCodeColumnIndex, 0).Caption = "コード"
+        gridTemplate.ColumnHeaders(ConstNameColumnIndex, 0).Caption = "名称"
         gridTemplate.ColumnHeaders.BackColor = Me.BackColor
         gridTemplate.RowHeaders.Visible = False
 
         gridTemplate.Cells.Merge(New GrapeCity.Win.ElTabelle.TRange(0, 0, 0, 0))
-        gridTemplate.Cells(0, 0).DataField = ConstNarrowNameColumnName
-        gridTemplate.Cells(1, 0).DataField = ConstNarrowCodeColumnName
-        gridTemplate.Cells(2, 0).DataField = ConstCodeColumnName
-        gridTemplate.Cells(3, 0).DataField = ConstNameColumnName
+        gridTemplate.Cells(ConstNarrowNameColumnIndex, 0).DataField = ConstNarrowNameColumnName
+        gridTemplate.Cells(ConstNarrowCodeColumnIndex, 0).DataField = ConstNarrowCodeColumnName
+        gridTemplate.Cells(ConstCodeColumnIndex, 0).DataField = ConstCodeColumnName
+        gridTemplate.Cells(ConstNameColumnIndex, 0).DataField = ConstNameColumnName
 
         ' The two narrow columns are bound but zero width, so GetActiveGuideData can read them
         ' while only code and name are shown.

@@ -3146,10 +3146,10 @@ Public Class JalnorexSheetControllerEx
                 Dim sf As New StringFormat
                 Dim sf_width As Single = g.MeasureString(shti, m_MySheet.Item(iCol, CellRange.BottomRow).Font, m_MySheet.Width, sf).Width
 
-                ' Text that fits in its column, less 4 pixels, and in the sheet space to the
-                ' right, less 8 pixels, gets no tooltip.
-                If sf_width < m_MySheet.Columns(iCol).Width - 4 _
-                    And sf_width < m_MySheet.ClientSize.Width - (fc_width - 1) - 8 Then
+                ' Text that fits in its column, less SIZE_AJUSTMENT pixels, and in the sheet space
+                ' to the right, less twice that, gets no tooltip.
+                If sf_width < m_MySheet.Columns(iCol).Width - SIZE_AJUSTMENT _
+                    And sf_width < m_MySheet.ClientSize.Width - (fc_width - 1) - SIZE_AJUSTMENT * 2 Then
                     shti = String.Empty
                 Else
                     ' The key is column and row digits followed by the text between two

@@ -95,7 +95,7 @@ Namespace Forms
                                              box.Text = "abcd"
                                              Click(f, "btnOK")
                                          End Sub)
-            Dim result As InputBoxDataHolder = UIUtil.ShowInputBox("名称", "入力", "abc", 1)
+            Dim result As InputBoxDataHolder = UIUtil.ShowInputBox("名称", "入力", "abc", InputBoxModeEnum.SingleLine)
             Assert.True(AllStepsRan())
             Assert.Equal(DialogResult.OK, result.ResultData)
             Assert.Equal("abcd", result.InputText)
