@@ -95,7 +95,7 @@ Public Class JalnorexDssMenu
 
 
     '-------#Region " Load([メニューボタン]のロード)"
-    Private Sub JalnorexDssMenu2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub JalnorexDssMenu_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.DesignMode = True Then Exit Sub
 
         If Me.Parent Is Nothing Then
@@ -185,7 +185,7 @@ Public Class JalnorexDssMenu
 #Region " コントロールリサイズ制御 "
 
 #Region " コントロールがリサイズされた場合のコントロールの拡大縮小計算 "
-    Private Sub JalnorexDssMenu2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub JalnorexDssMenu_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
         Dim s As System.Drawing.Size
         ' Example: 284x64 resized to 426x96 gives R = T = 1.5, so each button goes from 128x26 to

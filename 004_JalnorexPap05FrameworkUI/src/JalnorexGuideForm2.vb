@@ -145,7 +145,7 @@ Partial Public Class JalnorexGuideForm2
         End Get
     End Property
 
-    Private Sub JalnorexZaimuGuideForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub JalnorexGuideForm2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'シートHeaderClick で行ソート
         If m_isHeaderSort Then
@@ -1170,11 +1170,11 @@ Partial Public Class JalnorexGuideForm2
     Private Sub putToolTipLabelSub2(ByVal shti As String)
 
         '文字列から表示対象文字列を抽出
-        Dim shtritu() As String = shti.Split(CChar(shti.Substring(shti.Length - 1)))
+        Dim keyParts() As String = shti.Split(CChar(shti.Substring(shti.Length - 1)))
         ' The last character of the key is its delimiter, so splitting on it gives the index
         ' digits, the cell text and an empty tail, and element 1 is the text. Example: "15,ABC,"
         ' splits into "15", "ABC" and "".
-        guideTipLabel.Text = shtritu(1)
+        guideTipLabel.Text = keyParts(1)
 
         '折り返しテキストにならないよう設定
         guideTipLabel.WrapText = False
@@ -1197,7 +1197,7 @@ Partial Public Class JalnorexGuideForm2
             ' Text is measured 8 px narrower than the label and the height gets 4 px added.
             ' Example: a 200 px label measures at 192, and a measured height of 30.4 becomes 30 +
             ' 4 = 34.
-            Dim measureResultSize As SizeF = measureCompatibleGraphics.MeasureString(shtritu(1), guideTipLabel.Font, guideTipLabel.Width - 8, measureStringFormat)
+            Dim measureResultSize As SizeF = measureCompatibleGraphics.MeasureString(keyParts(1), guideTipLabel.Font, guideTipLabel.Width - 8, measureStringFormat)
             guideTipLabel.Height = CInt(measureResultSize.Height) + 4
             measureCompatibleGraphics.Dispose()
         End If

@@ -1098,16 +1098,16 @@ Private Sub SetEqualizeCell(ByVal CellPos As MPosition)
                 Dim m_iLengthCnt As Integer
 
                 m_iLengthCnt = 0
-                Dim m_splitan() As String
+                Dim maskSegments() As String
                 Dim ansiStr As String
                 Dim AnserStr As String
                 ansiStr = MaskCell.Format.Pattern
                 ' For a mask, the limit is summed over the segments split at '}', taking the
                 ' part after the first comma of each. A segment with no comma, or with its
                 ' comma at position 0, adds nothing.
-                m_splitan = ansiStr.Split("}"c)
+                maskSegments = ansiStr.Split("}"c)
 
-                For Each AnserStr In m_splitan
+                For Each AnserStr In maskSegments
                     Dim Sp As Integer
                     Dim kLen As String
                     Sp = AnserStr.IndexOf(",")

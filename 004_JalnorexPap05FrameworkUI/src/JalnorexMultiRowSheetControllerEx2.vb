@@ -775,11 +775,11 @@ Public Class JalnorexMultiRowSheetControllerEx2
                 ' whose first comma is after index 0 contributes NullReplace.NInt of the text
                 ' after that comma. Pieces without a comma add nothing.
                 Dim mstr() As String = msEd.Format.Pattern.Split("}")
-                Dim mstrm As Integer
+                Dim commaIndex As Integer
                 For Each str As String In mstr
-                    mstrm = str.IndexOf(",")
-                    If mstrm > 0 Then
-                        msEl += NullReplace.NInt(str.Remove(0, mstrm + 1))
+                    commaIndex = str.IndexOf(",")
+                    If commaIndex > 0 Then
+                        msEl += NullReplace.NInt(str.Remove(0, commaIndex + 1))
                     End If
                 Next
 
@@ -3014,13 +3014,13 @@ Public Class JalnorexMultiRowSheetControllerEx2
             Dim maskEd As Editors.MaskEditor = DirectCast(cell.Editor, Editors.MaskEditor)
             Dim msEl As Integer = 0
             Dim mstr() As String = maskEd.Format.Pattern.Split("}")
-            Dim mstrm As Integer
+            Dim commaIndex As Integer
             For Each str As String In mstr
-                mstrm = str.IndexOf(",")
-                If mstrm > 0 Then
+                commaIndex = str.IndexOf(",")
+                If commaIndex > 0 Then
 
                     'SplitされたものからMaxLengthを取得する。
-                    msEl += NullReplace.NInt(str.Remove(0, mstrm + 1))
+                    msEl += NullReplace.NInt(str.Remove(0, commaIndex + 1))
 
                 End If
 

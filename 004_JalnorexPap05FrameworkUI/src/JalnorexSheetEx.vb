@@ -1240,7 +1240,7 @@ Public Class JalnorexSheetEx
     ''</summary>
     ''<param name="sender">イベント発生オブジェクト</param>
     ''<param name="e">イベントオブジェクト</param>
-    Private Sub JalnorexMultiRowSheetEx_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MyBase.MouseWheel
+    Private Sub JalnorexSheetEx_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MyBase.MouseWheel
         'ツールチップラベル有効、かつ表示データを持つ場合
         If UseToolTip And MaxRows > 0 Then
             ' カスタムツールチップ有効、かつカスタムツールチップラベルデータの数が1以上なら
@@ -1261,7 +1261,7 @@ Public Class JalnorexSheetEx
     ''</summary>
     ''<param name="sender">イベント発生オブジェクト</param>
     ''<param name="e">イベントオブジェクト</param>
-    Private Sub JalnorexMultiRowSheetEx_Scroll(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Scroll
+    Private Sub JalnorexSheetEx_Scroll(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Scroll
         ' The guide is closed on scroll and on mouse leave, so it does not stay over a position
         ' the pointer is no longer on.
         Controller.guideTipClose()

@@ -407,7 +407,7 @@ Imports Jalnorex.Pap05.Framework.Library
             target = ""
         End If
         Dim result(2) As String
-        Dim slitar() As String = target.Split("-"c)
+        Dim telParts() As String = target.Split("-"c)
 
         result(0) = String.Empty
         result(1) = String.Empty
@@ -415,8 +415,8 @@ Imports Jalnorex.Pap05.Framework.Library
         ' Only the first three hyphen-separated parts are used and extra parts are dropped. With
         ' no hyphen, everything goes to Tel1. "0312345678" becomes Tel1 "03123", because Tel1
         ' keeps at most 5 digits.
-        For i As Integer = 0 To Math.Min(slitar.Length, result.Length) - 1
-            result(i) = slitar(i)
+        For i As Integer = 0 To Math.Min(telParts.Length, result.Length) - 1
+            result(i) = telParts(i)
         Next
 
         Return result

@@ -686,8 +686,8 @@ Public Class MenuBase
                     ' Only the first dot-separated part of the highest revision is compared. For
                     ' example, "25.1" gives 25 and enables F3, while "24.9" gives 24 and leaves it
                     ' off.
-                    Dim snNKY As String() = Split(vcollect.MaxVersionData.Revision, ".")
-                    If 24 < NullReplace.NInt(snNKY.GetValue(0)) Then
+                    Dim revisionParts As String() = Split(vcollect.MaxVersionData.Revision, ".")
+                    If 24 < NullReplace.NInt(revisionParts.GetValue(0)) Then
                         isFunctionKey = True
                     End If
                 End If

@@ -683,10 +683,10 @@ Public Class Pap05Main
         '-----------------------------------------------
         '排他制御一覧初期処理（強制処理） 2014/01/30
         '-----------------------------------------------
-        Dim flw As FwkExclusionLogicGW = New FwkExclusionLogicGW
+        Dim exclusionGW As FwkExclusionLogicGW = New FwkExclusionLogicGW
         Dim myUC As UserContextData
         myUC = pf.UserContext
-        flw.ClearMyExclusion(myUC)
+        exclusionGW.ClearMyExclusion(myUC)
 
         ' 前回のデバッグログを削除
         Dim controller As New FwkProcessLoggingLogicGW()
@@ -869,7 +869,7 @@ Public Class Pap05Main
 
         End If
 
-        flw.ClearMyExclusion(myUC)
+        exclusionGW.ClearMyExclusion(myUC)
 
         JuyoInfoWatcher.Instance.Dispose()
         System.Threading.Thread.Sleep(300)

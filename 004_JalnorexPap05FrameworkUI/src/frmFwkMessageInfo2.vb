@@ -424,7 +424,7 @@ Public Class frmFwkMessageInfo2
 
     End Sub
 
-    Private Sub frmNewMessageBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmFwkMessageInfo2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The attached exception is logged once, when the dialog loads.
         If myException IsNot Nothing Then
