@@ -491,22 +491,10 @@ Public Class JalnorexComboEditor
         If m_LengthAsByte Then
             Dim sjisEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding("shift-jis")
             If sjisEnc.GetByteCount(myText) > m_MaxLength Then
-                Dim sjisBytes As Byte() = sjisEnc.GetBytes(myText)
                 ' Keeps the whole characters that fit in the first MaxLength bytes. Example:
                 ' with MaxLength 4, "ABあい" is 6 Shift_JIS bytes, so the first 4 bytes give "ABあ";
                 ' with MaxLength 3 it gives "AB".
-                Dim newSjisBytes() As Byte = New Byte(m_MaxLength - 1) {}
-
-                For i As Integer = 0 To m_MaxLength - 1
-                    newSjisBytes(i) = sjisBytes(i)
-                Next
-
-                Dim keepLength As Integer = myText.Length
-                Do While sjisEnc.GetByteCount(myText.Substring(0, keepLength)) > m_MaxLength
-                    keepLength -= 1
-                Loop
-
-                MyBase.Text = sjisEnc.GetString(newSjisBytes, 0, sjisEnc.GetByteCount(myText.Substring(0, keepLength)))
+                MyBase.Text = Jalnorex.Pap05.Framework.Library.Strings.MidB(myText, 1, m_MaxLength)
                 Exit Sub
             End If
         Else
