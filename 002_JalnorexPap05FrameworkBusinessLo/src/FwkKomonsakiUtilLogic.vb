@@ -368,6 +368,12 @@ Public Class FwkKomonsakiUtilLogic
                     End If
 
                     ZennenNaibuID = CInt(DataResult)
+                    If ZennenNaibuID = NowNaibuID Then
+                        Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException( _
+                            "有効な顧問先が取得出来ませんでした。", _
+                            New System.Exception("顧問先情報で内部IDと前年度内部IDが一致しています。内部ID = " & CStr(ZennenNaibuID)) _
+                        )
+                    End If
 
                     NowNaibuID = CInt(DataResult)
 
@@ -1854,6 +1860,12 @@ Public Class FwkKomonsakiUtilLogic
                     End If
 
                     TargetNaibuID = CInt(DataResult)
+                    If TargetNaibuID = NowNaibuID Then
+                        Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException( _
+                            "有効な顧問先が取得出来ませんでした。", _
+                            New System.Exception("顧問先情報で内部IDと前年度内部IDが一致しています。内部ID = " & CStr(TargetNaibuID)) _
+                        )
+                    End If
 
                     NengetsuDate = KomonsakiUtilDac.GetSubSystemNendo(DbCon, Trans, UserContext.JimushoID, TargetNaibuID, TargetSubSystemID)
                     If NengetsuDate.Tables(0).Rows.Count <= 0 Then
@@ -1951,6 +1963,12 @@ Public Class FwkKomonsakiUtilLogic
                     If DataResult Is DBNull.Value Then
                         Exit Do
                     End If
+                    If CInt(DataResult) = NowNaibuID Then
+                        Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException( _
+                            "有効な顧問先が取得出来ませんでした。", _
+                            New System.Exception("顧問先情報で内部IDと前年度内部IDが一致しています。内部ID = " & CStr(CInt(DataResult))) _
+                        )
+                    End If
 
                     NowNaibuID = CInt(DataResult)
 
@@ -2043,6 +2061,12 @@ Public Class FwkKomonsakiUtilLogic
                     DataResult = KomonsakiUtilDac.GetZennenNaibuID(DbCon, Trans, UserContext.JimushoID, NowNaibuID)
                     If DataResult Is DBNull.Value Then
                         Exit Do
+                    End If
+                    If CInt(DataResult) = NowNaibuID Then
+                        Throw New Jalnorex.Pap05.Framework.Library.Pap05DBException( _
+                            "有効な顧問先が取得出来ませんでした。", _
+                            New System.Exception("顧問先情報で内部IDと前年度内部IDが一致しています。内部ID = " & CStr(CInt(DataResult))) _
+                        )
                     End If
 
                     ' Example: A, B and C chain back, with the data test True for A and B and

@@ -108,8 +108,14 @@ Public Class KomonsakiTests
     Public Sub AYearNamingItselfAsItsPriorYearIsReported()
         RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 4 WHERE NaibuID = 4")
         Try
-            Dim ex = Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() New FwkKomonsakiUtilLogic().GetValidNaibuID(Context(subSystemID:="Nen"), 4))
+            Dim logic As New FwkKomonsakiUtilLogic
+            Dim ex = Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() logic.GetValidNaibuID(Context(subSystemID:="Nen"), 4))
             Assert.Equal("有効な顧問先が取得出来ませんでした。", ex.Message)
+            ' the walks that can run on a caller's transaction report it too
+            Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() logic.GetValidNaibuIDUsingTransfer(Context(subSystemID:="Nen"), 4, Nothing, Nothing))
+            Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() logic.GetValidNaibuIDUsingTransfer2(Context(subSystemID:="Nen"), 4, Nothing, Nothing))
+            Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() logic.GetTransferTargetNaibuID(Context(), 4, "Nen", Nothing, Nothing))
+            Assert.Throws(Of Jalnorex.Pap05.Framework.Library.Pap05DBException)(Function() logic.GetTransferTargetNaibuID2(Context(), 4, "Nen", Nothing, Nothing))
         Finally
             RunSql("Pap05DB", "UPDATE M_CmmKomonsakiInfo SET ZennenNaibuID = 3 WHERE NaibuID = 4")
         End Try
