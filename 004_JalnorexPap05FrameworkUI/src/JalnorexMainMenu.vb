@@ -58,14 +58,16 @@ Partial Public Class JalnorexMainMenu
 
         For Each Item In mi
             ' Items whose text is "-" (separators) stay system-drawn, and their children are
-            ' not visited.
+            ' not visited. Other items without an entry in the settings also stay system-drawn.
             If Item.Text <> "-" Then
-                ' Handlers are added on every call, so calling DesingSetting twice on one menu
-                ' attaches them twice.
-                AddHandler Item.MeasureItem, AddressOf myMeasureItem
-                AddHandler Item.DrawItem, AddressOf myDrawItem
-                ' OwnerDraw makes each item raise MeasureItem and DrawItem.
-                Item.OwnerDraw = True
+                If Me.GetTargetMenuData(Item) IsNot Nothing Then
+                    ' Handlers are added on every call, so calling DesingSetting twice on one menu
+                    ' attaches them twice.
+                    AddHandler Item.MeasureItem, AddressOf myMeasureItem
+                    AddHandler Item.DrawItem, AddressOf myDrawItem
+                    ' OwnerDraw makes each item raise MeasureItem and DrawItem.
+                    Item.OwnerDraw = True
+                End If
 
                 '再帰
                 DesingSetting_Main(Item.MenuItems)

@@ -156,6 +156,7 @@ Namespace Controls
             Dim open As MenuItem = file.MenuItems.Add("開く")
             Dim closed As MenuItem = file.MenuItems.Add("閉じる")
             closed.Enabled = False
+            Dim about As MenuItem = file.MenuItems.Add("バージョン情報")
             menu.DesingSetting({New JalnorexMainMenuData(file, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing),
                                 New JalnorexMainMenuData(open, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Red, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing),
                                 New JalnorexMainMenuData(closed, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Color.Empty, Nothing, Nothing)})
@@ -163,6 +164,8 @@ Namespace Controls
                 Assert.True(open.OwnerDraw)
                 Assert.Equal(Color.Red.ToArgb, DrawnBackground(open, DrawItemState.Selected).ToArgb)
                 Assert.Equal(Color.FromArgb(220, 220, 220).ToArgb, DrawnBackground(closed, DrawItemState.None).ToArgb)
+                ' an item without an entry is left to the system
+                Assert.Equal(0, DrawnBackground(about, DrawItemState.None).A)
             End Using
         End Sub
 
