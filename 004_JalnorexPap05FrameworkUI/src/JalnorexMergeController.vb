@@ -81,8 +81,8 @@ Public Class JalnorexMergeController
         Dim nowRow As Integer = m_DispSheet.ActivePosition.Row
         Dim nowMergeData As String
         mergePos = 0
-        ' Unlike SetCellMergeAll, a non-numeric level here makes CInt throw.
-        mergePos = CInt(m_DispSheet(m_LevelCol, nowRow).Text)
+        ' As in SetCellMergeAll, a non-numeric level counts as 0.
+        If IsNumeric(m_DispSheet(m_LevelCol, nowRow).Text) Then mergePos = CInt(m_DispSheet(m_LevelCol, nowRow).Text)
         If m_MaxCols < mergePos Then
             mergePos = m_MaxCols
         End If

@@ -316,6 +316,10 @@ Public Class SheetTests
         ' a cell of the new columns can be entered
         sheet.ActivePosition = New Position(3, 0)
         Assert.Equal(New Position(3, 0), sheet.ActivePosition)
+        ' the active row merged again with its level cleared counts as level 0
+        sheet(0, 0).Text = ""
+        sheet.SetCellMerge()
+        Assert.Equal("科目0", sheet(4, 0).Text)
         Assert.Throws(Of Pap05ArgumentException)(Sub() sheet.SetParam(0, 1, 3, 4))
     End Sub
 
