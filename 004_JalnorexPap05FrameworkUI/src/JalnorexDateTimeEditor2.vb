@@ -299,7 +299,7 @@ Public Class JalnorexDateTimeEditor2
     Private ReadOnly Property ParentFormBase() As FormBase
         Get
             If Me.ParentForm IsNot Nothing Then
-                Return CType(Me.ParentForm, FormBase)
+                Return TryCast(Me.ParentForm, FormBase)
             End If
             Return Nothing
         End Get

@@ -15,8 +15,8 @@ Public Class JalnorexDateTimeEditor3
     ''' <summary>フォーム上に共通に存在するデータを取得するためのインターフェースです</summary>
     Private ReadOnly Property ParentFormBase() As FormBase
         Get
-            ' The parent form must derive from FormBase; CType throws for any other form type.
-            If Not Me.ParentForm Is Nothing Then Return CType(Me.ParentForm, FormBase)
+            ' Any other form type gives Nothing.
+            If Not Me.ParentForm Is Nothing Then Return TryCast(Me.ParentForm, FormBase)
             Return Nothing
         End Get
     End Property
@@ -311,7 +311,7 @@ Public Class JalnorexDateTimeEditor3
     End Property
 
     ''' <summary>各項目の右につく方向ボタンの横幅</summary>
-    <DefaultValue(20), _
+    <DefaultValue(10), _
      Description("ドロップダウンボタンの幅を設定、取得します。"), _
      Category("Jalnorex")> _
     Public Property ButtonWidth() As Integer
@@ -826,7 +826,7 @@ Public Class JalnorexDateTimeEditor3
     ''' for its abbreviation.
     ''' </summary>
     Private Sub cmbEra_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbEra.SelectedIndexChanged
-        cmbEra.Text = cmbEraConv2(NullReplace.NStr(cmbEra.SelectedItem.Content))
+        If cmbEra.SelectedItem IsNot Nothing Then cmbEra.Text = cmbEraConv2(NullReplace.NStr(cmbEra.SelectedItem.Content))
     End Sub
 
 #End Region

@@ -277,7 +277,7 @@ Public Class JalnorexDateTimeEditor4
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Jalnorex")> _
     <System.ComponentModel.Description("ドロップダウンボタンの幅を設定、取得します。")> _
-    <System.ComponentModel.DefaultValue(20)> _
+    <System.ComponentModel.DefaultValue(10)> _
     Public Property ButtonWidth() As Integer
         Get
             Return Me.m_ButtonWidth
@@ -366,9 +366,9 @@ Public Class JalnorexDateTimeEditor4
 
     Private ReadOnly Property ParentFormBase() As FormBase
         Get
-            ' CType throws InvalidCastException when the parent form is not a FormBase.
+            ' Any other form type gives Nothing.
             If Me.ParentForm IsNot Nothing Then
-                Return CType(Me.ParentForm, FormBase)
+                Return TryCast(Me.ParentForm, FormBase)
             End If
             Return Nothing
         End Get
@@ -990,7 +990,7 @@ Public Class JalnorexDateTimeEditor4
         ' The dropdown lists full era names, and this swaps the selection back to the
         ' abbreviation, because cmbEraConv and every other lookup expect the field to hold the
         ' abbreviation.
-        Me.cmbEra.Text = Me.cmbEraConv2(NullReplace.NStr(Me.cmbEra.SelectedItem.Content))
+        If Me.cmbEra.SelectedItem IsNot Nothing Then Me.cmbEra.Text = Me.cmbEraConv2(NullReplace.NStr(Me.cmbEra.SelectedItem.Content))
     End Sub
 
     Private Sub cmbEra_TextChanging(ByVal sender As Object, ByVal e As GrapeCity.Win.Input.TextChangingEventArgs) Handles cmbEra.TextChanging

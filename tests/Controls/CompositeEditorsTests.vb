@@ -45,6 +45,19 @@ Namespace Controls
         End Sub
 
         <Fact>
+        Public Sub EraDateEditorsStartAtTheLatestEraOnAnyFormAndWriteOutADesignedButtonWidth()
+            Dim d2 As New JalnorexDateTimeEditor2 With {.EraSetting = True}
+            Dim d3 As New JalnorexDateTimeEditor3 With {.EraSetting = True}
+            Dim d4 As New JalnorexDateTimeEditor4 With {.EraSetting = True}
+            Using f As Form = Show(New TextBox, d2, d3, d4)
+                Assert.Equal({"令和", "令", "令和"}, {d2.cmbEra.Text, d3.cmbEra.Text, d4.Era})
+            End Using
+            ' a button width the designer sets apart from the run-time start is written out
+            d3.ButtonWidth = 20
+            Assert.True(System.ComponentModel.TypeDescriptor.GetProperties(d3)("ButtonWidth").ShouldSerializeValue(d3))
+        End Sub
+
+        <Fact>
         Public Sub ItemHelpModeGivesTheCompositeEditorsTheHelpCursorAndTakesItBack()
             Dim d2 As New JalnorexDateTimeEditor2
             Dim tel As New JalnorexTelEditor
